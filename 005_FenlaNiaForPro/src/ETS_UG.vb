@@ -1,0 +1,34 @@
+Imports System.IO
+
+Friend Class ETS_UG
+    Inherits ArcGIS.Desktop.Framework.Contracts.Button
+
+    Protected Overrides Sub OnClick()
+
+        Try
+            ' The guide file is expected directly inside the install folder returned by
+            ' ET_GetInstallPath.
+            Dim sPDFPath As String = ESFunc.ET_GetInstallPath() + "\FenlaNia.chm"
+            If File.Exists(sPDFPath) = False Then
+                MsgBox("ET Surface User Guide not found.")
+                Exit Sub
+            End If
+
+            Dim psi As ProcessStartInfo
+            psi = New ProcessStartInfo
+            ' The file name is the help file itself, so Windows opens it with whatever viewer is
+            ' associated with .chm.
+            psi.FileName = sPDFPath
+            Dim p As Process = New Process
+            p.StartInfo = psi
+
+            p.Start()
+            Dim processId As Integer = p.Id
+
+        Catch ex As Exception
+            MsgBox("Error opening ET Surface User Guide!")
+        End Try
+
+    End Sub
+
+End Class

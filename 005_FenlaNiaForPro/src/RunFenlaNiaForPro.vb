@@ -1,0 +1,29 @@
+Imports ArcGIS.Desktop.Core
+Imports ArcGIS.Desktop.Framework
+Imports ArcGIS.Desktop.Framework.Contracts
+Imports ArcGIS.Desktop.Mapping
+
+Friend Class RunFenlaNiaForPro
+    Inherits Button
+
+    Protected Overrides Sub OnClick()
+
+        Dim ArcProj As Project = ArcGIS.Desktop.Core.Project.Current
+
+        Try
+
+
+            ' Any exception while reading the layers is caught and ignored, so this click never
+            ' shows an error.
+            Dim TestLyrs As System.Collections.Generic.List(Of Layer) = ESFunc.ET_GetAllLayersInProject()
+
+
+        Catch ex As Exception
+
+        Finally
+
+        End Try
+    End Sub
+
+
+End Class
