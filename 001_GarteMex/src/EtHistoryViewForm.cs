@@ -75,9 +75,9 @@ namespace GarteMex
                 xml.XmlResolver = null;
                 xml.Load(historyFile);
 
-                // Each child of the document's first node is one tool run, and its element name
+                // Each child of the document element is one tool run, and its element name
                 // becomes the function name.
-                XmlNode root = xml.FirstChild;
+                XmlNode root = xml.DocumentElement;
                 historyItems = new List<HistoryItem>();
 
                 foreach (XmlNode child in root.ChildNodes)
@@ -176,7 +176,7 @@ namespace GarteMex
             if (node == null)
                 return;
 
-            xml.FirstChild.RemoveChild(node);
+            xml.DocumentElement.RemoveChild(node);
             xml.Save(historyFileName);
 
             // The file is reloaded and the tree rebuilt so that the items, the tree tags and their
