@@ -17,6 +17,21 @@ Friend Class EmbeddedResources
 
 	Public Sub New()
 	End Sub
+
+	''' <summary>
+	''' The string at the offset in the hidden table. The table is a manifest resource that is not
+	''' in the repo and nothing decodes it, so this gives back an empty string.
+	''' </summary>
+	Public Shared Function GetString(ByVal offset As Integer) As String
+		Return String.Empty
+	End Function
+
+	''' <summary>
+	''' Same table as GetString: an empty string.
+	''' </summary>
+	Public Shared Function hr(ByVal offset As Integer) As String
+		Return String.Empty
+	End Function
 End Class
 
 End Namespace

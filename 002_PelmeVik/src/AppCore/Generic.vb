@@ -9,13 +9,13 @@ Namespace AppCore
 Friend Class RingSet
 
     Protected _ID As Integer
-    Protected _BLine As List(Of List(Of LineVertex))
+    Protected _BLine As List(Of List(Of Vertex))
 
     Sub New()
         '   Create a new object
 
         _ID = 0
-        _BLine = New List(Of List(Of LineVertex))
+        _BLine = New List(Of List(Of Vertex))
 
     End Sub
 
@@ -23,11 +23,11 @@ Friend Class RingSet
     ''' Wraps the single ring in a new outer list. The inner list is the caller's own object, so
     ''' later changes show on both sides.
     ''' </summary>
-    Sub New(ByVal bID As Integer, ByRef bLine As List(Of LineVertex))
+    Sub New(ByVal bID As Integer, ByRef bLine As List(Of Vertex))
         '   Create a new object
 
         _ID = bID
-        _BLine = New List(Of List(Of LineVertex))
+        _BLine = New List(Of List(Of Vertex))
         _BLine.Add(bLine)
 
     End Sub
@@ -35,7 +35,7 @@ Friend Class RingSet
     ''' <summary>
     ''' Keeps the caller's outer list itself, not a copy.
     ''' </summary>
-    Sub New(ByVal bID As Integer, ByRef bLines As List(Of List(Of LineVertex)))
+    Sub New(ByVal bID As Integer, ByRef bLines As List(Of List(Of Vertex)))
         '   Create a new object
 
         _ID = bID
@@ -54,12 +54,12 @@ Friend Class RingSet
         End Set
     End Property
 
-    Public Property Rings() As List(Of List(Of LineVertex))
+    Public Property Rings() As List(Of List(Of Vertex))
         '   List of Lists of LineVertices
         Get
             Return _BLine
         End Get
-        Set(ByVal value As List(Of List(Of LineVertex)))
+        Set(ByVal value As List(Of List(Of Vertex)))
             _BLine = value
         End Set
     End Property
@@ -72,24 +72,24 @@ End Class
 Friend Class PartSet
 
     Protected _ID As Integer
-    Protected _PLine As List(Of List(Of LineVertex))
+    Protected _PLine As List(Of List(Of Vertex))
 
     Sub New()
         '   Create a new object
 
         _ID = 0
-        _PLine = New List(Of List(Of LineVertex))
+        _PLine = New List(Of List(Of Vertex))
 
     End Sub
 
     ''' <summary>
     ''' Wraps the single part in a new outer list. The inner list is the caller's own object.
     ''' </summary>
-    Sub New(ByVal pID As Integer, ByRef pLine As List(Of LineVertex))
+    Sub New(ByVal pID As Integer, ByRef pLine As List(Of Vertex))
         '   Create a new object
 
         _ID = pID
-        _PLine = New List(Of List(Of LineVertex))
+        _PLine = New List(Of List(Of Vertex))
         _PLine.Add(pLine)
 
     End Sub
@@ -97,7 +97,7 @@ Friend Class PartSet
     ''' <summary>
     ''' Keeps the caller's outer list itself, not a copy.
     ''' </summary>
-    Sub New(ByVal pID As Integer, ByRef pLines As List(Of List(Of LineVertex)))
+    Sub New(ByVal pID As Integer, ByRef pLines As List(Of List(Of Vertex)))
         '   Create a new object
 
         _ID = pID
@@ -115,12 +115,12 @@ Friend Class PartSet
         End Set
     End Property
 
-    Public Property Parts() As List(Of List(Of LineVertex))
+    Public Property Parts() As List(Of List(Of Vertex))
         '   List of Lists of LineVertices
         Get
             Return _PLine
         End Get
-        Set(ByVal value As List(Of List(Of LineVertex)))
+        Set(ByVal value As List(Of List(Of Vertex)))
             _PLine = value
         End Set
     End Property
@@ -151,10 +151,10 @@ Friend Class Envelope
     ''' Builds the box that just encloses the nodes. An empty list leaves MinX at Double.MaxValue
     ''' and MaxX at Double.MinValue, a box that no point falls inside.
     ''' </summary>
-    Sub New(ByVal nodes As List(Of LineVertex), ByVal BufferDist As Double)
+    Sub New(ByVal nodes As List(Of Vertex), ByVal BufferDist As Double)
         '   Create a new object (from Nodelist)
 
-        Dim nd As LineVertex
+        Dim nd As Vertex
         Dim mnX As Double
         Dim mxX As Double
         Dim mnY As Double
@@ -427,6 +427,33 @@ Friend Class VectorSource
         Set(ByVal value As OSR.SpatialReference)
             _srs_prj = value
         End Set
+    End Property
+
+    ''' <summary>
+    ''' Creates an empty shapefile layer of the geometry type at pth, with srs written as its .prj,
+    ''' and keeps its data source and layer open in DataSource and Layer. value is not used.
+    ''' </summary>
+    Public Function ExportToShapefile(ByVal pth As String, ByVal srs As OSR.SpatialReference, ByVal geomType As OGR.wkbGeometryType, ByVal value As Double) As Boolean
+        OGR.Ogr.RegisterAll()
+        _driver = OGR.Ogr.GetDriverByName("ESRI Shapefile")
+        _dsBLayer = _driver.CreateDataSource(pth, Nothing)
+        If _dsBLayer Is Nothing Then Return False
+        _layer_path = pth
+        _File = pth
+        _Layer = IO.Path.GetFileNameWithoutExtension(pth)
+        _geomType = geomType
+        _srs_prj = srs
+        _lyrBLayer = _dsBLayer.CreateLayer(_Layer, srs, geomType, Nothing)
+        Return _lyrBLayer IsNot Nothing
+    End Function
+
+    ''' <summary>
+    ''' True when a data source and a layer are held.
+    ''' </summary>
+    Public ReadOnly Property IsValid() As Boolean
+        Get
+            Return _dsBLayer IsNot Nothing AndAlso _lyrBLayer IsNot Nothing
+        End Get
     End Property
 
 End Class
@@ -1502,10 +1529,10 @@ Friend Class RasterSource
         _pixelWidth = _geot(1)
         _originX = _geot(0)
         _originY = _geot(3)
-        ' Both extents use the pixel width, so they match the raster only for square, unrotated
-        ' pixels. Origin (1000, 5000), 200 by 100 cells of 2.5 gives MaxX 1500 and MinY 4750.
+        ' MaxX uses the pixel width and MinY the pixel height (index 5); rotation is ignored.
+        ' Origin (1000, 5000), 200 by 100 cells of 2.5 gives MaxX 1500 and MinY 4750.
         _maxX = _originX + _XSize * _pixelWidth
-        _minY = _originY - _YSize * _pixelWidth
+        _minY = _originY - _YSize * Math.Abs(_geot(5))
 
         '   Get the bands
         _bands = New List(Of RasterBandInfo)

@@ -22,6 +22,14 @@ Friend Class ResourceDecoder
 
 	Public Sub New()
 	End Sub
+
+	''' <summary>
+	''' No decoder is written here: the stream (Nothing when the resource is absent) is not read,
+	''' and no bytes are given back.
+	''' </summary>
+	Public Shared Function ReadAllBytes(ByVal key As Long, ByVal s As IO.Stream) As Byte()
+		Return New Byte() {}
+	End Function
 End Class
 
 End Namespace
