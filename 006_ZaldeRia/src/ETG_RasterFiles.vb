@@ -468,8 +468,7 @@ Module ETG_RasterFiles
                 Dim o As Object
                 Dim t As System.Type
                 Dim pWsFact As IWorkspaceFactory
-                t = Type.GetTypeFromProgID("esriDataSourcesRaster.RasterWorkspaceFactory")
-                o = Activator.CreateInstance(t)
+                o = CreateObject("esriDataSourcesRaster.RasterWorkspaceFactory")
                 pWsFact = CType(o, IWorkspaceFactory)
                 Dim pws As IWorkspace = pWsFact.OpenFromFile(sPath, 0)
 
@@ -545,8 +544,7 @@ Module ETG_RasterFiles
                 ' if Format is FGDBR I need to open the workspace
                 If sOutFormat = "FGDBR" Then
 
-                    Dim gpWsFactoryType As System.Type = System.Type.GetTypeFromProgID("esriDataSourcesGDB.FileGDBWorkspaceFactory")
-                    Dim o As Object = Activator.CreateInstance(gpWsFactoryType)
+                    Dim o As Object = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory")
 
                     pOutWksFact = CType(o, IWorkspaceFactory)
                     pOutWks = pOutWksFact.OpenFromFile(sOutFolder, 0)
@@ -556,8 +554,7 @@ Module ETG_RasterFiles
                     pNewRDS = pSav.SaveAs(sOutName, pOutWks, "GDB")
 
                 ElseIf sOutFormat = "PGDBR" Then
-                    Dim gpWsFactoryType As System.Type = System.Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-                    Dim o As Object = Activator.CreateInstance(gpWsFactoryType)
+                    Dim o As Object = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
 
                     pOutWksFact = CType(o, IWorkspaceFactory)
                     pOutWks = pOutWksFact.OpenFromFile(sOutFolder, 0)
@@ -565,8 +562,7 @@ Module ETG_RasterFiles
                     pNewRDS = pSav.SaveAs(sOutName, pOutWks, "GDB")
 
                 ElseIf sOutFormat = "GRID" Then
-                    Dim gpWsFactoryType As System.Type = System.Type.GetTypeFromProgID("esriDataSourcesRaster.RasterWorkspaceFactory")
-                    Dim o As Object = Activator.CreateInstance(gpWsFactoryType)
+                    Dim o As Object = CreateObject("esriDataSourcesRaster.RasterWorkspaceFactory")
 
                     pOutWksFact = CType(o, IWorkspaceFactory)
                     pOutWks = pOutWksFact.OpenFromFile(sOutFolder, 0)
@@ -793,14 +789,12 @@ Module ETG_RasterFiles
             sName2 = String.Empty
 
             If sOutputType = "PGDBR" Then
-                pWsFactoryType = System.Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-                o = Activator.CreateInstance(pWsFactoryType)
+                o = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
 
                 pWsFact = CType(o, IWorkspaceFactory)
 
             ElseIf sOutputType = "FGDBR" Then
-                pWsFactoryType = System.Type.GetTypeFromProgID("esriDataSourcesGDB.FileGDBWorkspaceFactory")
-                o = Activator.CreateInstance(pWsFactoryType)
+                o = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory")
                 pWsFact = CType(o, IWorkspaceFactory)
 
             End If

@@ -17,17 +17,15 @@ Module ETG_ReadWriteRasters
         Try
             'open a rasterdataset from a workspace
             If sFormat = "IMAGINE Image" Or sFormat = "TIFF" Or sFormat = "GRID" Or sFormat = "BMP" Or sFormat = "JPG" Or sFormat = "PNG" Then
-                Dim pFact As Type = Type.GetTypeFromProgID("esriDataSourcesRaster.RasterWorkspaceFactory")
                 Dim obj As Object
-                obj = Activator.CreateInstance(pFact)
+                obj = CreateObject("esriDataSourcesRaster.RasterWorkspaceFactory")
                 Dim pWSFactory As ESRI.ArcGIS.Geodatabase.IWorkspaceFactory = obj
                 Dim pRasterWS As ESRI.ArcGIS.DataSourcesRaster.IRasterWorkspace
                 pRasterWS = pWSFactory.OpenFromFile(sDir, 0)
                 Return pRasterWS.OpenRasterDataset(sName)
             ElseIf sFormat = "FGDBR" Then
-                Dim pFact As Type = Type.GetTypeFromProgID("esriDataSourcesGDB.FileGDBWorkspaceFactory")
                 Dim obj As Object
-                obj = Activator.CreateInstance(pFact)
+                obj = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory")
                 Dim pWSFactory As ESRI.ArcGIS.Geodatabase.IWorkspaceFactory = obj
                 Dim pRWEx As ESRI.ArcGIS.Geodatabase.IRasterWorkspaceEx
                 Dim pWS As ESRI.ArcGIS.Geodatabase.IWorkspace
@@ -38,9 +36,8 @@ Module ETG_ReadWriteRasters
                 'open raster
                 Return pRWEx.OpenRasterDataset(sName)
             ElseIf sFormat = "PGDBR" Then
-                Dim pFact As Type = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
                 Dim obj As Object
-                obj = Activator.CreateInstance(pFact)
+                obj = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
                 Dim pWSFactory As ESRI.ArcGIS.Geodatabase.IWorkspaceFactory = obj
                 Dim pRWEX As ESRI.ArcGIS.Geodatabase.IRasterWorkspaceEx
                 Dim pWS As ESRI.ArcGIS.Geodatabase.IWorkspace
@@ -179,9 +176,8 @@ Module ETG_ReadWriteRasters
             ' When TIFF is not supported, tRDS stays Nothing and the stats step below throws. The
             ' caller then gets Nothing and the error is logged.
             If pSaveAs.CanSaveAs("TIFF") = True Then
-                Dim pFact As Type = Type.GetTypeFromProgID("esriDataSourcesRaster.RasterWorkspaceFactory")
                 Dim obj As Object
-                obj = Activator.CreateInstance(pFact)
+                obj = CreateObject("esriDataSourcesRaster.RasterWorkspaceFactory")
                 Dim pWSFactory As ESRI.ArcGIS.Geodatabase.IWorkspaceFactory = obj
                 Dim pWS As ESRI.ArcGIS.Geodatabase.IWorkspace = pWSFactory.OpenFromFile(sDir, 0)
                 tRDS = pSaveAs.SaveAs(sName, pWS, "TIFF")
@@ -431,9 +427,8 @@ Module ETG_ReadWriteRasters
             pFol = Left(sPath, i - 1)
             pValue = Mid(sPath, i + 1)
 
-            Dim sTinFact As Type = Type.GetTypeFromProgID("esriDataSourcesFile.TinWorkspaceFactory")
             Dim obj As Object
-            obj = Activator.CreateInstance(sTinFact)
+            obj = CreateObject("esriDataSourcesFile.TinWorkspaceFactory")
             Dim pWSFactory As ESRI.ArcGIS.Geodatabase.IWorkspaceFactory = obj
             Dim pTinWS As ESRI.ArcGIS.Geodatabase.ITinWorkspace
             pTinWS = pWSFactory.OpenFromFile(pFol, 0)

@@ -254,8 +254,7 @@ Module ETHelperFunctions
                 'Validate selected output
                 If outputFC.locationCategory = "Folder" Then
                     'Output is  Shapefile
-                    Dim aType As Type = Type.GetTypeFromProgID("esriDataSourcesFile.ShapefileWorkspaceFactory")
-                    Dim anObj As Object = Activator.CreateInstance(aType)
+                    Dim anObj As Object = CreateObject("esriDataSourcesFile.ShapefileWorkspaceFactory")
                     pWorkspaceFactory = anObj
                     pWorkspace = pWorkspaceFactory.OpenFromFile(outputFC.locationPath, 0)
                     pFWSpace = pWorkspace
@@ -281,12 +280,10 @@ Module ETHelperFunctions
                     'Output is GDB Feature class
                     'Get the feature workspace
                     If outputFC.locationCategory = "File Geodatabase" Then
-                        Dim aType As Type = Type.GetTypeFromProgID("esriDataSourcesGDB.FileGDBWorkspaceFactory")
-                        Dim anObj As Object = Activator.CreateInstance(aType)
+                        Dim anObj As Object = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory")
                         pWorkspaceFactory = anObj
                     ElseIf outputFC.locationCategory = "Personal Geodatabase" Then
-                        Dim aType As Type = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-                        Dim anObj As Object = Activator.CreateInstance(aType)
+                        Dim anObj As Object = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
                         pWorkspaceFactory = anObj
                     End If
                     pWorkspace = pWorkspaceFactory.OpenFromFile(outputFC.locationPath, 0)
@@ -487,8 +484,7 @@ Module ETHelperFunctions
                 outTinName = pDlg.Name
 
                 'Check if the tin datasource is proper one
-                Dim aType As Type = Type.GetTypeFromProgID("esriDataSourcesFile.TinWorkspaceFactory")
-                Dim anObj As Object = Activator.CreateInstance(aType)
+                Dim anObj As Object = CreateObject("esriDataSourcesFile.TinWorkspaceFactory")
                 Dim pFact As IWorkspaceFactory = anObj
                 ' The chosen location is opened as a TIN workspace so that an existing TIN with
                 ' the same name can be found. Such a TIN is refused outright; there is no replace
@@ -705,8 +701,7 @@ Module ETHelperFunctions
                 'Validate selected output
                 If outputFC.locationCategory = "Folder" Then
                     'Output is  Shapefile
-                    Dim aType As Type = Type.GetTypeFromProgID("esriDataSourcesFile.ShapefileWorkspaceFactory")
-                    Dim anObj As Object = Activator.CreateInstance(aType)
+                    Dim anObj As Object = CreateObject("esriDataSourcesFile.ShapefileWorkspaceFactory")
                     pWorkspaceFactory = anObj
                     pWorkspace = pWorkspaceFactory.OpenFromFile(outputFC.locationPath, 0)
                     pFWSpace = pWorkspace

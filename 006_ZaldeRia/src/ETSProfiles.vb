@@ -2765,7 +2765,7 @@ NextPoint:
                     ' The ring arrays get one slot more than the count, and only the first iExtNum
                     ' are filled and used.
                     ReDim pRingArr(iExtNum)
-                    pPolygon2.QueryExteriorRingsEx(iExtNum, pRingArr(0))
+                    pPolygon2.QueryExteriorRingsEx(iExtNum, pRingArr)
                     Dim pRingTmp As ESRI.ArcGIS.Geometry.IRing
                     Dim pPolyTmp As ESRI.ArcGIS.Geometry.IPolygon
                     Dim pGeoColTmp2 As ESRI.ArcGIS.Geometry.IGeometryCollection
@@ -2779,7 +2779,7 @@ NextPoint:
                         iIntNum = pPolygon2.InteriorRingCount(pRingTmp)
                         If iIntNum > 0 Then
                             ReDim pRingArrInt(iIntNum)
-                            pPolygon2.QueryInteriorRingsEx(pRingTmp, iIntNum, pRingArrInt(0))
+                            pPolygon2.QueryInteriorRingsEx(pRingTmp, iIntNum, pRingArrInt)
                             For j = 0 To iIntNum - 1
                                 pGeoColTmp2.AddGeometry(pRingArrInt(j))
                             Next

@@ -89,9 +89,9 @@ Public Class ETS_DrawVisObserver
             Dim clickPoint As IPoint
             Dim elev As Double
             clickPoint = m_pActiveView.ScreenDisplay.DisplayTransformation.ToMapPoint(arg.X, arg.Y)
-            ' The elevation is sampled from the layer named in the layer combo. A result of
+            ' The elevation is sampled from the surface chosen in the surface combo. A result of
             ' -1000000000.0 means no data, and the observer is then left unchanged.
-            elev = ETS_GetPointZValue(CStr(ETSDeclarations.formCombos.cmbLayer.Text), clickPoint)
+            elev = ETS_GetPointZValue(ETSDeclarations.sVisibilitySurface, clickPoint)
             If elev = -1000000000.0 Then
                 MsgBox("Observer point has NO DATA elevation", MsgBoxStyle.Critical)
                 Exit Sub

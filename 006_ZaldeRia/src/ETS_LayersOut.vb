@@ -50,7 +50,7 @@ Friend Module ETS_LayersOut
         Dim bDemCompatible As Boolean
 
         Dim pApp As IApplication
-        pApp = ETSCommonApp.ETHelperFunctions.m_App
+        pApp = ETHelperFunctions.m_App
         Dim m_Document As IMxDocument = CType(pApp.Document, IMxDocument)
         Dim pGrids As IEnumLayer = Nothing
         Dim pMap As IMap

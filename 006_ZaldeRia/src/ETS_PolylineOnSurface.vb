@@ -28,7 +28,7 @@ Public Class ETS_PolylineOnSurface
     Private m_bEditEnabled As Boolean
     Private m_bEditing As Boolean
     Private m_pActiveView As IActiveView
-    Private m_pEditor As IEditor
+    Private m_pEditor As IEditor = My.ArcMap.Editor
     Private m_pDispTrans As IDisplayTransformation
     Private m_pNewPolylineFeedback As ESRI.ArcGIS.Display.INewLineFeedback
     Private m_pScreenDisplay As IScreenDisplay

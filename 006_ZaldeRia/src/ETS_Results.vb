@@ -46,12 +46,12 @@ Public Class ETS_Results
                     If Not pRaster Is Nothing Then
                         ' Raster and TIN layers are named after the file part of the path.
                         Dim sRasterFile As String = Path.GetFileName(sDatasetPath)
-                        Call ET_AddRasterToMap(sRasterFile, pRaster, pMap)
+                        Call ETG_RasterFiles.ET_AddRasterLayerToMap(sRasterFile, pRaster, pMap)
                     Else
                         MsgBox("Cannot open Raster dataset " & sDatasetPath)
                     End If
                 ElseIf sDatasetType = "Tin" Then
-                    Dim pTin As ITin = ET_FeatureClasses.ET_TinFromString(sDatasetPath)
+                    Dim pTin As ITin = ETG_ReadWriteRasters.ETG_OpenTin(sDatasetPath)
                     If Not pTin Is Nothing Then
                         Dim sTinFile As String = Path.GetFileName(sDatasetPath)
                         Call ET_AddTinToMap(sTinFile, pTin, pMap)

@@ -470,8 +470,7 @@ Module ETS_Utils
 
             ' Add the geodatabase
             sFGDBPath = sFGDBPath & "\" & sFGDBName & ".mdb"
-            Dim pFactoryType As Type = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-            Dim pFactoryObj As Object = Activator.CreateInstance(pFactoryType)
+            Dim pFactoryObj As Object = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
             pFWksFact = pFactoryObj
 
             ' The second argument is the parent window handle, 0 here.

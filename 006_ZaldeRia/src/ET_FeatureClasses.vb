@@ -37,16 +37,13 @@ Module ET_FeatureClasses
 			Dim t As Type
 			Dim obj As Object
 			If sType = "Shapefile" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesFile.ShapefileWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesFile.ShapefileWorkspaceFactory")
 				pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			ElseIf sType = "PGDB" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
 				pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			ElseIf sType = "FGDB" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesGDB.FileGDBWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory")
 				pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			Else
 				' A path of any other type gives Nothing without a log entry.
@@ -95,16 +92,13 @@ Module ET_FeatureClasses
 			Dim obj As Object
 			Dim pWorkspaceFactory As IWorkspaceFactory = Nothing
 			If sFileType = "Shapefile" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesFile.ShapefileWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesFile.ShapefileWorkspaceFactory")
 				pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			ElseIf sFileType = "PGDB" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
 				pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			ElseIf sFileType = "FGDB" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesGDB.FileGDBWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory")
 				pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			End If
 
@@ -209,12 +203,10 @@ Module ET_FeatureClasses
 			Dim obj As Object
 			Dim pWorkspaceFactory As IWorkspaceFactory = Nothing
 			If sFileType = "PGDB" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
 				pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			ElseIf sFileType = "FGDB" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesGDB.FileGDBWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory")
 				pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			End If
 
@@ -322,8 +314,7 @@ Module ET_FeatureClasses
 			End If
 
 			Dim sShpName = sFile
-			Dim t As Type = Type.GetTypeFromProgID("esriDataSourcesFile.ShapefileWorkspaceFactory")
-			Dim obj As Object = Activator.CreateInstance(t)
+			Dim obj As Object = CreateObject("esriDataSourcesFile.ShapefileWorkspaceFactory")
 			Dim pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 
 			Dim nFWS As IFeatureWorkspace
@@ -558,8 +549,7 @@ Module ET_FeatureClasses
 
 			'Check if the tempdatabase exists, if not create, return full path
 			strFile = sFolder + "\" + sDB + ".mdb"
-			Dim t As Type = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-			Dim obj As Object = Activator.CreateInstance(t)
+			Dim obj As Object = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
 			Dim pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			' The path is returned whatever ET_CreatePGDB yields, because that function returns
 			' Nothing instead of throwing. sDB is passed without extension; the returned path adds
@@ -587,8 +577,7 @@ Module ET_FeatureClasses
 			Dim strFile As String
 
 			strFile = sFolder + "\" + sDB + ".gdb"
-			Dim t As Type = Type.GetTypeFromProgID("esriDataSourcesGDB.FileGDBWorkspaceFactory")
-			Dim obj As Object = Activator.CreateInstance(t)
+			Dim obj As Object = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory")
 			Dim pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			' As in the personal geodatabase version, a failed create does not stop the path from
 			' being returned.
@@ -633,12 +622,10 @@ Module ET_FeatureClasses
 			Dim t As Type
 			Dim obj As Object
 			If sDSType = "PGDB" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
 				pWSF = CType(obj, IWorkspaceFactory)
 			ElseIf sDSType = "FGDB" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesGDB.FileGDBWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory")
 				pWSF = CType(obj, IWorkspaceFactory)
 			End If
 
@@ -727,12 +714,10 @@ Module ET_FeatureClasses
 			Dim t As Type
 			Dim obj As Object
 			If sDSType = "PGDB" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
 				pWSF = CType(obj, IWorkspaceFactory)
 			ElseIf sDSType = "FGDB" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesGDB.FileGDBWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory")
 				pWSF = CType(obj, IWorkspaceFactory)
 			End If
 
@@ -798,8 +783,7 @@ Module ET_FeatureClasses
 		Try
 
 			''First create the geodatabase 
-			Dim t As Type = Type.GetTypeFromProgID("esriDataSourcesGDB.FileGDBWorkspaceFactory")
-			Dim obj As Object = Activator.CreateInstance(t)
+			Dim obj As Object = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory")
 			Dim pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			' Any failure returns Nothing with no log entry.
 			Dim pWSName As IWorkspaceName = pWorkspaceFactory.Create(sPath, sName, Nothing, 0)
@@ -822,8 +806,7 @@ Module ET_FeatureClasses
 		Try
 
 			''First create the geodatabase 
-			Dim t As Type = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-			Dim obj As Object = Activator.CreateInstance(t)
+			Dim obj As Object = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
 			Dim pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			' Any failure returns Nothing with no log entry.
 			Dim pWSName As IWorkspaceName = pWorkspaceFactory.Create(sPath, sName, Nothing, 0)
@@ -1537,18 +1520,15 @@ Module ET_FeatureClasses
 			Dim t As Type
 			Dim obj As Object
 			If sType = "Shapefile" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesFile.ShapefileWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesFile.ShapefileWorkspaceFactory")
 				pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 				nFWS = CType(pWorkspaceFactory.OpenFromFile(sFile, 0), IFeatureWorkspace)
 				Return nFWS
 			ElseIf sType = "PGDB" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
 				pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			ElseIf sType = "FGDB" Then
-				t = Type.GetTypeFromProgID("esriDataSourcesGDB.FileGDBWorkspaceFactory")
-				obj = Activator.CreateInstance(t)
+				obj = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory")
 				pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			Else
 				Return Nothing
@@ -2790,6 +2770,22 @@ Module ET_FeatureClasses
 			Return False
 		Catch ex As Exception
 			Return True
+		End Try
+	End Function
+
+	''' <summary>
+	''' Opens a raster dataset from its full file path (folder and name split at the last "\").
+	''' </summary>
+	Friend Function ET_RasterFromString(ByVal sPath As String) As IRasterDataset2
+		Try
+			Dim i As Integer = InStrRev(sPath, "\")
+			If i <= 0 Then Return Nothing
+			Dim pWSFactory As IWorkspaceFactory = CreateObject("esriDataSourcesRaster.RasterWorkspaceFactory")
+			Dim pRasterWS As ESRI.ArcGIS.DataSourcesRaster.IRasterWorkspace = pWSFactory.OpenFromFile(Left(sPath, i - 1), 0)
+			Return pRasterWS.OpenRasterDataset(Mid(sPath, i + 1))
+		Catch ex As Exception
+			ETLogs.ET_WriteLogEntry(ex.Message & ET_GetVerString(), "ET_RasterFromString", False)
+			Return Nothing
 		End Try
 	End Function
 End Module

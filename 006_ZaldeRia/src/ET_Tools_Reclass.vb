@@ -85,7 +85,7 @@ Public Class ETS_DrawVisTarget
             m_pActiveView = CType(pMap, IActiveView)
             Dim pSpatRef As ISpatialReference
             Dim pPoint As IPoint = m_pActiveView.ScreenDisplay.DisplayTransformation.ToMapPoint(arg.X, arg.Y)
-            Dim dZ As Double = ETSProfiles.ETS_GetPointZValue(ETSDeclarations.formCombos.cmbLayer.Text, pPoint)
+            Dim dZ As Double = ETSProfiles.ETS_GetPointZValue(ETSDeclarations.sVisibilitySurface, pPoint)
             ' Earlier target graphics with this tag are deleted first, so only one target
             ' marker is shown.
             ETSGraphics.ETS_DeleteGraphicElements("ETVisibilityTarget", True, False)
@@ -317,7 +317,7 @@ Public Class ETS_PointOnSurface
     Private m_bEditEnabled As Boolean
     Private m_bEditing As Boolean
     Private m_pActiveView As IActiveView
-    Private m_pEditor As ESRI.ArcGIS.Editor.IEditor
+    Private m_pEditor As ESRI.ArcGIS.Editor.IEditor = My.ArcMap.Editor
     Private WithEvents m_pEditorEvents As ESRI.ArcGIS.Editor.Editor
     Private m_editorEvent As ESRI.ArcGIS.Editor.IEditEvents_Event
 

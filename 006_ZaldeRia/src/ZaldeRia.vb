@@ -263,7 +263,7 @@ Public Class ETS_PolygonOnSurface
     Private m_bEditing As Boolean
 
     Private m_pActiveView As IActiveView
-    Private m_pEditor As IEditor
+    Private m_pEditor As IEditor = My.ArcMap.Editor
     Private m_pDispTrans As IDisplayTransformation
     Private m_pNewPolygonFeedback As INewPolygonFeedback
     Private m_pScreenDisplay As IScreenDisplay

@@ -164,7 +164,7 @@ Public Class frmETS_AddLayer
         ValidatePage1()
     End Sub
 
-    Private Sub txtBuffer_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txtBuffer_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles txtBuffer.KeyPress
         Dim textboxSender As TextBox = DirectCast(sender, TextBox)
         Dim cfrmtTextBox As System.Windows.Forms.TextBox = DirectCast(textboxSender, System.Windows.Forms.TextBox)
         e.Handled = ET_CheckNumber(cfrmtTextBox, e.KeyChar, False)

@@ -126,7 +126,7 @@ Partial Public Class frmETS_Profile
             ' The dialog opens 20 and 40 pixels from the form's corner. Both coordinates are
             ' clamped at 0 so it does not start off the left or top edge. The same placement is
             ' used for the other option dialogs.
-            Dim thePoint As Point = New Point(Me.Location.X + 20, Me.Location.Y + 40)
+            Dim thePoint As System.Drawing.Point = New System.Drawing.Point(Me.Location.X + 20, Me.Location.Y + 40)
             If thePoint.X < 0 Then thePoint.X = 0
             If thePoint.Y < 0 Then thePoint.Y = 0
             diaAddSurface.Location = thePoint
@@ -420,7 +420,7 @@ Partial Public Class frmETS_Profile
             Dim diaOptions As frmETS_Options
             diaOptions = New frmETS_Options(Me)
             diaOptions.initChartProperties()
-            Dim thePoint As Point = New Point(Me.Location.X + 20, Me.Location.Y + 40)
+            Dim thePoint As System.Drawing.Point = New System.Drawing.Point(Me.Location.X + 20, Me.Location.Y + 40)
             If thePoint.X < 0 Then thePoint.X = 0
             If thePoint.Y < 0 Then thePoint.Y = 0
             diaOptions.Location = thePoint
@@ -438,7 +438,7 @@ Partial Public Class frmETS_Profile
             Dim diaOptions As frmETS_LosOptions
             diaOptions = New frmETS_LosOptions(Me)
             diaOptions.initProperties()
-            Dim thePoint As Point = New Point(Me.Location.X + 20, Me.Location.Y + 40)
+            Dim thePoint As System.Drawing.Point = New System.Drawing.Point(Me.Location.X + 20, Me.Location.Y + 40)
             If thePoint.X < 0 Then thePoint.X = 0
             If thePoint.Y < 0 Then thePoint.Y = 0
             diaOptions.Location = thePoint
@@ -457,7 +457,7 @@ Partial Public Class frmETS_Profile
             ' "1234.50".
             diaNewOptions.labLength.Text = _polyline.Length.ToString("F2")
             diaNewOptions.txtValue.Text = My.Settings.SampleDistance.ToString
-            Dim thePoint As Point = New Point(Me.Location.X + 20, Me.Location.Y + 40)
+            Dim thePoint As System.Drawing.Point = New System.Drawing.Point(Me.Location.X + 20, Me.Location.Y + 40)
             If thePoint.X < 0 Then thePoint.X = 0
             If thePoint.Y < 0 Then thePoint.Y = 0
             diaNewOptions.Location = thePoint

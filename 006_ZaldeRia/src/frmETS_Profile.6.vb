@@ -125,6 +125,20 @@ Partial Public Class frmETS_Profile
     End Function
 
     ''' <summary>
+    ''' A profile row has one child row: the legend picture of the profile (a layerDef with the same
+    ''' name and an empty pType).
+    ''' </summary>
+    Private Function tlvExpand(ByVal rowObject As Object) As IEnumerable
+        Try
+            Dim ldef As ZalsaZo.layerDef = rowObject
+            Return New List(Of ZalsaZo.layerDef) From {New ZalsaZo.layerDef(ldef.pName, String.Empty, ldef.pImage)}
+        Catch ex As Exception
+            ET_WriteLogEntry(ex.Message + ET_GetVerString(), Name + ":tlvExpand", False)
+            Return New List(Of ZalsaZo.layerDef)
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Draws a half-transparent rounded border (alpha 128) around the active profile's row. The
     ''' transparent fill leaves the row's own colours visible. Rows with labelPoints set also get a
     ''' label icon on the right.

@@ -4,7 +4,12 @@ Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Display
 
 Namespace ESRI.ArcGIS.ArcMapUI
+    Public Delegate Sub IDocumentEvents_Handler()
     Public Interface IDocumentEvents_Event
+        Event NewDocument As IDocumentEvents_Handler
+        Event OpenDocument As IDocumentEvents_Handler
+        Event MapsChanged As IDocumentEvents_Handler
+        Event ActiveViewChanged As IDocumentEvents_Handler
     End Interface
     Public Interface IMxApplication
         ReadOnly Property Document As IMxDocument
@@ -20,6 +25,10 @@ Namespace ESRI.ArcGIS.ArcMapUI
     ''' <summary>The document: one map (the focus map) and a page layout holding its frame.</summary>
     Public Class MxDocument
         Implements IMxDocument, IDocumentEvents_Event, IBasicDocumentDefaultSymbols
+        Public Event NewDocument As IDocumentEvents_Handler Implements IDocumentEvents_Event.NewDocument
+        Public Event OpenDocument As IDocumentEvents_Handler Implements IDocumentEvents_Event.OpenDocument
+        Public Event MapsChanged As IDocumentEvents_Handler Implements IDocumentEvents_Event.MapsChanged
+        Public Event ActiveViewChanged As IDocumentEvents_Handler Implements IDocumentEvents_Event.ActiveViewChanged
         Public ReadOnly Property Map As New Map
         Public ReadOnly Property Layout As New PageLayout
         ''' <summary>The search tolerance in pixels.</summary>

@@ -349,9 +349,19 @@ Namespace ESRI.ArcGIS.Carto
         End Sub
     End Class
 
+    Public Delegate Sub IActiveViewEvents_ContentsChangedEventHandler()
+    Public Delegate Sub IActiveViewEvents_ItemEventHandler(Item As Object)
+    Public Interface IActiveViewEvents_Event
+        Event ContentsChanged As IActiveViewEvents_ContentsChangedEventHandler
+        Event ItemAdded As IActiveViewEvents_ItemEventHandler
+        Event ItemDeleted As IActiveViewEvents_ItemEventHandler
+    End Interface
     Public Class Map
         Inherits GraphicsView
-        Implements IMap, IStandaloneTableCollection
+        Implements IMap, IStandaloneTableCollection, IActiveViewEvents_Event
+        Public Event ContentsChanged As IActiveViewEvents_ContentsChangedEventHandler Implements IActiveViewEvents_Event.ContentsChanged
+        Public Event ItemAdded As IActiveViewEvents_ItemEventHandler Implements IActiveViewEvents_Event.ItemAdded
+        Public Event ItemDeleted As IActiveViewEvents_ItemEventHandler Implements IActiveViewEvents_Event.ItemDeleted
         Public Const GeoFeatureLayerUID = "{E156D7E5-22AF-11D3-9F99-00C04F6BC78E}", DataLayerUID = "{6CA416B1-E160-11D2-9F4E-00C04F6BC78E}"
         Public ReadOnly Property LayerList As New List(Of ILayer)
         Public ReadOnly Property Tables As New List(Of IStandaloneTable)
@@ -367,6 +377,7 @@ Namespace ESRI.ArcGIS.Carto
         Public Sub AddLayer(layer As ILayer) Implements IMap.AddLayer
             Dim first = LayerList.Count = 0
             LayerList.Insert(0, layer)
+            RaiseEvent ItemAdded(layer)
             Dim gd = TryCast(layer, IGeoDataset)
             If Not first OrElse gd Is Nothing OrElse Not layer.Valid Then Return
             If SpatialReference Is Nothing Then SpatialReference = gd.SpatialReference

@@ -819,5 +819,46 @@ Public Class Symbol
     End Function
 
 
+    ''' <summary>
+    ''' Draws the symbol and a label at each point. The label is the given text, or the point's
+    ''' height with labelPrecision decimals when the text is empty. Heights of -1000000000 sit on
+    ''' chartBase. Errors are swallowed.
+    ''' </summary>
+    Public Sub DrawLabelPoints(ByVal g As Graphics, ByRef symPoints As List(Of profPoint), ByRef trMatrix As Drawing2D.Matrix, ByRef chartBase As Single, ByVal label As String)
+        Try
+            For Each pp As profPoint In symPoints
+                Dim pts() As PointF = {New PointF(pp.Station, If(pp.Height = -1000000000.0#, chartBase, pp.Height))}
+                trMatrix.TransformPoints(pts)
+                Me.Draw(g, New Point(CInt(pts(0).X), CInt(pts(0).Y)))
+                Me.DrawLabelText(g, pts(0).X, pts(0).Y, If(label = String.Empty, pp.Height.ToString("F" & Me._labelPrecision.ToString), label))
+            Next
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Draws text beside the device point (pX, pY) by labelPosition, as DrawPoints places its labels,
+    ''' with the background box when labelBackDisplay is set.
+    ''' </summary>
+    Friend Sub DrawLabelText(ByVal g As Graphics, ByVal pX As Single, ByVal pY As Single, ByVal pLabel As String)
+        Dim labelSize As Integer = Me._labelPosition Mod 10
+        Dim stringSize As SizeF = g.MeasureString(pLabel, Me.labelFont)
+        Dim labelX As Single = pX - (stringSize.Width / 2)
+        Dim labelY As Single = pY - (stringSize.Height / 2)
+        If labelSize = 1 Or labelSize = 4 Or labelSize = 7 Then labelX = pX - Me._size - stringSize.Width
+        If labelSize = 3 Or labelSize = 6 Or labelSize = 9 Then labelX = pX + Me._size
+        If labelSize = 1 Or labelSize = 2 Or labelSize = 3 Then labelY = pY - Me._size - stringSize.Height
+        If labelSize = 7 Or labelSize = 8 Or labelSize = 9 Then labelY = pY + Me._size
+        If Me._labelBackDisplay = True Then
+            Using backBrush As Brush = New SolidBrush(Me._labelBackground), borderPen As Pen = New Pen(Me._labelBorder)
+                g.FillRectangle(backBrush, labelX, labelY, stringSize.Width, stringSize.Height)
+                g.DrawRectangle(borderPen, labelX, labelY, stringSize.Width, stringSize.Height)
+            End Using
+        End If
+        Using labelBrush As Brush = New SolidBrush(Me._labelColor)
+            g.DrawString(pLabel, Me.labelFont, labelBrush, labelX, labelY)
+        End Using
+    End Sub
+
 End Class
 End Namespace

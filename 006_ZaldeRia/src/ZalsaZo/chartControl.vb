@@ -25,7 +25,7 @@ Public Class chartControl
     ''' <summary>
     ''' Wheel zoom multiplier. Scrolling back uses its inverse.
     ''' </summary>
-    Dim _zoomFactor As Single
+    Dim _zoomFactor As Single = 1.25F
     ''' <summary>
     ''' Limits on scaleX, set by configExtent to 1000 times and 1/1000 of the fit-all scale.
     ''' </summary>
@@ -47,6 +47,18 @@ Public Class chartControl
     ''' exist.
     ''' </summary>
     Public activeProfile As String
+
+    ''' <summary>
+    ''' Starts with empty symbology, layer list and label points and the chart styles of
+    ''' My.Settings (initChart). The owner sets ColProfiles.
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+        _colSymbology = New Collection
+        _colNames = New List(Of layerDef)
+        _colLabelPoints = New Collection
+        Call initChart()
+    End Sub
 
 #Region "Class Properties"
     Public Property controlPane() As BasePane
@@ -1108,7 +1120,7 @@ Public Class chartControl
             ETLogs.ET_WriteLogEntry(ex.Message & ETCommon.ET_GetVerString, Me.Name & ":removeProfile", False)
         End Try
     End Sub
-    Private Sub chartControl_MouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub chartControl_MouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseWheel
         Try
             Dim zoomX As Single
             Dim zoomY As Single
@@ -1131,6 +1143,74 @@ Public Class chartControl
             Call Me.Refresh()
         Catch ex As Exception
             ETLogs.ET_WriteLogEntry(ex.Message & ETCommon.ET_GetVerString, Me.Name & ":chartControl_MouseWheel", False)
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Starts a tool action at the pressed point. The control takes the focus so that it gets the
+    ''' mouse wheel.
+    ''' </summary>
+    Private Sub chartControl_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseDown
+        Me.Focus()
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        _StartPoint = e.Location
+        _EndPoint = e.Location
+        _formAction = _tool
+    End Sub
+    ''' <summary>
+    ''' Pan moves the chart with the mouse; Measure shows the distance, height difference and
+    ''' slope from the pressed point in the parent form's measure box.
+    ''' </summary>
+    Private Sub chartControl_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseMove
+        Try
+            If String.IsNullOrEmpty(_formAction) Then Exit Sub
+            If _formAction = "Pan" Then
+                _chartPane.offsetX = _chartPane.offsetX + e.X - _EndPoint.X
+                _chartPane.offsetY = _chartPane.offsetY + e.Y - _EndPoint.Y
+                _EndPoint = e.Location
+                Call Me.Refresh()
+            ElseIf _formAction = "Measure" Then
+                _EndPoint = e.Location
+                Dim dDist As Double = (_EndPoint.X - _StartPoint.X) / _chartPane.scaleX
+                Dim dHeight As Double = (_StartPoint.Y - _EndPoint.Y) / _chartPane.scaleY
+                Dim sSlope As String = If(dDist = 0, "-", (dHeight / Math.Abs(dDist) * 100).ToString("F2"))
+                Dim frm As frmETS_Profile = TryCast(FindForm(), frmETS_Profile)
+                If Not frm Is Nothing Then frm.tsMeasureText.Text = "Distance: " & Math.Abs(dDist).ToString("F2") & "  Height: " & dHeight.ToString("F2") & "  Slope: " & sSlope & "%"
+                Call Me.Refresh()
+                Using g As Graphics = CreateGraphics()
+                    g.DrawLine(Pens.Black, _StartPoint, _EndPoint)
+                End Using
+            End If
+        Catch ex As Exception
+            ETLogs.ET_WriteLogEntry(ex.Message & ETCommon.ET_GetVerString, Me.Name & ":chartControl_MouseMove", False)
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Ends the tool action: ZoomIn/ZoomOut zoom by _zoomFactor about the released point, Identify
+    ''' shows the active profile at that station, Label adds label points there and DeleteLabel
+    ''' removes the label point under the mouse.
+    ''' </summary>
+    Private Sub chartControl_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseUp
+        Try
+            Dim sAction As String = _formAction
+            _formAction = String.Empty
+            _EndPoint = e.Location
+            Select Case sAction
+                Case "ZoomIn", "ZoomOut"
+                    Dim zoomFactor As Double = If(sAction = "ZoomIn", _zoomFactor, 1 / _zoomFactor)
+                    Call recalcScales(e.X - chartPane.pxLeft, chartPane.pxBottom - e.Y, zoomFactor, zoomFactor)
+                    Call Me.Refresh()
+                Case "Identify"
+                    Call Me.Refresh()
+                    Call drawIdentify(_EndPoint)
+                Case "Label"
+                    Dim station As Double = (e.X - chartPane.pxLeft - chartPane.offsetX) / chartPane.scaleX
+                    Call addLabels(station)
+                Case "DeleteLabel"
+                    Dim labelInfo As labelDetails
+                    If findLabel(_EndPoint, labelInfo) Then Call deleteLabel(labelInfo.labelProfile, labelInfo.labelIndex)
+            End Select
+        Catch ex As Exception
+            ETLogs.ET_WriteLogEntry(ex.Message & ETCommon.ET_GetVerString, Me.Name & ":chartControl_MouseUp", False)
         End Try
     End Sub
     Public Sub zoomAll()
@@ -1214,6 +1294,7 @@ Public Class chartControl
                     ElseIf itemStationing = p.Station Then
                         'Found an exact match
                         identifyHeight = p.Height
+                        lstring = identifyHeight.ToString("F2")
                         Exit For
                     Else
                         'The new point is bigger that the identify, interpolate the heights
@@ -1693,6 +1774,41 @@ Public Class chartControl
             Return tmpResult
         Catch ex As Exception
             ETLogs.ET_WriteLogEntry(ex.Message & ETCommon.ET_GetVerString, Me.Name & ":calculateVisibility", False)
+            Return Nothing
+        End Try
+    End Function
+    ''' <summary>
+    ''' Legend picture (80 x 20) of the ColSymbology entry name: a filled profile for surfaces, the
+    ''' symbol for point layers, a line for line and polyline layers, a bar for bar layers. Nothing
+    ''' when the entry is missing.
+    ''' </summary>
+    Friend Function createProfileImage(ByVal name As String) As Bitmap
+        Try
+            Dim ps As profileSymbology = ColSymbology(name)
+            Dim bmp As New Bitmap(80, 20)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                Dim pts() As PointF = {New PointF(0, 14), New PointF(20, 6), New PointF(40, 12), New PointF(60, 4), New PointF(79, 10)}
+                Select Case ps.Type
+                    Case "Surface"
+                        Using area As New GraphicsPath
+                            area.AddLines(pts)
+                            area.AddLine(79, 19, 0, 19)
+                            area.CloseFigure()
+                            ps.fill.Draw(g, area)
+                        End Using
+                        ps.line.Draw(g, pts)
+                    Case "Point"
+                        ps.symbol.Draw(g, New Point(40, 10))
+                    Case "Bar"
+                        ps.fill.Draw(g, New RectangleF(30, 2, 20, 16))
+                        ps.line.Draw(g, New RectangleF(30, 2, 20, 16))
+                    Case Else
+                        ps.line.Draw(g, New PointF() {New PointF(0, 10), New PointF(79, 10)})
+                End Select
+            End Using
+            Return bmp
+        Catch ex As Exception
+            ETLogs.ET_WriteLogEntry(ex.Message & ETCommon.ET_GetVerString, Me.Name & ":createProfileImage", False)
             Return Nothing
         End Try
     End Function

@@ -312,6 +312,64 @@ Public Class profileSymbology
 
         End Try
     End Sub
+    ''' <summary>
+    ''' Draws a surface profile: the fill between the profile and chartBase, the line, and, when the
+    ''' symbol is visible, verticals, markers and labels at the points whose Type flags are all
+    ''' enabled in verticalVisible, pointVisible and labelVisible. A no-data height (-1000000000)
+    ''' drops the outline to chartBase, as the layout drawing does. profileType is not used.
+    ''' </summary>
+    Public Sub DrawProfile(ByVal g As Graphics, ByRef pointList As List(Of profPoint), ByRef trMatrix As Drawing2D.Matrix, ByRef chartBase As Single, ByVal profileType As String)
+        Try
+            If Not visible OrElse pointList Is Nothing OrElse pointList.Count < 2 Then Exit Sub
+            Dim pts As New List(Of PointF)
+            Dim prevNoData As Boolean = False
+            For i As Integer = 0 To pointList.Count - 1
+                Dim p As profPoint = pointList(i)
+                If p.Height = -1000000000.0# Then
+                    If i > 0 And Not prevNoData Then pts.Add(New PointF(pointList(i - 1).Station, chartBase))
+                    pts.Add(New PointF(p.Station, chartBase))
+                    prevNoData = True
+                Else
+                    If prevNoData Then pts.Add(New PointF(p.Station, chartBase))
+                    pts.Add(New PointF(p.Station, p.Height))
+                    prevNoData = False
+                End If
+            Next
+            Using area As New Drawing2D.GraphicsPath, outline As New Drawing2D.GraphicsPath
+                area.AddLines(pts.ToArray)
+                area.AddLine(pts(pts.Count - 1).X, chartBase, pts(0).X, chartBase)
+                area.CloseFigure()
+                area.Transform(trMatrix)
+                outline.AddLines(pts.ToArray)
+                outline.Transform(trMatrix)
+                If Not _fill Is Nothing Then _fill.Draw(g, area)
+                _line.Draw(g, outline)
+            End Using
+            If _symbol Is Nothing OrElse Not _symbol.visible Then Exit Sub
+            Dim sFormat As String = "F" & _symbol.labelPrecision.ToString
+            For Each p As profPoint In pointList
+                If p.Type = profPoint.kData.NotSet Then Continue For
+                Dim xy() As PointF = {New PointF(p.Station, If(p.Height = -1000000000.0#, chartBase, p.Height)), New PointF(p.Station, chartBase)}
+                trMatrix.TransformPoints(xy)
+                If (p.Type And _symbol.verticalVisible) = p.Type AndAlso Not _symbol.Vertical Is Nothing Then _symbol.Vertical.Draw(g, xy)
+                If (p.Type And _symbol.pointVisible) = p.Type Then _symbol.Draw(g, New Point(CInt(xy(0).X), CInt(xy(0).Y)))
+                If (p.Type And _symbol.labelVisible) = p.Type Then
+                    Dim sLBL As String = p.Height.ToString(sFormat)
+                    ' Minimum takes precedence over Maximum, as in the layout drawing.
+                    If p.Height = -1000000000.0# Then
+                        sLBL = "No Data"
+                    ElseIf (p.Type And profPoint.kData.Minimum) = profPoint.kData.Minimum Then
+                        sLBL = "Min:" + sLBL
+                    ElseIf (p.Type And profPoint.kData.Maximum) = profPoint.kData.Maximum Then
+                        sLBL = "Max:" + sLBL
+                    End If
+                    _symbol.DrawLabelText(g, xy(0).X, xy(0).Y, sLBL)
+                End If
+            Next
+        Catch ex As Exception
+
+        End Try
+    End Sub
 #End Region
 End Class
 End Namespace
