@@ -213,14 +213,14 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         Public ReadOnly Property CompleteName As String Implements IRasterDataset2.CompleteName
             Get
-                Return Path.Combine(m_ws.PathName, Name)
+                Return Path.Combine(m_ws.Dir, Name).Replace("/"c, "\"c)
             End Get
         End Property
         ''' <summary>The code's format names: FGDBR/PGDBR in a geodatabase, GRID for a grid folder, else TIFF, IMAGINE Image or GDAL's driver name.</summary>
         Public ReadOnly Property Format As String Implements IRasterDataset2.Format
             Get
-                If m_ws.Type = esriWorkspaceType.esriLocalDatabaseWorkspace Then Return If(m_ws.PathName.EndsWith(".mdb", StringComparison.OrdinalIgnoreCase), "PGDBR", "FGDBR")
-                If Directory.Exists(CompleteName) Then Return "GRID"
+                If m_ws.Type = esriWorkspaceType.esriLocalDatabaseWorkspace Then Return If(m_ws.Dir.EndsWith(".mdb", StringComparison.OrdinalIgnoreCase), "PGDBR", "FGDBR")
+                If Directory.Exists(Path.Combine(m_ws.Dir, Name)) Then Return "GRID"
                 Return If(Driver = "GTiff", "TIFF", If(Driver = "HFA", "IMAGINE Image", Driver))
             End Get
         End Property
@@ -313,8 +313,8 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
         ''' <summary>Deletes the file with its side files (a GRID folder as a whole).</summary>
         Public Sub Delete() Implements IDataset.Delete
-            If Directory.Exists(CompleteName) Then
-                Directory.Delete(CompleteName, True)
+            If Directory.Exists(Path.Combine(m_ws.Dir, Name)) Then
+                Directory.Delete(Path.Combine(m_ws.Dir, Name), True)
             ElseIf GDALDeleteDataset(GDALGetDriverByName(Driver), FilePath) <> 0 Then
                 Throw New IOException("Cannot delete " & FilePath)
             End If

@@ -79,13 +79,19 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     Public Class Workspace
         Implements IWorkspace, IWorkspace2, IFeatureWorkspace, IFeatureWorkspaceManage, IRasterWorkspaceEx, DataSourcesRaster.IRasterWorkspace, ITinWorkspace
+        ''' <summary>The folder in this system's form; the code is given it in the host's form, with backslashes (PathName).</summary>
+        Friend ReadOnly Dir As String
         Public ReadOnly Property PathName As String Implements IWorkspace.PathName, IWorkspace2.PathName
+            Get
+                Return Dir.Replace("/"c, "\"c)
+            End Get
+        End Property
         Public ReadOnly Property Type As esriWorkspaceType Implements IWorkspace.Type, IWorkspace2.Type
         Shared Sub New()
             OSGeo.GdalNative.GDALAllRegister()
         End Sub
         Friend Sub New(path As String, kind As esriWorkspaceType)
-            PathName = path.TrimEnd("/"c) : Type = kind
+            Dir = Local(path).TrimEnd("/"c) : Type = kind
         End Sub
 
         ''' <summary>For the host and the layers: the feature class (.shp), TIN or raster dataset a file path names, in its folder's workspace.</summary>
@@ -104,7 +110,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Friend Function FullPath(name As String, ext As String) As String
             name = Local(name)
             If ext <> "" AndAlso Not name.EndsWith(ext, StringComparison.OrdinalIgnoreCase) Then name &= ext
-            Return IO.Path.Combine(PathName, name)
+            Return IO.Path.Combine(Dir, name)
         End Function
         ''' <summary>The file GDAL opens for a raster name: the file itself, or for a folder (GRID) its hdr.adf folder or the name.tif inside.</summary>
         Friend Function RasterPath(name As String) As String
@@ -137,7 +143,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         ''' <summary>Shapefiles, rasters GDAL reads and TIN files in the folder.</summary>
         Private Function Names(kind As esriDatasetType) As List(Of DatasetName)
             Dim r As New List(Of DatasetName)
-            For Each f In Directory.GetFileSystemEntries(PathName).OrderBy(Function(s) s)
+            For Each f In Directory.GetFileSystemEntries(Dir).OrderBy(Function(s) s)
                 Dim n = IO.Path.GetFileName(f), ext = IO.Path.GetExtension(f).ToLowerInvariant()
                 Dim k = esriDatasetType.esriDTAny
                 If ext = ".shp" Then
