@@ -35,7 +35,7 @@ Public Class ETS_PolylineOnSurface
     Private m_pActivePoint As IPoint
     Private m_hasMouseMoved As Boolean
     Private m_pSnapEnv As ESRI.ArcGIS.Editor.ISnapEnvironment
-    Private m_editorEvent As ESRI.ArcGIS.Editor.IEditEvents_Event
+    Private WithEvents m_editorEvent As ESRI.ArcGIS.Editor.IEditEvents_Event = My.ArcMap.Editor
 
     Protected Overrides Sub OnUpdate()
         Try
@@ -339,7 +339,7 @@ Public Class ETS_PolylineOnSurface
 
 
     End Sub
-    Private Sub OnCurrentLayerChanged()
+    Private Sub OnCurrentLayerChanged() Handles m_editorEvent.OnCurrentLayerChanged
         Try
             'Check if current Layer Geometry is suitable for the tool
             m_bEditEnabled = ETS_IsSuitableAll("plz")     'Create Z Aware Line
@@ -347,7 +347,7 @@ Public Class ETS_PolylineOnSurface
 
         End Try
     End Sub
-    Private Sub OnStartEditing()
+    Private Sub OnStartEditing() Handles m_editorEvent.OnStartEditing
         Try
             m_bEditing = True
             m_bEditEnabled = ETS_IsSuitableAll("plz")     'Create Z Aware Line
@@ -359,7 +359,7 @@ Public Class ETS_PolylineOnSurface
     ''' <summary>
     ''' After editing stops, lines are only drawn as graphics until editing restarts.
     ''' </summary>
-    Private Sub OnStopEditing(ByVal save As Boolean)
+    Private Sub OnStopEditing(ByVal save As Boolean) Handles m_editorEvent.OnStopEditing
         Try
             m_bEditing = False
             m_bEditEnabled = False

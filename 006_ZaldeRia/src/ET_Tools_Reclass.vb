@@ -318,7 +318,7 @@ Public Class ETS_PointOnSurface
     Private m_bEditing As Boolean
     Private m_pActiveView As IActiveView
     Private m_pEditor As ESRI.ArcGIS.Editor.IEditor = My.ArcMap.Editor
-    Private WithEvents m_pEditorEvents As ESRI.ArcGIS.Editor.Editor
+    Private WithEvents m_pEditorEvents As ESRI.ArcGIS.Editor.Editor = My.ArcMap.Editor
     Private m_editorEvent As ESRI.ArcGIS.Editor.IEditEvents_Event
 
     Protected Overrides Sub OnUpdate()
@@ -476,7 +476,7 @@ Public Class ETS_PointOnSurface
         End Try
     End Sub
 
-    Private Sub OnCurrentLayerChanged()
+    Private Sub OnCurrentLayerChanged() Handles m_pEditorEvents.OnCurrentLayerChanged
         Try
             ' A layer change is re-checked only while editing, so m_bEditEnabled stays false
             ' outside an edit session.
@@ -487,7 +487,7 @@ Public Class ETS_PointOnSurface
         End Try
     End Sub
 
-    Private Sub OnStartEditing()
+    Private Sub OnStartEditing() Handles m_pEditorEvents.OnStartEditing
         Try
             m_bEditing = True
             ' If the suitability check throws, m_bEditEnabled keeps its previous value.
@@ -496,7 +496,7 @@ Public Class ETS_PointOnSurface
         End Try
     End Sub
 
-    Private Sub OnStopEditing(ByVal save As Boolean)
+    Private Sub OnStopEditing(ByVal save As Boolean) Handles m_pEditorEvents.OnStopEditing
         Try
             ' Stopping editing always clears both flags, so later clicks go back to labelling.
             m_bEditing = False

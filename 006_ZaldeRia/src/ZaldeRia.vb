@@ -271,7 +271,7 @@ Public Class ETS_PolygonOnSurface
     Private m_hasMouseMoved As Boolean
     Private m_pSnapEnv As ISnapEnvironment
 
-    Private m_editorEvent As IEditEvents_Event
+    Private WithEvents m_editorEvent As IEditEvents_Event = My.ArcMap.Editor
 
 
     Protected Overrides Sub OnUpdate()
@@ -536,7 +536,7 @@ Public Class ETS_PolygonOnSurface
     End Sub
 
 
-    Private Sub OnCurrentLayerChanged()
+    Private Sub OnCurrentLayerChanged() Handles m_editorEvent.OnCurrentLayerChanged
         Try
             ' If the check throws, the flag keeps its previous value.
             m_bEditEnabled = ETS_IsSuitableAll("pgz")
@@ -546,7 +546,7 @@ Public Class ETS_PolygonOnSurface
 
     End Sub
 
-    Private Sub OnStartEditing()
+    Private Sub OnStartEditing() Handles m_editorEvent.OnStartEditing
         'Set that we are editing now we just started
         Try
             m_bEditing = True
@@ -556,7 +556,7 @@ Public Class ETS_PolygonOnSurface
         End Try
     End Sub
 
-    Private Sub OnStopEditing(ByVal save As Boolean)
+    Private Sub OnStopEditing(ByVal save As Boolean) Handles m_editorEvent.OnStopEditing
         Try
             m_bEditing = False
             ' After editing stops, later shapes are drawn as graphics.

@@ -6,7 +6,13 @@ Namespace ESRI.ArcGIS.Editor
         esriStateNotEditing = 0
         esriStateEditing = 1
     End Enum
+    Public Delegate Sub IEditEvents_OnStartEditingEventHandler()
+    Public Delegate Sub IEditEvents_OnStopEditingEventHandler(save As Boolean)
+    Public Delegate Sub IEditEvents_OnCurrentLayerChangedEventHandler()
     Public Interface IEditEvents_Event
+        Event OnStartEditing As IEditEvents_OnStartEditingEventHandler
+        Event OnStopEditing As IEditEvents_OnStopEditingEventHandler
+        Event OnCurrentLayerChanged As IEditEvents_OnCurrentLayerChangedEventHandler
     End Interface
     Public Interface IEditEvents2_Event
     End Interface
@@ -43,6 +49,20 @@ Namespace ESRI.ArcGIS.Editor
         Public Property CurrentTask As IEditTask Implements IEditor.CurrentTask
         Public Sub New(app As Framework.IApplication)
             m_app = app
+        End Sub
+        Public Event OnStartEditing As IEditEvents_OnStartEditingEventHandler Implements IEditEvents_Event.OnStartEditing
+        Public Event OnStopEditing As IEditEvents_OnStopEditingEventHandler Implements IEditEvents_Event.OnStopEditing
+        Public Event OnCurrentLayerChanged As IEditEvents_OnCurrentLayerChangedEventHandler Implements IEditEvents_Event.OnCurrentLayerChanged
+        ''' <summary>For the host: starts an edit session on the layer, as a user does in the editor.</summary>
+        Public Sub StartEditing(layer As Carto.IFeatureLayer)
+            EditState = esriEditState.esriStateEditing : CurrentLayer = layer
+            RaiseEvent OnStartEditing()
+            RaiseEvent OnCurrentLayerChanged()
+        End Sub
+        ''' <summary>For the host: ends the edit session.</summary>
+        Public Sub StopEditing(save As Boolean)
+            EditState = esriEditState.esriStateNotEditing
+            RaiseEvent OnStopEditing(save)
         End Sub
         Public ReadOnly Property Parent As Framework.IApplication Implements IEditor.Parent
             Get
