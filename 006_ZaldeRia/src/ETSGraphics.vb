@@ -1528,7 +1528,8 @@ Module ETSGraphics
 
             ' Setting GWL_HWNDPARENT makes the application's main window the dialog's owner, so it
             ' stays above that window.
-            SetWindowLong(oForm.Handle.ToInt32, GWL_HWNDPARENT, pApp.hWnd)
+            ' Where the Windows API is absent (Mono on Linux) the dialog is shown without that owner.
+            Try : SetWindowLong(oForm.Handle.ToInt32, GWL_HWNDPARENT, pApp.hWnd) : Catch ex As EntryPointNotFoundException : End Try
 
             oForm.labSelected.Text = ET_CountSelectedGraphics().ToString
 

@@ -68,6 +68,7 @@ Partial Public Class ArcMapHost
             s_host = host
         Else
             host.Application.CurrentTool = Nothing
+            If host.Editor?.EditState = ESRI.ArcGIS.Editor.esriEditState.esriStateEditing Then host.Editor.StopEditing(False) ' a new document ends the edit session
             For Each el In host.Map.Elements.ToList()
                 host.Map.DeleteElement(el)
             Next

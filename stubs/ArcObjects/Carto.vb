@@ -384,6 +384,10 @@ Namespace ESRI.ArcGIS.Carto
             Dim env = gd.Extent
             If env IsNot Nothing AndAlso Not env.IsEmpty Then Transformation.VisibleBounds = CType(CType(env, esriSystem.IClone).Clone(), IEnvelope)
         End Sub
+        ''' <summary>Removes the layer, as a user does in the table of contents (the host's call; the add-in makes none).</summary>
+        Public Sub DeleteLayer(layer As ILayer)
+            If LayerList.Remove(layer) Then RaiseEvent ItemDeleted(layer)
+        End Sub
         Public ReadOnly Property BasicGraphicsLayer As IGraphicsContainerEvents_Event Implements IMap.BasicGraphicsLayer
             Get
                 Return Me

@@ -190,7 +190,13 @@ Namespace ESRI.ArcGIS.Geometry
             Return Nts.FromNts(Nts.ToNts(Me).Buffer(distance), SpatialReference, 2)
         End Function
         Public Function Intersect(other As IGeometry, dimension As esriGeometryDimension) As IGeometry Implements ITopologicalOperator.Intersect
-            Dim r = Nts.FromNts(Nts.ToNts(Me).Intersection(Nts.ToNts(other)), SpatialReference, If(dimension = esriGeometryDimension.esriGeometry0Dimension, 0, 1))
+            Dim a = Nts.ToNts(Me), b = Nts.ToNts(other)
+            ' The points where a line meets an area are where it crosses the area's outline.
+            If dimension = esriGeometryDimension.esriGeometry0Dimension AndAlso a.Dimension > 0 AndAlso b.Dimension > 0 Then
+                If a.Dimension = NG.Dimension.Surface Then a = a.Boundary
+                If b.Dimension = NG.Dimension.Surface Then b = b.Boundary
+            End If
+            Dim r = Nts.FromNts(a.Intersection(b), SpatialReference, If(dimension = esriGeometryDimension.esriGeometry0Dimension, 0, 1))
             If TypeOf Me Is Polyline AndAlso TypeOf r Is Polyline Then CType(r, Polyline).OrientAlong(CType(Me, Polyline))
             Return r
         End Function
@@ -518,7 +524,7 @@ Namespace ESRI.ArcGIS.Geometry
         End Sub
         Public Function PointAt(i As Integer) As IPoint Implements IPointCollection.Point
             Dim p = CType(AllPoints()(i).Clone(), Point)
-            p.SpatialReference = SpatialReference
+            p.SpatialReference = SpatialReference : p.ZAware = ZAware
             Return p
         End Function
         Public ReadOnly Property PointCount As Integer Implements IPointCollection.PointCount

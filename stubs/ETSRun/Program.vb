@@ -14,6 +14,8 @@ Module Program
     Function Main(args As String()) As Integer
         Try
             If args.Length <> 5 OrElse (args(0) <> "FlowTrace" AndAlso args(0) <> "PointWatershed") Then Return 1
+            ' The add-in gives Windows paths ("\" separators); on another system they are mapped to its separator.
+            args(1) = args(1).Replace("\"c, IO.Path.DirectorySeparatorChar) : args(2) = args(2).Replace("\"c, IO.Path.DirectorySeparatorChar)
             Gdal.AllRegister()
             Dim input As Dataset = Gdal.Open(args(1), Access.GA_ReadOnly)
             Dim w As Integer = input.RasterXSize, h As Integer = input.RasterYSize

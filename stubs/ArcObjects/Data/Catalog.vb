@@ -1,18 +1,25 @@
 ' Stand-in for the host's ESRI.ArcGIS.Catalog library, written from this project's calls; not the real library.
 Namespace ESRI.ArcGIS.Catalog
 Public Class GxFilterBasicTypesClass
+    Implements IGxObjectFilter
 End Class
 Public Class GxFilterdBASEFilesClass
+    Implements IGxObjectFilter
 End Class
 Public Class GxFilterFeatureClassesClass
+    Implements IGxObjectFilter
 End Class
 Public Class GxFilterRasterDatasetsClass
+    Implements IGxObjectFilter
 End Class
 Public Class GxFilterTextFilesClass
+    Implements IGxObjectFilter
 End Class
 Public Class GxFilterTINDatasetsClass
+    Implements IGxObjectFilter
 End Class
 Public Class GxFilterWorkspacesClass
+    Implements IGxObjectFilter
 End Class
 Public Interface IEnumGxObject
     ReadOnly Property [Next] As IGxObject

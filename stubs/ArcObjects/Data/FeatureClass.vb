@@ -236,7 +236,8 @@ Namespace ESRI.ArcGIS.Geodatabase
             Next
             If gd IsNot Nothing Then sr = CType(gd, IGeometryDefEdit).SpatialReference
             Dim base = If(gd Is Nothing, 0, If(gd.GeometryType = G.esriGeometryType.esriGeometryPoint, 1, If(gd.GeometryType = G.esriGeometryType.esriGeometryPolyline, 2, If(gd.GeometryType = G.esriGeometryType.esriGeometryMultipoint, 4, 3))))
-            If gd IsNot Nothing Then base += If(gd.HasZ, 1000, 0) + If(gd.HasM, 2000, 0)
+            ' OGR's shapefile driver takes Z alone as the 2.5D flag, Z with M or M alone as the ISO codes.
+            If gd IsNot Nothing Then base = If(gd.HasZ AndAlso Not gd.HasM, base Or &H80000000, base + If(gd.HasM, If(gd.HasZ, 3000, 2000), 0))
             Dim ds = GDALCreate(GDALGetDriverByName("ESRI Shapefile"), path, 0, 0, 0, 0, Nothing)
             If ds = IntPtr.Zero Then Throw New IOException("OGR cannot create " & path & ": " & OSGeo.GDAL.Gdal.GetLastErrorMsg())
             Dim wkt = TryCast(sr, G.SpatialReferenceBase)?.Wkt

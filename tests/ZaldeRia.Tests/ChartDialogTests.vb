@@ -1,0 +1,248 @@
+' The chart window's settings and profile dialogs and its toolbar, driven as a user does (see ChartTest for the chart).
+Imports ZaldeRia
+
+Public Class ChartDialogTests
+    Inherits ChartTest
+
+    ' Types the value into the dialog's text box and presses the button.
+    Private Shared Sub Enter(f As Form, box As String, value As String, button As String)
+        DirectCast(Part(f, box), TextBox).Text = value
+        If button = "addWizard" Then Press(Part(f, button), "cmdFinish") Else Press(f, button)
+    End Sub
+
+    <Fact>
+    Public Sub TheSampleDistanceIsSetAndTheProfileResampled()
+        Dim shown = Answering(Sub() Press(chart, "tsmSampleDistance"), Sub(f)
+                                                                            Enter(f, "txtValue", "500", "btnOK")
+                                                                            Enter(f, "txtValue", "50", "btnOK")
+                                                                        End Sub)
+        Assert.Equal("The sample distance must be lower than the length of the profile! ", shown.Single())
+        Assert.Equal({100.5, 105.5, 110.5, 115.5, 119.5}, Heights())
+        Answering(Sub() Press(chart, "tsmSampleDistance"), Sub(f) Enter(f, "txtValue", "100", "btnOK"))
+        Assert.Equal(3, Heights().Length)
+    End Sub
+
+    <Fact>
+    Public Sub TheProfileSettingsChangeTheChartTitle()
+        Dim title = chart.cControl.ChartTitle.titleText
+        Dim setTitle = Sub(text As String) Answering(Sub() Press(chart, "tsmProfileSettings"), Sub(f)
+                                                                                                   Enter(f, "txtTitle", text, "btnApply")
+                                                                                                   Press(f, "btnClose")
+                                                                                               End Sub)
+        setTitle("Slope")
+        Assert.Equal("Slope", chart.cControl.ChartTitle.titleText)
+        setTitle(title)
+    End Sub
+
+    ' Closes the profile chart and drags the line-of-sight tool west to east along y = 5000050: a line-of-sight chart.
+    Private Sub DrawSight(x1 As Double, x2 As Double)
+        CloseChart(chart)
+        UseSurface(host, "dem")
+        host.Press("ETS_DrawVisLine")
+        Dim a = Px(host, x1, 5000050), b = Px(host, x2, 5000050)
+        Answering(Sub()
+                      host.MouseDown(a.X, a.Y)
+                      host.MouseMove(b.X, b.Y)
+                      host.MouseUp(b.X, b.Y)
+                  End Sub)
+        chart = Application.OpenForms.OfType(Of frmETS_Profile)().Single()
+    End Sub
+
+    <Fact>
+    Public Sub TheVisibilityToolbarRotatesTheSightAboutTheObserver()
+        DrawSight(500100, 500140)
+        Dim target = Function() chart.pPolyline.ToPoint
+        Dim x = target().X, y = target().Y
+        Press(chart, "visRotateClock")
+        Assert.True(target().Y < y)
+        Assert.Equal(40, chart.pPolyline.Length, 0)
+        Press(chart, "visRotateBack")
+        Assert.Equal(x, target().X, 6) : Assert.Equal(y, target().Y, 6)
+        Press(chart, "visRotClock360")
+        Assert.Equal(x, target().X, 6) : Assert.Equal(y, target().Y, 6)
+        Assert.NotEmpty(chart.cControl.visCollection)
+    End Sub
+
+    <Fact>
+    Public Sub TheLineOfSightSettingsAreCheckedAndKept()
+        DrawSight(500005, 500195)
+        Dim offset = "", angle = ""
+        Dim shown = Answering(Sub() Press(chart, "tsmLosSettings"), Sub(f)
+                                                                         offset = DirectCast(Part(f, "txtObserverOffset"), TextBox).Text
+                                                                         angle = DirectCast(Part(f, "txtRotationAngle"), TextBox).Text
+                                                                         Enter(f, "txtRotationAngle", "0", "btnOK")
+                                                                         Enter(f, "txtRotationAngle", angle, "btnOK")
+                                                                     End Sub)
+        Assert.Equal("The rotation angle must not be 0!", shown.Single())
+        Answering(Sub() Press(chart, "tsmLosSettings"), Sub(f) Enter(f, "txtObserverOffset", "2.5", "btnOK"))
+        Answering(Sub() Press(chart, "tsmLosSettings"), Sub(f)
+                                                             Assert.Equal("2.5", DirectCast(Part(f, "txtObserverOffset"), TextBox).Text)
+                                                             Enter(f, "txtObserverOffset", offset, "btnOK")
+                                                         End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ALabelIsAddedAtAStationAndAllAreDeleted()
+        Answering(Sub() Press(chart, "tsmAddLabelAtStation"), Sub(f) Enter(f, "txtValue", "100", "btnOK"))
+        Dim labels = Function() chart.cControl.ColLabelPoints.Cast(Of List(Of ZalsaZo.profPoint)).SelectMany(Function(l) l).ToList()
+        Assert.Equal(110.5, labels().Single().Height)
+        Press(chart, "tsmDeleteAllLabels")
+        Assert.Empty(labels())
+    End Sub
+
+    <Fact>
+    Public Sub AddSurfaceOffersTheSurfacesNotYetCharted()
+        Assert.Equal("There are no suitable surface layers in the map to be added. A surface can only be present once.", Answering(Sub() Press(chart, "tsmAddSurface")).Single())
+        host.AddLayerFile(WriteSlope(dir, "dem2"))
+        Answering(Sub() Press(chart, "tsmAddSurface"), Sub(f)
+                                                            DirectCast(Part(f, "cmbSurface"), ComboBox).SelectedItem = "dem2.tif"
+                                                            Press(f, "btnAdd")
+                                                        End Sub)
+        Assert.Equal({"dem.tif", "dem2.tif"}, chart.cControl.colNames.Select(Function(n) n.pName).OrderBy(Function(n) n))
+    End Sub
+
+    ' Adds the layer with the Add Layer wizard (layer, surface, label field, Finish); returns what the chart holds of it.
+    Private Function AddLayer(name As String, field As String) As List(Of ZalsaZo.sInter)
+        Answering(Sub() Press(chart, "tsmAddLayer"), Sub(f)
+                                                          DirectCast(Part(f, "cmbLay"), ComboBox).SelectedItem = name
+                                                          DirectCast(Part(f, "cmbSurface"), ComboBox).SelectedItem = "dem.tif"
+                                                          DirectCast(Part(f, "lstFields"), ComboBox).SelectedItem = field
+                                                          Press(Part(f, "addWizard"), "cmdFinish")
+                                                      End Sub)
+        Return DirectCast(chart.cControl.ColProfiles(name), ZalsaZo.pInter).pointList
+    End Function
+
+    <Fact>
+    Public Sub AddedLineAndPolygonLayersGiveTheirCrossingsAndSegments()
+        host.AddLayerFile(WriteShapefile(dir, "roads", ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline, False, {"Name"},
+                                         {Shape(False, {500050, 5000000}, {500050, 5000100}), "a"}, {Shape(False, {500150, 5000000}, {500150, 5000100}), "b"}))
+        host.AddLayerFile(WriteShapefile(dir, "zones", ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolygon, False, {"Name"},
+                                         {Shape(True, {500050, 5000000}, {500050, 5000100}, {500150, 5000100}, {500150, 5000000}, {500050, 5000000}), "z"}))
+        Dim crossings = AddLayer("roads", "Name")
+        Assert.Equal({"a", "b"}, crossings.Select(Function(c) c.Description))
+        Assert.Equal({45, 145}, crossings.Select(Function(c) Math.Round(c.startStation)))
+        Dim zone = AddLayer("zones", "Name").Single()
+        Assert.Equal({"z", "45", "145"}, {zone.Description, Math.Round(zone.startStation).ToString(), Math.Round(zone.endStation).ToString()})
+    End Sub
+
+    <Fact>
+    Public Sub TheProfileIsDrawnOnTheMapViewAndSavedAsALayer()
+        Answering(Sub() Press(chart, "tsmDrawProfileOnView"), Choose("dem.tif", "cmdPreview", "cmdCancel"))
+        Assert.Empty(Graphics(host, "ETSProfileOnViewGraphic"))
+        ESRI.ArcGIS.CatalogUI.GxDialogClass.Answers.Enqueue(IO.Path.Combine(dir, "onview.shp"))
+        Answering(Sub() Press(chart, "tsmDrawProfileOnView"), Choose("dem.tif", "cmdPreview", "cmdSave", "cmdOK"), Sub(f) Array.ForEach({"cmdResultShape", "btnSave"}, Sub(b) Press(f, b)))
+        Assert.Single(Graphics(host, "ETSProfileOnViewGraphic_Saved"))
+        Dim layer = host.Map.LayerList.OfType(Of ESRI.ArcGIS.Carto.IFeatureLayer)().Single(Function(l) l.Name = "onview")
+        Assert.True(layer.FeatureClass.FeatureCount(Nothing) > 0)
+    End Sub
+
+    <Fact>
+    Public Sub TheProfileIsDrawnOnTheLayoutAsOneGroup()
+        Dim layout = DirectCast(host.Document.PageLayout, ESRI.ArcGIS.Carto.PageLayout)
+        Answering(Sub() Press(chart, "tsmDrawProfileOnLayout"), Sub(f) Array.ForEach({"cmdPreview", "cmdCancel"}, Sub(b) Press(f, b)))
+        Assert.Empty(layout.Elements)
+        Answering(Sub() Press(chart, "tsmDrawProfileOnLayout"), Sub(f) Array.ForEach({"cmdPreview", "cmdOK"}, Sub(b) Press(f, b)))
+        Assert.NotEmpty(DirectCast(layout.Elements.Single(), ESRI.ArcGIS.Carto.GroupElement).Elements)
+        Assert.Same(layout, host.Document.ActiveView)
+        host.Document.ActiveView = host.Map ' the user goes back to the data view
+    End Sub
+
+    <Fact>
+    Public Sub AnAddedPointLayerGivesTheSurfaceValuesOfItsPointsNearTheLine()
+        host.AddLayerFile(WriteShapefile(dir, "wells", ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPoint, False, {"Name"},
+                                         {New ESRI.ArcGIS.Geometry.Point With {.X = 500055, .Y = 5000052}, "w1"}, {New ESRI.ArcGIS.Geometry.Point With {.X = 500155, .Y = 5000048}, "w2"},
+                                         {New ESRI.ArcGIS.Geometry.Point With {.X = 500100, .Y = 5000090}, "far"}))
+        Answering(Sub() Press(chart, "tsmAddLayer"), Sub(f)
+                                                          DirectCast(Part(f, "cmbLay"), ComboBox).SelectedItem = "wells"
+                                                          DirectCast(Part(f, "cmbSurface"), ComboBox).SelectedItem = "dem.tif"
+                                                          DirectCast(Part(f, "lstFields"), ComboBox).SelectedItem = "Name"
+                                                          Pick(f, "cmbDisplayType", "Point")
+                                                          Enter(f, "txtBuffer", "5", "addWizard")
+                                                      End Sub)
+        Dim wells = DirectCast(chart.cControl.ColProfiles("wells"), ZalsaZo.pPoint).pointList
+        Assert.Equal({"w1", "w2"}, wells.Select(Function(w) w.Description))
+        Assert.Equal({50, 150}, wells.Select(Function(w) Math.Round(w.Station)))
+        Assert.Equal({105.5, 115.5}, wells.Select(Function(w) CDbl(w.pHeight)))
+    End Sub
+
+    <Fact>
+    Public Sub CrossSectionsStepAlongTheRoute()
+        Answering(Sub() Press(chart, "tsmCrossSections"), Sub(f) Press(f, "btnOK")) ' 19 m sections every 10 m (the defaults)
+        Assert.Single(Graphics(host, "ETSCrossSectionLineRoute"))
+        Assert.All(Heights(), Sub(h) Assert.Equal(100.5, h))
+        Press(chart, "aniStepFore")
+        Assert.All(Heights(), Sub(h) Assert.Equal(101.5, h))
+    End Sub
+
+    <Fact>
+    Public Sub TheContentsMenuActsOnTheSelectedProfile()
+        Dim toc = DirectCast(Part(chart, "tlvTOC"), BrightIdeasSoftware.TreeListView)
+        toc.Items(0).Selected = True
+        Dim symbol = DirectCast(chart.cControl.ColSymbology("dem.tif"), ZalsaZo.profileSymbology).symbol
+        Dim visible = symbol.visible
+        Press(chart, "miShowDataPoints")
+        Assert.NotEqual(visible, symbol.visible)
+        Press(chart, "miActivateProfile")
+        Assert.Equal("dem.tif", chart.cControl.activeProfile)
+        ' The last surface is removed only with the chart window, after the user's OK.
+        Dim shown = Answering(Sub() Press(chart, "miRemove"), Reply(DialogResult.Cancel))
+        Assert.Equal("At least one surface has to exist for the profile. If you continue the profile form will be closed", shown.Single())
+        Assert.Single(chart.cControl.colNames)
+        Answering(Sub() Press(chart, "miRemove"), Reply(DialogResult.OK), Reply(DialogResult.No))
+        Assert.True(chart.IsDisposed)
+    End Sub
+
+    ' Sends a mouse event (OnMouseDown, OnMouseMove, OnMouseUp, OnMouseWheel) to the chart at the pixel of a station and height.
+    Private Sub Mouse(handler As String, station As Double, height As Double, Optional delta As Integer = 0)
+        Dim p = chart.cControl.chartPane
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, CInt(p.pxLeft + p.offsetX + station * p.scaleX), CInt(p.pxTop + p.paneHeight + p.offsetY - height * p.scaleY), delta)
+        GetType(Control).GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(chart.cControl, {e})
+    End Sub
+
+    Private Sub ClickChart(tool As String, station As Double, height As Double)
+        Press(chart, tool)
+        Mouse("OnMouseDown", station, height)
+        Mouse("OnMouseUp", station, height)
+    End Sub
+
+    <Fact>
+    Public Sub TheChartToolsActOnTheMouse()
+        DirectCast(Part(chart, "tlvTOC"), BrightIdeasSoftware.TreeListView).Items(0).Selected = True
+        Press(chart, "miActivateProfile")
+        ClickChart("tIdentify", 100, 110.5)
+        Dim identified = DirectCast(Graphics(host, "ETSPointIdentifyGraphic").Single().Geometry, ESRI.ArcGIS.Geometry.IPoint)
+        Assert.Equal({500105, 5000050}, {Math.Round(identified.X), Math.Round(identified.Y)})
+        ClickChart("tLabel", 100, 110.5)
+        Dim labels = chart.cControl.ColLabelPoints.Cast(Of List(Of ZalsaZo.profPoint)).Single()
+        Assert.Equal(110.5, labels.Single().Height, 1)
+        ClickChart("tDeleteLabel", labels(0).Station, labels(0).Height)
+        Assert.Empty(labels)
+        Press(chart, "tMeasure")
+        Mouse("OnMouseDown", 0, 100)
+        Mouse("OnMouseMove", 100, 110)
+        Assert.Matches("^Distance: (99|100)\.\d\d  Height: (9|10)\.\d\d", DirectCast(Part(chart, "tsMeasureText"), ToolStripItem).Text) ' to the pixel
+        Mouse("OnMouseUp", 100, 110)
+        Dim scale = chart.cControl.chartPane.scaleX
+        Mouse("OnMouseWheel", 100, 110, 120)
+        Assert.True(chart.cControl.chartPane.scaleX > scale)
+    End Sub
+
+    <Fact>
+    Public Sub ThePropertiesOfASurfaceChangeItsLine()
+        DirectCast(Part(chart, "tlvTOC"), BrightIdeasSoftware.TreeListView).Items(0).Selected = True
+        Answering(Sub() Press(chart, "miProfileProperties"), Sub(f)
+                                                                  DirectCast(Part(f, "cmbLineThickness"), ComboBox).SelectedItem = "4"
+                                                                  Array.ForEach({"btnApply", "btnClose"}, Sub(b) Press(f, b))
+                                                              End Sub)
+        Assert.Equal(4, DirectCast(chart.cControl.ColSymbology("dem.tif"), ZalsaZo.profileSymbology).line.width)
+    End Sub
+
+    <Fact>
+    Public Sub TheFixedZoomScalesTheChartAndZoomAllRestoresIt()
+        Dim scale = chart.cControl.chartPane.scaleX
+        Press(chart, "tZoomInFixed")
+        Assert.Equal(scale * 1.1, chart.cControl.chartPane.scaleX, 3)
+        Press(chart, "tZoomAll")
+        Assert.Equal(scale, chart.cControl.chartPane.scaleX, 3)
+    End Sub
+End Class

@@ -1,0 +1,63 @@
+' Job 4 (ETS_DrawCrossSecLine) and the profile engine it runs: raster, TIN and ETTIN surfaces and the licence rule.
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Display
+Imports ESRI.ArcGIS.Geometry
+Imports ZaldeRia
+
+Public Class ProfileToolTests
+    ''' <summary>The profile of the chart with the layer's name, as (station, height) pairs.</summary>
+    Public Shared Function Samples(chart As frmETS_Profile, name As String) As (Station As Single, Height As Single)()
+        Return CType(chart.cControl.ColProfiles(name), ZalsaZo.Profile).pointList.Select(Function(p) (p.Station, p.Height)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ADragOverTheRasterDrawsTheRedLineAndChartsTheRastersHeights()
+        Dim host = StartHost(WriteSlope(NewFolder()))
+        Dim chart = DrawProfile(host, 500005, 5000050, 500195, 5000050)
+        Try
+            Dim line = DirectCast(Graphics(host, "ETSCrossSectionLineGraphic").Single(), ILineElement)
+            Assert.Equal(255, CType(line.Symbol.Color, IRgbColor).RGB)
+            Dim ends = CType(CType(line, IElement).Geometry, IPolyline)
+            Assert.InRange(ends.FromPoint.X, 500004, 500006)
+            Assert.InRange(ends.ToPoint.X, 500194, 500196)
+            Dim p = Samples(chart, "dem.tif")
+            Assert.Equal({100.5F, 110.5F, 119.5F}, p.Select(Function(s) s.Height))
+            Assert.Equal({0, 100, 190}, p.Select(Function(s) CInt(s.Station)))
+        Finally
+            CloseChart(chart)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TinAndEttinSurfacesAreSampledByTheirOwnBranches()
+        ' The raster gives the nearest cell; the TIN its planes at the line's vertices; the ETTIN also the triangle edges crossed.
+        Dim dir = NewFolder()
+        Dim host = StartHost(WriteSlopeTin(dir), WriteSlopeEttin(dir))
+        Dim chart = DrawProfile(host, 500002, 5000050, 500198, 5000050)
+        Try
+            Dim tin = Samples(chart, "tin.tin"), ettin = Samples(chart, "ettin")
+            Assert.Equal({100.2, 119.8}, tin.Select(Function(s) Math.Round(s.Height, 1)))
+            Assert.Equal({100.2, 110, 119.8}, ettin.Select(Function(s) Math.Round(s.Height, 1)))
+            Assert.InRange(ettin(1).Station, 97.9, 98.1)
+        Finally
+            CloseChart(chart)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnUnlicensedProfileKeepsItsFirst51Points()
+        Dim settings = GetType(frmETS_Profile).Assembly.GetType("ZaldeRia.My.MySettings").GetProperty("Default").GetValue(Nothing)
+        Dim distance = CallByName(settings, "SampleDistance", CallType.Get)
+        CallByName(settings, "SampleDistance", CallType.Let, 1.0)
+        Dim host = StartHost(WriteSlope(NewFolder()))
+        Dim chart = DrawProfile(host, 500005, 5000050, 500195, 5000050)
+        Try
+            Dim p = Samples(chart, "dem.tif")
+            Assert.Equal(51, p.Length)
+            Assert.Equal(50, CInt(p.Last().Station))
+        Finally
+            CallByName(settings, "SampleDistance", CallType.Let, distance)
+            CloseChart(chart)
+        End Try
+    End Sub
+End Class
