@@ -1,0 +1,84 @@
+' The chart window's cross-section animation, the property dialogs of added layers and the pan/zoom tools, driven as a user
+' does (see ChartTest for the chart).
+Imports ESRI.ArcGIS.Geometry
+Imports ZaldeRia
+
+Public Class ChartRemainingTests
+    Inherits ChartTest
+
+    <Fact>
+    Public Sub TheCrossSectionAnimationPlaysPausesAndStops()
+        Answering(Sub() Press(chart, "tsmCrossSections"), Sub(f) Press(f, "btnOK")) ' 19 m sections every 10 m
+        Dim paused = False ' the user presses Pause once the first section is drawn
+        AddHandler chart.cControl.Paint, Sub()
+                                             If paused Then Return
+                                             paused = True
+                                             Press(chart, "aniPause")
+                                         End Sub
+        Press(chart, "aniPlayFore")
+        Dim h = Heights()(0)
+        Assert.True(paused AndAlso h > 100.5 AndAlso h < 119.5)
+        Press(chart, "aniPlayFore")
+        Assert.All(Heights(), Sub(x) Assert.Equal(119.5, x))
+        Press(chart, "aniStop")
+        Assert.Empty(Graphics(host, "ETSCrossSectionLineRoute"))
+        Assert.Equal({100.5, 110.5, 119.5}, Heights())
+    End Sub
+
+    ' Adds a layer with the wizard, selects it in the contents and opens its properties, which the answer changes.
+    Private Sub AddAndChange(layer As String, shape As esriGeometryType, answer As Action(Of Form), ParamArray rows As Object()())
+        host.AddLayerFile(WriteShapefile(dir, layer, shape, False, {"Name"}, rows))
+        Answering(Sub() Press(chart, "tsmAddLayer"), Sub(f)
+                                                          DirectCast(Part(f, "cmbLay"), ComboBox).SelectedItem = layer
+                                                          DirectCast(Part(f, "cmbSurface"), ComboBox).SelectedItem = "dem.tif"
+                                                          DirectCast(Part(f, "lstFields"), ComboBox).SelectedItem = "Name"
+                                                          If shape = esriGeometryType.esriGeometryPoint Then Pick(f, "cmbDisplayType", "Point")
+                                                          Press(Part(f, "addWizard"), "cmdFinish")
+                                                      End Sub)
+        Dim toc = DirectCast(Part(chart, "tlvTOC"), BrightIdeasSoftware.TreeListView)
+        For Each i As ListViewItem In toc.Items
+            i.Selected = i.Text = layer
+        Next
+        Answering(Sub() Press(chart, "miProfileProperties"), Sub(f)
+                                                                  answer(f)
+                                                                  Array.ForEach({"btnApply", "btnClose"}, Sub(b) Press(f, b))
+                                                              End Sub)
+    End Sub
+
+    Private Function Symbology(layer As String) As ZalsaZo.profileSymbology
+        Return DirectCast(chart.cControl.ColSymbology(layer), ZalsaZo.profileSymbology)
+    End Function
+
+    <Fact>
+    Public Sub ThePropertiesOfAddedLayersChangeTheirSymbolsAndPoints()
+        AddAndChange("zones", esriGeometryType.esriGeometryPolygon, Sub(f) DirectCast(Part(f, "cmbLineThickness"), ComboBox).SelectedItem = "5",
+                     {Shape(True, {500050, 5000000}, {500050, 5000100}, {500150, 5000100}, {500150, 5000000}, {500050, 5000000}), "z"})
+        Assert.Equal(5, Symbology("zones").line.width)
+        AddAndChange("roads", esriGeometryType.esriGeometryPolyline, Sub(f) DirectCast(Part(f, "cmbPointSize"), ComboBox).SelectedItem = "7",
+                     {Shape(False, {500050, 5000000}, {500050, 5000100}), "a"})
+        Assert.Equal(7, Symbology("roads").symbol.Size)
+        AddAndChange("wells", esriGeometryType.esriGeometryPoint, Sub(f) DirectCast(Part(f, "txtBuffer"), TextBox).Text = "50",
+                     {New Point With {.X = 500055, .Y = 5000052}, "w1"}, {New Point With {.X = 500100, .Y = 5000090}, "far"})
+        Assert.Equal({"w1", "far"}, DirectCast(chart.cControl.ColProfiles("wells"), ZalsaZo.pPoint).pointList.Select(Function(w) w.Description))
+    End Sub
+
+    ' Presses the tool and drags it on the chart from pixel (x, y) by (dx, dy).
+    Private Sub DragChart(tool As String, x As Integer, y As Integer, dx As Integer, dy As Integer)
+        Press(chart, tool)
+        For Each m In {("OnMouseDown", 0, 0), ("OnMouseMove", dx, dy), ("OnMouseUp", dx, dy)}
+            GetType(Control).GetMethod(m.Item1, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(chart.cControl, {New MouseEventArgs(MouseButtons.Left, 1, x + m.Item2, y + m.Item3, 0)})
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub PanMovesAndTheZoomToolsScaleTheChart()
+        Dim pane = Function() chart.cControl.chartPane
+        Dim x = pane().offsetX, y = pane().offsetY, scale = pane().scaleX, mx = CInt(pane().midX), my = CInt(pane().midY)
+        DragChart("tPan", mx, my, 30, -20)
+        Assert.Equal({x + 30, y - 20}, {pane().offsetX, pane().offsetY})
+        DragChart("tZoomIn", mx, my, 0, 0)
+        Assert.True(pane().scaleX > scale)
+        DragChart("tZoomOut", mx, my, 0, 0)
+        Assert.Equal(scale, pane().scaleX, 3)
+    End Sub
+End Class
