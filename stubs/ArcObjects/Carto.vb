@@ -235,33 +235,29 @@ Namespace ESRI.ArcGIS.Carto
     End Class
 
     Public Class EnumElement
+        Inherits esriSystem.ListWalker(Of IElement)
         Implements IEnumElement
-        Private ReadOnly m_items As List(Of IElement)
-        Private m_i As Integer
         Public Sub New(items As IEnumerable(Of IElement))
-            m_items = items.ToList()
+            MyBase.New(items)
         End Sub
         Public Function [Next]() As IElement Implements IEnumElement.Next
-            m_i += 1
-            Return If(m_i <= m_items.Count, m_items(m_i - 1), Nothing)
+            Return NextItem()
         End Function
         Public Sub Reset() Implements IEnumElement.Reset
-            m_i = 0
+            Restart()
         End Sub
     End Class
     Public Class EnumLayer
+        Inherits esriSystem.ListWalker(Of ILayer)
         Implements IEnumLayer
-        Private ReadOnly m_items As List(Of ILayer)
-        Private m_i As Integer
         Public Sub New(items As IEnumerable(Of ILayer))
-            m_items = items.ToList()
+            MyBase.New(items)
         End Sub
         Public Function [Next]() As ILayer Implements IEnumLayer.Next
-            m_i += 1
-            Return If(m_i <= m_items.Count, m_items(m_i - 1), Nothing)
+            Return NextItem()
         End Function
         Public Sub Reset() Implements IEnumLayer.Reset
-            m_i = 0
+            Restart()
         End Sub
     End Class
 

@@ -47,20 +47,18 @@ Namespace ESRI.ArcGIS.CatalogUI
     End Class
 
     Public Class EnumGxObject
+        Inherits esriSystem.ListWalker(Of IGxObject)
         Implements IEnumGxObject
-        Private ReadOnly m_items As List(Of IGxObject)
-        Private m_i As Integer
         Public Sub New(items As IEnumerable(Of IGxObject))
-            m_items = items.ToList()
+            MyBase.New(items)
         End Sub
         Public ReadOnly Property [Next] As IGxObject Implements IEnumGxObject.Next
             Get
-                m_i += 1
-                Return If(m_i <= m_items.Count, m_items(m_i - 1), Nothing)
+                Return NextItem()
             End Get
         End Property
         Public Sub Reset() Implements IEnumGxObject.Reset
-            m_i = 0
+            Restart()
         End Sub
     End Class
 

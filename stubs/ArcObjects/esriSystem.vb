@@ -1,5 +1,20 @@
 ' Stand-in for the host's ESRI.ArcGIS.esriSystem library, written from this project's calls; not the real library.
 Namespace ESRI.ArcGIS.esriSystem
+    ''' <summary>Walks a list for the library's enumerators: NextItem is Nothing past the end; Restart starts again.</summary>
+    Public MustInherit Class ListWalker(Of T As Class)
+        Private ReadOnly m_items As List(Of T)
+        Private m_i As Integer
+        Protected Sub New(items As IEnumerable(Of T))
+            m_items = items.ToList()
+        End Sub
+        Protected Function NextItem() As T
+            m_i += 1
+            Return If(m_i <= m_items.Count, m_items(m_i - 1), Nothing)
+        End Function
+        Protected Sub Restart()
+            m_i = 0
+        End Sub
+    End Class
     Public Enum esriExtensionState
         esriESEnabled = 1
         esriESDisabled = 2

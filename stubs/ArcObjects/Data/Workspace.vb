@@ -55,16 +55,11 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     ''' <summary>Walks a list (of dataset names or datasets); Next is Nothing at the end.</summary>
     Friend Class ListEnum(Of T As Class)
+        Inherits esriSystem.ListWalker(Of T)
         Implements IEnumDatasetName, IEnumDataset
-        Private ReadOnly m_items As List(Of T)
-        Private m_i As Integer
         Sub New(items As IEnumerable(Of T))
-            m_items = items.ToList()
+            MyBase.New(items)
         End Sub
-        Private Function NextItem() As T
-            m_i += 1
-            Return If(m_i <= m_items.Count, m_items(m_i - 1), Nothing)
-        End Function
         Public ReadOnly Property NextName As IDatasetName Implements IEnumDatasetName.Next
             Get
                 Return CType(CObj(NextItem()), IDatasetName)
