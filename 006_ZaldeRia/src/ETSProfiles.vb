@@ -1832,8 +1832,8 @@ NextPoint:
             Dim pTinSelect As ITinSelection
             pTinSelect = pTin
             pTinSelect.ClearSelection(esriTinElementType.esriTinEdge)
-            ' Only edges lying completely within the narrow buffer around the line are selected.
-            ' Edges outside it cannot cross the line.
+            ' The edges lying within or passing through the narrow buffer around the line are
+            ' selected (bPassThrough True). Edges outside it cannot cross the line.
             pTinSelect.SelectByArea(esriTinElementType.esriTinEdge, pBuffPoly, True, True, esriTinSelectionType.esriTinSelectionCompletelyWithin)
 
             pProgress.Position = 4

@@ -296,7 +296,11 @@ Namespace ESRI.ArcGIS.Carto
             Elements.Add(e)
         End Sub
         Public Sub DeleteElement(e As IElement) Implements IGraphicsContainer.DeleteElement
-            If Not Elements.Remove(e) Then Return
+            Dim i = Elements.IndexOf(e)
+            If i < 0 Then Return
+            Elements.RemoveAt(i)
+            ' Next goes on with the element after a deleted one.
+            If i < m_cursor Then m_cursor -= 1
             m_selected.Remove(e)
             RaiseEvent ElementDeleted(e)
         End Sub

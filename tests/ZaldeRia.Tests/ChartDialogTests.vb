@@ -172,6 +172,7 @@ Public Class ChartDialogTests
         Assert.All(Heights(), Sub(h) Assert.Equal(100.5, h))
         Press(chart, "aniStepFore")
         Assert.All(Heights(), Sub(h) Assert.Equal(101.5, h))
+        Assert.Equal(3, Graphics(host, "ETSCrossSectionLineGraphic").Count) ' the new section's line and end marks, none of the old
     End Sub
 
     <Fact>

@@ -30,13 +30,17 @@ Public Class ProfileToolTests
 
     <Fact>
     Public Sub TinAndEttinSurfacesAreSampledByTheirOwnBranches()
-        ' The raster gives the nearest cell; the TIN its planes at the line's vertices; the ETTIN also the triangle edges crossed.
+        ' Each gives its planes at the line's vertices and the triangle edges crossed. The TIN is a hill: corners at 100, its top
+        ' (150) at (500100, 5000060), four triangles; the line crosses the edges from the south corners to the top at 141.7.
         Dim dir = NewFolder()
-        Dim host = StartHost(WriteSlopeTin(dir), WriteSlopeEttin(dir))
+        Dim hill = WriteTin(dir, "hill", {New Double() {500000, 5000000, 100}, New Double() {500200, 5000000, 100}, New Double() {500200, 5000100, 100}, New Double() {500000, 5000100, 100}, New Double() {500100, 5000060, 150}},
+                            {New Integer() {0, 1, 4}, New Integer() {1, 2, 4}, New Integer() {2, 3, 4}, New Integer() {3, 0, 4}})
+        Dim host = StartHost(hill, WriteSlopeEttin(dir))
         Dim chart = DrawProfile(host, 500002, 5000050, 500198, 5000050)
         Try
-            Dim tin = Samples(chart, "tin.tin"), ettin = Samples(chart, "ettin")
-            Assert.Equal({100.2, 119.8}, tin.Select(Function(s) Math.Round(s.Height, 1)))
+            Dim tin = Samples(chart, "hill.tin"), ettin = Samples(chart, "ettin")
+            Assert.Equal({101, 141.7, 141.7, 101}, tin.Select(Function(s) Math.Round(s.Height, 1)))
+            Assert.Equal({0, 81, 115, 196}, tin.Select(Function(s) CInt(s.Station)))
             Assert.Equal({100.2, 110, 119.8}, ettin.Select(Function(s) Math.Round(s.Height, 1)))
             Assert.InRange(ettin(1).Station, 97.9, 98.1)
         Finally

@@ -124,15 +124,15 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Sub ClearSelection(kind As esriTinElementType) Implements ITinSelection.ClearSelection
             m_selected = New List(Of Tuple(Of G.Point, G.Point))
         End Sub
-        ''' <summary>Adds to the selection the edges lying completely within the polygon.</summary>
-        Public Sub SelectByArea(kind As esriTinElementType, area As G.IPolygon, p3 As Boolean, p4 As Boolean, selection As esriTinSelectionType) Implements ITinSelection.SelectByArea
+        ''' <summary>Adds to the selection the edges lying completely within the polygon, with passThrough also those crossing it.</summary>
+        Public Sub SelectByArea(kind As esriTinElementType, area As G.IPolygon, passThrough As Boolean, p4 As Boolean, selection As esriTinSelectionType) Implements ITinSelection.SelectByArea
             Dim poly = G.Nts.ToNts(area), done As New HashSet(Of Long)
             For Each t In m_tris
                 For k = 0 To 2
                     Dim i = Math.Min(t(k), t((k + 1) Mod 3)), j = Math.Max(t(k), t((k + 1) Mod 3))
                     If Not done.Add(CLng(i) * m_nodes.Count + j) Then Continue For
                     Dim seg = G.Nts.Factory.CreateLineString({New NG.Coordinate(m_nodes(i).X, m_nodes(i).Y), New NG.Coordinate(m_nodes(j).X, m_nodes(j).Y)})
-                    If poly.Covers(seg) Then m_selected.Add(Tuple.Create(m_nodes(i), m_nodes(j)))
+                    If poly.Covers(seg) OrElse (passThrough AndAlso poly.Intersects(seg)) Then m_selected.Add(Tuple.Create(m_nodes(i), m_nodes(j)))
                 Next
             Next
         End Sub
