@@ -42,7 +42,7 @@ Partial Public Class ArcMapHost
             Return Application.Doc.Map
         End Get
     End Property
-    ''' <summary>The editor the application holds; a test starts an edit session on it (EditState, CurrentLayer).</summary>
+    ''' <summary>The editor the application holds; the Editor toolbar (StartEditing, SetTarget, its StopEditing) works it.</summary>
     Public ReadOnly Property Editor As ESRI.ArcGIS.Editor.Editor
         Get
             Return TryCast(Application.FindExtensionByCLSID(New ESRI.ArcGIS.esriSystem.UID With {.Value = "esriEditor.Editor"}), ESRI.ArcGIS.Editor.Editor)
@@ -249,6 +249,26 @@ Partial Public Class ArcMapHost
         Return True
     End Function
 
+    ''' <summary>The Editor toolbar's Start Editing: edits the workspace of the map's feature layer of that name, that layer the target.</summary>
+    Public Sub StartEditing(layerName As String)
+        Editor.StartEditing(Map.LayerList.OfType(Of IFeatureLayer)().First(Function(l) l.Name = layerName))
+    End Sub
+
+    ''' <summary>The layers the Editor toolbar offers as target: the map's feature layers of the workspace being edited.</summary>
+    Public Function Targets() As List(Of IFeatureLayer)
+        If Editor.EditState <> ESRI.ArcGIS.Editor.esriEditState.esriStateEditing Then Return New List(Of IFeatureLayer)
+        Dim ws = CType(Editor.CurrentLayer.FeatureClass, IDataset).Workspace.PathName
+        Return Map.LayerList.OfType(Of IFeatureLayer)().Where(Function(l) CType(l.FeatureClass, IDataset).Workspace.PathName = ws).ToList()
+    End Function
+
+    ''' <summary>Picks the target layer of that name on the Editor toolbar; False when no target has it.</summary>
+    Public Function SetTarget(layerName As String) As Boolean
+        Dim layer = Targets().FirstOrDefault(Function(l) l.Name = layerName)
+        If layer Is Nothing Then Return False
+        Editor.SetCurrentLayer(layer)
+        Return True
+    End Function
+
     ' Mouse and key input of the map panel in panel pixels: while a rubber band is tracked it goes to Tracking, else to the current tool.
     Public Sub MouseDown(x As Integer, y As Integer)
         If Tracking.IsTracking Then
@@ -319,19 +339,74 @@ Partial Public Class ArcMapHost
         Map.Transformation.VisibleBounds = bounds
     End Sub
 
-    ''' <summary>Panel pixel of a map coordinate, as the display transformation maps it.</summary>
+    ''' <summary>Panel pixel of a coordinate of the active view (the map's, or the layout's page units), as its display transformation maps it.</summary>
     Public Function ToPixel(x As Double, y As Double) As Drawing.PointF
-        Return Map.Transformation.FromMapPoint(New Point With {.X = x, .Y = y})
+        Return DirectCast(Document.ActiveView, GraphicsView).Transformation.FromMapPoint(New Point With {.X = x, .Y = y})
     End Function
 
-    ''' <summary>Draws the map's graphic elements, and a rubber band or feedback being tracked, as plain outlines.</summary>
+    ''' <summary>Draws the active view as plain outlines: in the data view the map's layers (features, points as small marks; a raster's
+    ''' or TIN's extent), in the layout view fitted to its graphics; then the view's graphics in their symbols' colours (text as its
+    ''' text), and a rubber band or feedback being tracked.</summary>
     Public Sub Draw(g As Drawing.Graphics)
-        For Each el In Map.Elements.ToList()
-            DrawGeometry(g, Drawing.Pens.Black, el.Geometry)
+        Dim view = DirectCast(Document.ActiveView, GraphicsView)
+        If view Is Map Then
+            For Each layer In Map.LayerList.AsEnumerable().Reverse()
+                If layer.Valid AndAlso layer.Visible Then DrawLayer(g, layer)
+            Next
+        Else
+            Dim bounds As New Envelope
+            For Each el In view.Elements
+                If el.Geometry IsNot Nothing Then bounds.Union(el.Geometry.Envelope)
+            Next
+            If Not bounds.IsEmpty Then
+                bounds.Expand(1.1, 1.1, True)
+                view.Transformation.VisibleBounds = bounds
+            End If
+            view.Transformation.DeviceFrame = PanelSize
+        End If
+        For Each el In view.Elements.ToList()
+            DrawElement(g, el)
         Next
         If Tracking.Sketch IsNot Nothing Then DrawGeometry(g, Drawing.Pens.Blue, CType(Tracking.Sketch, IGeometry))
         If Tracking.IsTracking AndAlso m_track.Count > 1 Then g.DrawLines(Drawing.Pens.Blue, m_track.ToArray())
     End Sub
+
+    Private Sub DrawLayer(g As Drawing.Graphics, layer As ILayer)
+        If TypeOf layer IsNot IFeatureLayer Then
+            DrawGeometry(g, Drawing.Pens.Gray, DirectCast(layer, IGeoDataset).Extent)
+            Return
+        End If
+        Dim cursor = DirectCast(layer, IFeatureLayer).FeatureClass.Search(Nothing, False)
+        Dim feature = cursor.NextFeature()
+        Do While feature IsNot Nothing
+            DrawGeometry(g, Drawing.Pens.Gray, feature.Shape)
+            feature = cursor.NextFeature()
+        Loop
+    End Sub
+
+    Private Sub DrawElement(g As Drawing.Graphics, el As IElement)
+        If TypeOf el Is GroupElement Then
+            For Each member In DirectCast(el, GroupElement).Elements
+                DrawElement(g, member)
+            Next
+        ElseIf TypeOf el Is ITextElement AndAlso TypeOf el.Geometry Is IPoint Then
+            Dim text = DirectCast(el, ITextElement), p = DirectCast(el.Geometry, IPoint)
+            Using brush As New Drawing.SolidBrush(RgbColor.ToDrawing(text.Symbol?.Color))
+                g.DrawString(text.Text, Drawing.SystemFonts.DefaultFont, brush, ToPixel(p.X, p.Y))
+            End Using
+        Else
+            Using pen As New Drawing.Pen(RgbColor.ToDrawing(SymbolColor(el)))
+                DrawGeometry(g, pen, el.Geometry)
+            End Using
+        End If
+    End Sub
+
+    Private Shared Function SymbolColor(el As IElement) As IColor
+        If TypeOf el Is ILineElement Then Return DirectCast(el, ILineElement).Symbol?.Color
+        If TypeOf el Is IMarkerElement Then Return DirectCast(el, IMarkerElement).Symbol?.Color
+        If TypeOf el Is IFillShapeElement Then Return DirectCast(el, IFillShapeElement).Symbol?.Color
+        Return Nothing
+    End Function
 
     Private Sub DrawGeometry(g As Drawing.Graphics, pen As Drawing.Pen, geom As IGeometry)
         If geom Is Nothing OrElse geom.IsEmpty Then Return

@@ -1,5 +1,6 @@
 ' Stand-in for the ArcMap host program's window, written from this project's calls; not the real program.
-' One toolbar (a button per registered button and tool, and the combo box) over the map panel; nothing else.
+' One toolbar (a button per registered button and tool, the combo box, the Editor menu with its target layer, and the
+' data/layout view switch) over the map panel; nothing else.
 Imports ESRI.ArcGIS.Desktop.AddIns
 Imports ESRI.ArcGIS.Display
 
@@ -68,6 +69,37 @@ Partial Public Class ArcMapHost
                 bar.Items.Add(b)
             End If
         Next
+        Dim editing As New ToolStripDropDownButton("Editor")
+        AddHandler editing.DropDownOpening,
+            Sub()
+                editing.DropDownItems.Clear()
+                Dim start As New ToolStripMenuItem("Start Editing") With {.Enabled = Editor.EditState = ESRI.ArcGIS.Editor.esriEditState.esriStateNotEditing}
+                For Each l In Map.LayerList.OfType(Of ESRI.ArcGIS.Carto.IFeatureLayer)()
+                    Dim name = l.Name
+                    start.DropDownItems.Add(name, Nothing, Sub() StartEditing(name))
+                Next
+                editing.DropDownItems.Add(start)
+                editing.DropDownItems.Add("Stop Editing", Nothing, Sub() Editor.StopEditing(MessageBox.Show("Do you want to save your edits?", "Stop Editing", MessageBoxButtons.YesNo) = DialogResult.Yes)).Enabled = Not start.Enabled
+            End Sub
+        Dim target As New ToolStripComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .ToolTipText = "Target"}
+        AddHandler target.SelectedIndexChanged,
+            Sub()
+                If Not syncing AndAlso target.SelectedItem IsNot Nothing Then SetTarget(CStr(target.SelectedItem))
+            End Sub
+        sync.Add(Sub()
+                     Dim names = Targets().Select(Function(l) l.Name).ToArray()
+                     syncing = True
+                     If Not target.Items.Cast(Of String)().SequenceEqual(names) Then
+                         target.Items.Clear()
+                         target.Items.AddRange(names)
+                     End If
+                     target.SelectedItem = If(names.Length = 0, Nothing, Editor.CurrentLayer.Name)
+                     syncing = False
+                 End Sub)
+        Dim layoutView As New ToolStripButton("Layout View")
+        AddHandler layoutView.Click, Sub() Document.ActiveView = If(Document.ActiveView Is Map, CType(Document.PageLayout, ESRI.ArcGIS.Carto.IActiveView), Map)
+        sync.Add(Sub() layoutView.Checked = Document.ActiveView IsNot Map)
+        bar.Items.AddRange(New ToolStripItem() {editing, New ToolStripLabel("Target:"), target, layoutView})
         AddHandler panel.MouseDown, Sub(s, e)
                                         panel.Focus()
                                         MouseDown(e.X, e.Y)

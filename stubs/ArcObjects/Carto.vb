@@ -192,7 +192,16 @@ Namespace ESRI.ArcGIS.Carto
     Public Class LineElement
         Inherits ElementBase
         Implements ILineElement
-        Public Property Symbol As ILineSymbol = New SimpleLineSymbol Implements ILineElement.Symbol
+        Private m_symbol As ILineSymbol = New SimpleLineSymbol
+        ''' <summary>A copy of the symbol given (put by value), so a later change to that symbol leaves the element as it is.</summary>
+        Public Property Symbol As ILineSymbol Implements ILineElement.Symbol
+            Get
+                Return m_symbol
+            End Get
+            Set(value As ILineSymbol)
+                m_symbol = If(TryCast(value, esriSystem.IClone)?.Clone(), value)
+            End Set
+        End Property
     End Class
     Public Class MarkerElement
         Inherits ElementBase

@@ -38,7 +38,7 @@ Namespace ESRI.ArcGIS.Editor
         Function SnapPoint(p1 As IPoint) As Boolean
     End Interface
 
-    ''' <summary>The editor: the host starts an edit session by setting EditState and CurrentLayer; operations are recorded by name.</summary>
+    ''' <summary>The editor: the host starts and stops an edit session and sets its target layer; operations are recorded by name.</summary>
     Public Class Editor
         Implements IEditor, IEditLayers, ISnapEnvironment, IEditEvents_Event, IEditEvents2_Event, IEditEvents3_Event, IEditEvents4_Event
         Private ReadOnly m_app As Framework.IApplication
@@ -57,6 +57,11 @@ Namespace ESRI.ArcGIS.Editor
         Public Sub StartEditing(layer As Carto.IFeatureLayer)
             EditState = esriEditState.esriStateEditing : CurrentLayer = layer
             RaiseEvent OnStartEditing()
+            RaiseEvent OnCurrentLayerChanged()
+        End Sub
+        ''' <summary>For the host: makes the layer the target of the edit session, as a user does in the editor.</summary>
+        Public Sub SetCurrentLayer(layer As Carto.IFeatureLayer)
+            CurrentLayer = layer
             RaiseEvent OnCurrentLayerChanged()
         End Sub
         ''' <summary>For the host: ends the edit session.</summary>

@@ -85,7 +85,7 @@ Public Class ChartProjectTests
     Public Sub TheProfileIsSavedInTheEditedPointZLayer()
         Assert.Equal("Start an editing session and set as a target layer in the editor a PointZ or PolylineZ layer", Answering(Sub() Press(chart, "tsmSaveInCurrentLayer")).Single())
         Dim layer = DirectCast(host.AddLayerFile(WriteShapefile(dir, "pts", esriGeometryType.esriGeometryPoint, True, {"ET_Station"}, {New Point With {.X = 500000, .Y = 5000000, .Z = 0}, 0.0})), IFeatureLayer)
-        host.Editor.StartEditing(layer)
+        host.StartEditing("pts")
         Assert.Equal("Data saved as Point to pts", Answering(Sub() Press(chart, "tsmSaveInCurrentLayer"), Choose("dem.tif", "btnSave")).Single())
         Assert.Equal({0, 100.5, 110.5, 119.5}, Zs(layer))
     End Sub

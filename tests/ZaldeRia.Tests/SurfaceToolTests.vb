@@ -49,7 +49,7 @@ Public Class SurfaceToolTests
     Public Sub InAnEditSessionOnAPointZLayerAClickInsertsAZPointInstead()
         Dim host = Start("ETS_PointOnSurface")
         Dim layer = DirectCast(host.AddLayerFile(WriteShapefile(NewFolder(), "pts", esriGeometryType.esriGeometryPoint, True, New String() {})), ESRI.ArcGIS.Carto.IFeatureLayer)
-        host.Editor.StartEditing(layer)
+        host.StartEditing("pts")
         Try
             Assert.Empty(Answering(Sub() ClickAt(host, 500055, 5000050)))
         Finally
