@@ -24,12 +24,7 @@ Namespace ArcGIS.Desktop.Mapping
     End Class
 
     Public Class Map
-        Public ReadOnly Property Name As String
         Friend ReadOnly Layers As New List(Of Layer)
-
-        Friend Sub New(name As String)
-            Me.Name = name
-        End Sub
 
         Public Function GetLayersAsFlattenedList() As IReadOnlyList(Of Layer)
             Return Layers.ToList()
@@ -54,7 +49,7 @@ Namespace ArcGIS.Desktop.Mapping
 
         ''' <summary>Creates an empty map and adds it to the current project.</summary>
         Public Function CreateMap(name As String) As Map
-            Dim m As New Map(name)
+            Dim m As New Map()
             Core.Project.Current.Items.Add(New MapProjectItem(m))
             Return m
         End Function

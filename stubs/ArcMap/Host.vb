@@ -30,6 +30,7 @@ Partial Public Class ArcMapHost
     ''' <summary>Size of the map panel in pixels; the display transformation maps it onto the map's extent.</summary>
     Public Property PanelSize As New Drawing.Size(800, 560)
     Private m_updating As Boolean
+    Private ReadOnly m_entryPoints As New List(Of AddInEntryPoint)
     Private m_track As New List(Of Drawing.Point)
 
     Public ReadOnly Property Document As IMxDocument
@@ -119,7 +120,7 @@ Partial Public Class ArcMapHost
         Dim ns = CStr(addInElement.Attribute("namespace"))
         AddIn = LoadLibrary(IO.Path.GetDirectoryName(IO.Path.GetFullPath(configPath)), CStr(addInElement.Attribute("library")))
         Dim startup = StartupType()
-        If startup IsNot Nothing Then DirectCast(Activator.CreateInstance(startup), AddInEntryPoint).HostInitialize(Application)
+        If startup IsNot Nothing Then StartEntryPoint(startup, Application)
         For Each el In named("Extension").Where(Function(e) e.Parent.Parent.Name.LocalName = "ArcMap")
             Dim c = Create(el, ns, Extensions)
             If c Is Nothing Then Continue For
@@ -129,13 +130,30 @@ Partial Public Class ArcMapHost
         Next
         If Editor IsNot Nothing Then
             For Each el In named("Extension").Where(Function(e) e.Parent.Parent.Name.LocalName = "Editor")
-                If startup IsNot Nothing Then DirectCast(Activator.CreateInstance(startup), AddInEntryPoint).HostInitialize(Editor)
+                If startup IsNot Nothing Then StartEntryPoint(startup, Editor)
                 Dim c = Create(el, ns, Extensions)
                 If c IsNot Nothing Then DirectCast(c.Instance, Extension).HostStartup()
             Next
         End If
         For Each el In named("Commands").Elements()
             Create(el, ns, Commands)
+        Next
+    End Sub
+
+    ' Creates an instance of the add-in's startup object and initializes it with the hook; it is kept for the shutdown.
+    Private Sub StartEntryPoint(startup As Type, hook As Object)
+        Dim entryPoint = DirectCast(Activator.CreateInstance(startup), AddInEntryPoint)
+        m_entryPoints.Add(entryPoint)
+        entryPoint.HostInitialize(hook)
+    End Sub
+
+    ''' <summary>Shuts the add-in down as the host does when its window closes: each extension, then each startup object.</summary>
+    Private Sub Shutdown()
+        For Each c In Extensions
+            DirectCast(c.Instance, Extension).HostShutdown()
+        Next
+        For Each entryPoint In m_entryPoints
+            entryPoint.HostShutdown()
         Next
     End Sub
 

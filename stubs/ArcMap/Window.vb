@@ -103,7 +103,10 @@ Partial Public Class ArcMapHost
                                    Next
                                    panel.Invalidate()
                                End Sub
-        AddHandler form.FormClosed, Sub() timer.Stop()
+        AddHandler form.FormClosed, Sub()
+                                        timer.Stop()
+                                        Shutdown()
+                                    End Sub
         form.Controls.Add(panel)
         form.Controls.Add(bar)
         form.ClientSize = New Drawing.Size(want.Width, want.Height + bar.GetPreferredSize(New Drawing.Size(want.Width, 0)).Height)

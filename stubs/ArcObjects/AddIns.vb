@@ -130,13 +130,7 @@ Namespace ESRI.ArcGIS.Desktop.AddIns
     End Class
 
     Public MustInherit Class Extension
-        Implements esriSystem.IExtension
         Public Property State As ExtensionState = ExtensionState.Disabled
-        Private ReadOnly Property IExtension_State As esriSystem.esriExtensionState Implements esriSystem.IExtension.State
-            Get
-                Return If(OnGetState() = ExtensionState.Enabled, esriSystem.esriExtensionState.esriESEnabled, esriSystem.esriExtensionState.esriESDisabled)
-            End Get
-        End Property
         Protected Overridable Function OnGetState() As ExtensionState
             Return State
         End Function
@@ -156,9 +150,6 @@ Namespace ESRI.ArcGIS.Desktop.AddIns
         End Sub
         Public Function HostSetState(newState As ExtensionState) As Boolean
             Return OnSetState(newState)
-        End Function
-        Public Function HostGetState() As ExtensionState
-            Return OnGetState()
         End Function
     End Class
 End Namespace

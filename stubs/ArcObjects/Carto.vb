@@ -300,10 +300,6 @@ Namespace ESRI.ArcGIS.Carto
             m_selected.Remove(e)
             RaiseEvent ElementDeleted(e)
         End Sub
-        ''' <summary>Tells the listeners an element changed (the host calls it after moving one).</summary>
-        Public Sub UpdateElement(e As IElement)
-            RaiseEvent ElementUpdated(e)
-        End Sub
         Public Overridable Function FindFrame(frameObject As Object) As IMapFrame Implements IGraphicsContainer.FindFrame
             Return Nothing
         End Function

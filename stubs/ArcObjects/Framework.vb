@@ -32,27 +32,23 @@ Namespace ESRI.ArcGIS.Framework
     Public Class MouseCursorClass : Inherits MouseCursor
     End Class
 
-    ''' <summary>A progress dialog: a step progressor with a title, shown by setting Visible (the host may draw it); its tracker is cancelled through Cancel.</summary>
+    ''' <summary>A progress dialog: a step progressor with a title, shown by setting Visible (the host may draw it).</summary>
     Public Class ProgressDialog2
         Inherits esriSystem.StepProgressor
         Implements IProgressDialog2
         Public Property CancelEnabled As Boolean Implements IProgressDialog2.CancelEnabled
         Public Property Title As String Implements IProgressDialog2.Title
-        Public Property Tracker As esriSystem.ITrackCancel
         Public Sub ShowDialog() Implements IProgressDialog2.ShowDialog
             Show()
         End Sub
         Public Sub HideDialog() Implements IProgressDialog2.HideDialog
             Hide()
         End Sub
-        Public Sub Cancel()
-            If CancelEnabled Then TryCast(Tracker, esriSystem.CancelTracker)?.Cancel()
-        End Sub
     End Class
     Public Class ProgressDialogFactory
         Implements IProgressDialogFactory
         Public Function Create(tracker As esriSystem.ITrackCancel, hWnd As Integer) As IProgressDialog2 Implements IProgressDialogFactory.Create
-            Return New ProgressDialog2 With {.Tracker = tracker}
+            Return New ProgressDialog2
         End Function
     End Class
 End Namespace

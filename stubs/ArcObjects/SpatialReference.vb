@@ -70,9 +70,6 @@ Namespace ESRI.ArcGIS.Geometry
             If TypeOf cs Is PN.GeographicCoordinateSystem Then Return New GeographicCoordinateSystem With {.Cs = cs}
             Return New UnknownCoordinateSystem
         End Function
-        Public Shared Function FromPrjFile(path As String) As ISpatialReference
-            Return FromWkt(If(IO.File.Exists(path), IO.File.ReadAllText(path), ""))
-        End Function
 
         ''' <summary>Moves the points from one spatial reference to another; nothing happens when either is unknown or both are the same.</summary>
         Friend Shared Sub Transform(fromSr As ISpatialReference, toSr As ISpatialReference, pts As IEnumerable(Of Point))

@@ -15,10 +15,6 @@ Namespace ESRI.ArcGIS.esriSystem
             m_i = 0
         End Sub
     End Class
-    Public Enum esriExtensionState
-        esriESEnabled = 1
-        esriESDisabled = 2
-    End Enum
     Public Enum esriNumericAlignmentEnum
         esriAlignRight = 0
         esriAlignLeft = 1
@@ -39,9 +35,6 @@ Namespace ESRI.ArcGIS.esriSystem
     End Enum
     Public Interface IClone
         Function Clone() As Object
-    End Interface
-    Public Interface IExtension
-        ReadOnly Property State As esriExtensionState
     End Interface
     Public Interface ILatLonFormat
         Property IsLatitude As Boolean
@@ -189,16 +182,13 @@ Namespace ESRI.ArcGIS.esriSystem
         Implements IStatusBar
         Public ReadOnly Property ProgressBar As IStepProgressor = New StepProgressor() Implements IStatusBar.ProgressBar
     End Class
+    ''' <summary>A cancel tracker: nothing in the host cancels, so Continue lets the window's events run and stays True.</summary>
     Public Class CancelTracker
         Implements ITrackCancel
-        Private m_cancelled As Boolean
-        Public Sub Cancel()
-            m_cancelled = True
-        End Sub
         Public ReadOnly Property [Continue] As Boolean Implements ITrackCancel.Continue
             Get
                 Windows.Forms.Application.DoEvents()
-                Return Not m_cancelled
+                Return True
             End Get
         End Property
     End Class

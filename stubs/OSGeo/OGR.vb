@@ -106,19 +106,9 @@ Partial Public Class Layer
 End Class
 
 Partial Public Class FeatureDefn
-	Public Handle As IntPtr
-
-	Public Sub New(handle As IntPtr)
-		Me.Handle = handle
-	End Sub
 End Class
 
 Partial Public Class Geometry
-	Public Handle As IntPtr
-
-	Public Sub New(handle As IntPtr)
-		Me.Handle = handle
-	End Sub
 End Class
 
 End Namespace

@@ -11,10 +11,6 @@ Partial Public Class SpatialReference
 		Handle = OSRNewSpatialReference(wkt)
 	End Sub
 
-	Public Sub New(handle As IntPtr)
-		Me.Handle = handle
-	End Sub
-
 	''' <summary>Turns an ESRI-flavoured definition into OGC form; 0 (OGRERR_NONE) when done.</summary>
 	Public Function MorphFromESRI() As Integer
 		Return OSRMorphFromESRI(Handle)

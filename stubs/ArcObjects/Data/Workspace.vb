@@ -89,15 +89,6 @@ Namespace ESRI.ArcGIS.Geodatabase
             Dir = Local(path).TrimEnd("/"c) : Type = kind
         End Sub
 
-        ''' <summary>For the host and the layers: the feature class (.shp), TIN or raster dataset a file path names, in its folder's workspace.</summary>
-        Public Shared Function OpenPath(path As String) As Object
-            path = Local(path)
-            Dim dir = IO.Path.GetDirectoryName(IO.Path.GetFullPath(path)), n = IO.Path.GetFileName(path)
-            Dim ws As New Workspace(dir, If(dir.EndsWith(".gdb", StringComparison.OrdinalIgnoreCase) OrElse dir.EndsWith(".mdb", StringComparison.OrdinalIgnoreCase), esriWorkspaceType.esriLocalDatabaseWorkspace, esriWorkspaceType.esriFileSystemWorkspace))
-            If n.EndsWith(".shp", StringComparison.OrdinalIgnoreCase) Then Return ws.OpenFeatureClass(n)
-            If ws.IsTin(n) Then Return ws.OpenTin(n)
-            Return ws.OpenRasterDataset(n)
-        End Function
         ''' <summary>A path with the code's backslashes turned into this system's separator.</summary>
         Friend Shared Function Local(path As String) As String
             Return path.Replace("\"c, IO.Path.DirectorySeparatorChar)
