@@ -10,7 +10,8 @@ Friend Module ESFunc
 
     ''' <summary>The map of the active map view, or Nothing when no map view is active.</summary>
     Friend Function GetCurrentMap() As Map
-        Return MapView.Active?.Map
+        If MapView.Active Is Nothing Then Return Nothing
+        Return MapView.Active.Map
     End Function
 
     ''' <summary>Adds the dataset at sPath to the active map as a layer (nothing to add for an empty path).</summary>
@@ -23,7 +24,13 @@ Friend Module ESFunc
 
     ''' <summary>Every layer of every map in the current project.</summary>
     Friend Function ET_GetAllLayersInProject() As List(Of Layer)
-        Return QueuedTask.Run(Function() Project.Current.GetItems(Of MapProjectItem)().SelectMany(Function(item) item.GetMap().GetLayersAsFlattenedList()).ToList()).Result
+        Return QueuedTask.Run(Function()
+                                  Dim layers As New List(Of Layer)
+                                  For Each item As MapProjectItem In Project.Current.GetItems(Of MapProjectItem)()
+                                      layers.AddRange(item.GetMap().GetLayersAsFlattenedList())
+                                  Next
+                                  Return layers
+                              End Function).Result
     End Function
 
     ''' <summary>The install folder without a trailing backslash, from the machine's then the user's registry.</summary>
