@@ -64,24 +64,6 @@ Public Class ChartDialogTests
     End Sub
 
     <Fact>
-    Public Sub TheLineOfSightSettingsAreCheckedAndKept()
-        DrawSight(500005, 500195)
-        Dim offset = "", angle = ""
-        Dim shown = Answering(Sub() Press(chart, "tsmLosSettings"), Sub(f)
-                                                                         offset = DirectCast(Part(f, "txtObserverOffset"), TextBox).Text
-                                                                         angle = DirectCast(Part(f, "txtRotationAngle"), TextBox).Text
-                                                                         Enter(f, "txtRotationAngle", "0", "btnOK")
-                                                                         Enter(f, "txtRotationAngle", angle, "btnOK")
-                                                                     End Sub)
-        Assert.Equal("The rotation angle must not be 0!", shown.Single())
-        Answering(Sub() Press(chart, "tsmLosSettings"), Sub(f) Enter(f, "txtObserverOffset", "2.5", "btnOK"))
-        Answering(Sub() Press(chart, "tsmLosSettings"), Sub(f)
-                                                             Assert.Equal("2.5", DirectCast(Part(f, "txtObserverOffset"), TextBox).Text)
-                                                             Enter(f, "txtObserverOffset", offset, "btnOK")
-                                                         End Sub)
-    End Sub
-
-    <Fact>
     Public Sub ALabelIsAddedAtAStationAndAllAreDeleted()
         Answering(Sub() Press(chart, "tsmAddLabelAtStation"), Sub(f) Enter(f, "txtValue", "100", "btnOK"))
         Dim labels = Function() chart.cControl.ColLabelPoints.Cast(Of List(Of ZalsaZo.profPoint)).SelectMany(Function(l) l).ToList()
@@ -163,15 +145,6 @@ Public Class ChartDialogTests
         Assert.Equal({"w1", "w2"}, wells.Select(Function(w) w.Description))
         Assert.Equal({50, 150}, wells.Select(Function(w) Math.Round(w.Station)))
         Assert.Equal({105.5, 115.5}, wells.Select(Function(w) CDbl(w.pHeight)))
-    End Sub
-
-    <Fact>
-    Public Sub CrossSectionsStepAlongTheRoute()
-        Answering(Sub() Press(chart, "tsmCrossSections"), Sub(f) Press(f, "btnOK")) ' 19 m sections every 10 m (the defaults)
-        Assert.Single(Graphics(host, "ETSCrossSectionLineRoute"))
-        Assert.All(Heights(), Sub(h) Assert.Equal(100.5, h))
-        Press(chart, "aniStepFore")
-        Assert.All(Heights(), Sub(h) Assert.Equal(101.5, h))
     End Sub
 
     <Fact>

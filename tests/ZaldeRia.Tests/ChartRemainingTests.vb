@@ -7,8 +7,12 @@ Public Class ChartRemainingTests
     Inherits ChartTest
 
     <Fact>
-    Public Sub TheCrossSectionAnimationPlaysPausesAndStops()
-        Answering(Sub() Press(chart, "tsmCrossSections"), Sub(f) Press(f, "btnOK")) ' 19 m sections every 10 m
+    Public Sub TheCrossSectionAnimationStepsPlaysPausesAndStops()
+        Answering(Sub() Press(chart, "tsmCrossSections"), Sub(f) Press(f, "btnOK")) ' 19 m sections every 10 m (the defaults)
+        Assert.Single(Graphics(host, "ETSCrossSectionLineRoute"))
+        Assert.All(Heights(), Sub(x) Assert.Equal(100.5, x))
+        Press(chart, "aniStepFore")
+        Assert.All(Heights(), Sub(x) Assert.Equal(101.5, x))
         Dim paused = False ' the user presses Pause once the first section is drawn
         AddHandler chart.cControl.Paint, Sub()
                                              If paused Then Return
@@ -17,7 +21,7 @@ Public Class ChartRemainingTests
                                          End Sub
         Press(chart, "aniPlayFore")
         Dim h = Heights()(0)
-        Assert.True(paused AndAlso h > 100.5 AndAlso h < 119.5)
+        Assert.True(paused AndAlso h > 101.5 AndAlso h < 119.5)
         Press(chart, "aniPlayFore")
         Assert.All(Heights(), Sub(x) Assert.Equal(119.5, x))
         Press(chart, "aniStop")
