@@ -215,7 +215,7 @@ Public Class frmETS_AddLayer
         End If
     End Sub
 
-    Private Sub cmbDisplayType_TextChanged(sender As Object, e As EventArgs) Handles cmbDisplayType.TextChanged
+    Private Sub cmbDisplayType_TextChanged(sender As Object, e As EventArgs) Handles cmbDisplayType.TextChanged, cmbDisplayType.SelectedIndexChanged
         displayType = cmbDisplayType.Text
         ' The stacked option appears only for Line or Bar graphs of Elevation or Depth values. It
         ' is unchecked whenever it is hidden, so a hidden tick never carries over.
@@ -248,7 +248,7 @@ Public Class frmETS_AddLayer
     ''' Kept in step with cmbDisplayType_TextChanged: the same visibility rule and the same reset of
     ''' the list.
     ''' </summary>
-    Private Sub cmbRecordType_TextChanged(sender As Object, e As EventArgs) Handles cmbRecordType.TextChanged
+    Private Sub cmbRecordType_TextChanged(sender As Object, e As EventArgs) Handles cmbRecordType.TextChanged, cmbRecordType.SelectedIndexChanged
         If cmbDisplayType.Text = "Line" Or cmbDisplayType.Text = "Bar" Then
             If cmbRecordType.Text = "Elevation" Or cmbRecordType.Text = "Depth" Then
                 chkStacked.Visible = True

@@ -200,7 +200,7 @@ Public Class frmETS_PointPointOptions
     ''' Runs on every type change, including the one set in the constructor. The definitions take
     ''' the new type, and their preview images are rebuilt for it.
     ''' </summary>
-    Private Sub cmbGraphType_TextChanged(sender As Object, e As System.EventArgs) Handles cmbGraphType.TextChanged
+    Private Sub cmbGraphType_TextChanged(sender As Object, e As System.EventArgs) Handles cmbGraphType.TextChanged, cmbGraphType.SelectedIndexChanged
         Dim point As ZalsaZo.pPoint = CType(_mainForm.cControl.ColProfiles.Item(profileName), ZalsaZo.pPoint)
         graphType = cmbGraphType.Text
         For Each def As ZalsaZo.graphDefinition In defList

@@ -61,7 +61,7 @@ Public Class frmETS_SaveData
     End Sub
 
 
-    Private Sub cmbSurface_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSurface.TextChanged
+    Private Sub cmbSurface_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSurface.TextChanged, cmbSurface.SelectedIndexChanged
         Try
 
             Dim pPoint As ESRI.ArcGIS.Geometry.IPoint

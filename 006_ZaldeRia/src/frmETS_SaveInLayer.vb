@@ -58,7 +58,7 @@ Public Class frmETS_SaveInLayer
         End Try
     End Sub
 
-    Private Sub cmbSurface_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSurface.TextChanged
+    Private Sub cmbSurface_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSurface.TextChanged, cmbSurface.SelectedIndexChanged
         Dim pPoint As IPoint
         Dim pSurface As Profile
         Dim sSurface As String

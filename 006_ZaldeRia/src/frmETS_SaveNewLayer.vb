@@ -52,7 +52,7 @@ Public Class frmETS_SaveNewLayer
         End Try
     End Sub
 
-    Private Sub cmbSurface_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbSurface.TextChanged
+    Private Sub cmbSurface_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbSurface.TextChanged, cmbSurface.SelectedIndexChanged
         Try
             Dim sSurfaceName As String = cmbSurface.Text
             ' Profiles are looked up by the name shown in the combo box.

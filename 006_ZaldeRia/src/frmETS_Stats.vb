@@ -68,7 +68,7 @@ Public Class frmETS_Stats
         End Try
     End Sub
 
-    Private Sub cmbSurface_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSurface.TextChanged
+    Private Sub cmbSurface_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSurface.TextChanged, cmbSurface.SelectedIndexChanged
         Try
             Dim selSurfaceName As String = cmbSurface.Text
             ' The old rows are cleared first, so choosing another surface replaces the figures

@@ -147,8 +147,8 @@ Public Class ChartDialogTests
         host.Document.ActiveView = host.Map ' the user goes back to the data view
     End Sub
 
-    <Fact>
-    Public Sub AnAddedPointLayerGivesTheSurfaceValuesOfItsPointsNearTheLine()
+    ' Adds the made wells as a point layer with the Add Layer wizard (5 m buffer); returns what the chart holds of them.
+    Private Function AddWells() As List(Of ZalsaZo.sPoint)
         host.AddLayerFile(WriteShapefile(dir, "wells", ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPoint, False, {"Name"},
                                          {New ESRI.ArcGIS.Geometry.Point With {.X = 500055, .Y = 5000052}, "w1"}, {New ESRI.ArcGIS.Geometry.Point With {.X = 500155, .Y = 5000048}, "w2"},
                                          {New ESRI.ArcGIS.Geometry.Point With {.X = 500100, .Y = 5000090}, "far"}))
@@ -159,10 +159,27 @@ Public Class ChartDialogTests
                                                           Pick(f, "cmbDisplayType", "Point")
                                                           Enter(f, "txtBuffer", "5", "addWizard")
                                                       End Sub)
-        Dim wells = DirectCast(chart.cControl.ColProfiles("wells"), ZalsaZo.pPoint).pointList
+        Return DirectCast(chart.cControl.ColProfiles("wells"), ZalsaZo.pPoint).pointList
+    End Function
+
+    <Fact>
+    Public Sub AnAddedPointLayerGivesTheSurfaceValuesOfItsPointsNearTheLine()
+        Dim wells = AddWells()
         Assert.Equal({"w1", "w2"}, wells.Select(Function(w) w.Description))
         Assert.Equal({50, 150}, wells.Select(Function(w) Math.Round(w.Station)))
         Assert.Equal({105.5, 115.5}, wells.Select(Function(w) CDbl(w.pHeight)))
+    End Sub
+
+    <Fact>
+    Public Sub AnAddedPointLayerIsDrawnAndKeptInTheProject()
+        AddWells()
+        Dim toc = DirectCast(Part(chart, "tlvTOC"), BrightIdeasSoftware.TreeListView)
+        Assert.True(toc.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "wells").Checked)
+        Dim project = IO.Path.Combine(dir, "p.xml")
+        Answering(Sub() Press(chart, "tsmSaveProjectAs"), FileName(project))
+        DrawProfile(host, 500055, 5000005, 500055, 5000095) ' north to south along column 5, past w1 only
+        Answering(Sub() Press(chart, "tsmOpenProject"), Sub(f) Array.ForEach({"cmdResultShape", "btnSave"}, Sub(b) Press(f, b)), FileName(project))
+        Assert.Equal({"w1"}, DirectCast(chart.cControl.ColProfiles("wells"), ZalsaZo.pPoint).pointList.Select(Function(w) w.Description))
     End Sub
 
     <Fact>

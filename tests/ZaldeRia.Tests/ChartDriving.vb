@@ -26,11 +26,9 @@ Public Module ChartDriving
         If TypeOf p Is ToolStripItem Then DirectCast(p, ToolStripItem).PerformClick() Else DirectCast(p, Button).PerformClick()
     End Sub
 
-    ''' <summary>Picks the item of a combo box as a user does; its text changes, which Mono does not report for a drop-down list.</summary>
+    ''' <summary>Picks the item of a combo box as a user does.</summary>
     Public Sub Pick(owner As Object, name As String, item As String)
-        Dim combo = DirectCast(Part(owner, name), ComboBox)
-        combo.SelectedItem = item
-        GetType(Control).GetMethod("OnTextChanged", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(combo, {EventArgs.Empty})
+        DirectCast(Part(owner, name), ComboBox).SelectedItem = item
     End Sub
 
     ''' <summary>Answers a dialog with a surface combo: picks the surface, then presses the buttons in turn.</summary>

@@ -57,9 +57,14 @@ Public Class ChartRemainingTests
         AddAndChange("roads", esriGeometryType.esriGeometryPolyline, Sub(f) DirectCast(Part(f, "cmbPointSize"), ComboBox).SelectedItem = "7",
                      {Shape(False, {500050, 5000000}, {500050, 5000100}), "a"})
         Assert.Equal(7, Symbology("roads").symbol.Size)
-        AddAndChange("wells", esriGeometryType.esriGeometryPoint, Sub(f) DirectCast(Part(f, "txtBuffer"), TextBox).Text = "50",
+        AddAndChange("wells", esriGeometryType.esriGeometryPoint, Sub(f)
+                                                                      DirectCast(Part(f, "txtBuffer"), TextBox).Text = "50"
+                                                                      Pick(f, "cmbGraphType", "Bar")
+                                                                  End Sub,
                      {New Point With {.X = 500055, .Y = 5000052}, "w1"}, {New Point With {.X = 500100, .Y = 5000090}, "far"})
-        Assert.Equal({"w1", "far"}, DirectCast(chart.cControl.ColProfiles("wells"), ZalsaZo.pPoint).pointList.Select(Function(w) w.Description))
+        Dim wells = DirectCast(chart.cControl.ColProfiles("wells"), ZalsaZo.pPoint)
+        Assert.Equal({"w1", "far"}, wells.pointList.Select(Function(w) w.Description))
+        Assert.Equal("Bar", wells.Type)
     End Sub
 
     ' Presses the tool and drags it on the chart from pixel (x, y) by (dx, dy).
