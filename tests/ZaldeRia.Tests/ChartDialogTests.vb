@@ -177,7 +177,8 @@ Public Class ChartDialogTests
         Assert.True(toc.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "wells").Checked)
         Dim project = IO.Path.Combine(dir, "p.xml")
         Answering(Sub() Press(chart, "tsmSaveProjectAs"), FileName(project))
-        DrawProfile(host, 500055, 5000005, 500055, 5000095) ' north to south along column 5, past w1 only
+        CloseChart(chart)
+        chart = DrawProfile(host, 500055, 5000005, 500055, 5000095) ' a new chart, north to south along column 5, past w1 only
         Answering(Sub() Press(chart, "tsmOpenProject"), Sub(f) Array.ForEach({"cmdResultShape", "btnSave"}, Sub(b) Press(f, b)), FileName(project))
         Assert.Equal({"w1"}, DirectCast(chart.cControl.ColProfiles("wells"), ZalsaZo.pPoint).pointList.Select(Function(w) w.Description))
     End Sub
