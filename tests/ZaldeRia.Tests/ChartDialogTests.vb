@@ -183,17 +183,15 @@ Public Class ChartDialogTests
         Assert.True(chart.IsDisposed)
     End Sub
 
-    ' Sends a mouse event (OnMouseDown, OnMouseMove, OnMouseUp, OnMouseWheel) to the chart at the pixel of a station and height.
-    Private Sub Mouse(handler As String, station As Double, height As Double, Optional delta As Integer = 0)
+    ' The chart's pixel of a station and height.
+    Private Function Pixel(station As Double, height As Double) As Drawing.Point
         Dim p = chart.cControl.chartPane
-        Dim e As New MouseEventArgs(MouseButtons.Left, 1, CInt(p.pxLeft + p.offsetX + station * p.scaleX), CInt(p.pxTop + p.paneHeight + p.offsetY - height * p.scaleY), delta)
-        GetType(Control).GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(chart.cControl, {e})
-    End Sub
+        Return New Drawing.Point(CInt(p.pxLeft + p.offsetX + station * p.scaleX), CInt(p.pxTop + p.paneHeight + p.offsetY - height * p.scaleY))
+    End Function
 
     Private Sub ClickChart(tool As String, station As Double, height As Double)
-        Press(chart, tool)
-        Mouse("OnMouseDown", station, height)
-        Mouse("OnMouseUp", station, height)
+        Dim p = Pixel(station, height)
+        DragChart(chart, tool, p.X, p.Y, 0, 0)
     End Sub
 
     <Fact>
@@ -208,13 +206,11 @@ Public Class ChartDialogTests
         Assert.Equal(110.5, labels.Single().Height, 1)
         ClickChart("tDeleteLabel", labels(0).Station, labels(0).Height)
         Assert.Empty(labels)
-        Press(chart, "tMeasure")
-        Mouse("OnMouseDown", 0, 100)
-        Mouse("OnMouseMove", 100, 110)
+        Dim a = Pixel(80, 105), b = Pixel(180, 115) ' not from station 0: with no window manager the table of contents covers the chart's left part
+        DragChart(chart, "tMeasure", a.X, a.Y, b.X - a.X, b.Y - a.Y)
         Assert.Matches("^Distance: (99|100)\.\d\d  Height: (9|10)\.\d\d", DirectCast(Part(chart, "tsMeasureText"), ToolStripItem).Text) ' to the pixel
-        Mouse("OnMouseUp", 100, 110)
         Dim scale = chart.cControl.chartPane.scaleX
-        Mouse("OnMouseWheel", 100, 110, 120)
+        WheelChart(chart, b.X, b.Y)
         Assert.True(chart.cControl.chartPane.scaleX > scale)
     End Sub
 

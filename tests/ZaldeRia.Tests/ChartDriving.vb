@@ -86,6 +86,36 @@ Public Module ChartDriving
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
 
+    ''' <summary>Presses the chart tool and drags it with the X pointer from the chart's pixel (x, y) by (dx, dy); by (0, 0) it clicks.</summary>
+    Public Sub DragChart(chart As frmETS_Profile, tool As String, x As Integer, y As Integer, dx As Integer, dy As Integer)
+        Press(chart, tool)
+        Dim p = chart.cControl.PointToScreen(New Drawing.Point(x, y))
+        Pointer(chart.cControl, String.Format("mousemove {0} {1} mousedown 1 mousemove {2} {3} mouseup 1", p.X, p.Y, p.X + dx, p.Y + dy))
+    End Sub
+
+    ''' <summary>Turns the mouse wheel one step forward with the X pointer at the chart's pixel (x, y).</summary>
+    Public Sub WheelChart(chart As frmETS_Profile, x As Integer, y As Integer)
+        Dim p = chart.cControl.PointToScreen(New Drawing.Point(x, y))
+        Pointer(chart.cControl, String.Format("mousemove {0} {1} click 4", p.X, p.Y))
+    End Sub
+
+    ' Gives the pointer input with xdotool on the test's display, then lets the control handle it until its button-up or wheel
+    ' event is seen (at most 5 s).
+    Private Sub Pointer(c As Control, commands As String)
+        Dim seen = False
+        Dim handler As MouseEventHandler = Sub(s, e) seen = True
+        AddHandler c.MouseUp, handler
+        AddHandler c.MouseWheel, handler
+        Process.Start("xdotool", commands).WaitForExit()
+        Dim t = Stopwatch.StartNew()
+        While Not seen AndAlso t.ElapsedMilliseconds < 5000
+            Application.DoEvents()
+        End While
+        RemoveHandler c.MouseUp, handler
+        RemoveHandler c.MouseWheel, handler
+        Assert.True(seen, "the chart got no pointer input: " & commands)
+    End Sub
+
     ''' <summary>Closes the chart window, answering No to its question whether to save the project.</summary>
     Public Sub CloseChart(chart As Form)
         If chart IsNot Nothing AndAlso Not chart.IsDisposed Then Answering(AddressOf chart.Close, Reply(DialogResult.No))

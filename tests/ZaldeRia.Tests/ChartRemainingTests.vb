@@ -72,23 +72,15 @@ Public Class ChartRemainingTests
         Assert.Equal("Bar", wells.Type)
     End Sub
 
-    ' Presses the tool and drags it on the chart from pixel (x, y) by (dx, dy).
-    Private Sub DragChart(tool As String, x As Integer, y As Integer, dx As Integer, dy As Integer)
-        Press(chart, tool)
-        For Each m In {("OnMouseDown", 0, 0), ("OnMouseMove", dx, dy), ("OnMouseUp", dx, dy)}
-            GetType(Control).GetMethod(m.Item1, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(chart.cControl, {New MouseEventArgs(MouseButtons.Left, 1, x + m.Item2, y + m.Item3, 0)})
-        Next
-    End Sub
-
     <Fact>
     Public Sub PanMovesAndTheZoomToolsScaleTheChart()
         Dim pane = Function() chart.cControl.chartPane
         Dim x = pane().offsetX, y = pane().offsetY, scale = pane().scaleX, mx = CInt(pane().midX), my = CInt(pane().midY)
-        DragChart("tPan", mx, my, 30, -20)
+        DragChart(chart, "tPan", mx, my, 30, -20)
         Assert.Equal({x + 30, y - 20}, {pane().offsetX, pane().offsetY})
-        DragChart("tZoomIn", mx, my, 0, 0)
+        DragChart(chart, "tZoomIn", mx, my, 0, 0)
         Assert.True(pane().scaleX > scale)
-        DragChart("tZoomOut", mx, my, 0, 0)
+        DragChart(chart, "tZoomOut", mx, my, 0, 0)
         Assert.Equal(scale, pane().scaleX, 3)
     End Sub
 End Class
