@@ -34,6 +34,26 @@ Public Class ChartDialogTests
         setTitle(title)
     End Sub
 
+    <Fact>
+    Public Sub TheTitleIsShownOnTheChartAndFollowsTheSettings()
+        Dim title = chart.cControl.ChartTitle
+        Dim setTitle = Sub(shown As Boolean) Answering(Sub() Press(chart, "tsmProfileSettings"), Sub(f)
+                                                                                                     DirectCast(Part(f, "chkTitle"), CheckBox).Checked = shown
+                                                                                                     Enter(f, "txtTitle", "Slope", "btnApply")
+                                                                                                     Press(f, "btnClose")
+                                                                                                 End Sub)
+        Try
+            setTitle(False)
+            Assert.False(title.Visible)
+            setTitle(True)
+            Assert.Same(chart.cControl, title.Parent)
+            Assert.True(title.Visible)
+            Assert.Equal("Slope", title.titleText)
+        Finally
+            setTitle(True)
+        End Try
+    End Sub
+
     ' Closes the profile chart and drags the line-of-sight tool west to east along y = 5000050: a line-of-sight chart.
     Private Sub DrawSight(x1 As Double, x2 As Double)
         CloseChart(chart)

@@ -109,4 +109,31 @@ Public Class VisibilityToolTests
         Assert.Equal({"Observer point has NO DATA elevation"}, shown)
         Assert.Empty(Application.OpenForms.OfType(Of frmETS_Profile)())
     End Sub
+    <Fact>
+    Public Sub ASweepPausedWithTheSightOffTheGridLeavesAChartWhoseExtentCanBeRecalculated()
+        Dim chart = DrawVisLine(Start())
+        Dim setSight = Sub(angle As String, eye As String) Answering(Sub() Press(chart, "tsmLosSettings"), Sub(f)
+                                                                                                               DirectCast(Part(f, "txtRotationAngle"), TextBox).Text = angle
+                                                                                                               DirectCast(Part(f, "txtObserverOffset"), TextBox).Text = eye
+                                                                                                               Press(f, "btnOK")
+                                                                                                           End Sub)
+        Try
+            setSight("1", "0")
+            ' Pause once the sight points west: off the grid, only the observer's cell is under it (a flat profile).
+            Using t As New Timer With {.Interval = 20}
+                AddHandler t.Tick, Sub()
+                                       If chart.pPolyline.ToPoint.X < chart.pPolyline.FromPoint.X Then Press(chart, "visRotStop")
+                                   End Sub
+                t.Start()
+                Press(chart, "visRotClock360")
+            End Using
+            Assert.True(chart.pPolyline.ToPoint.X < chart.pPolyline.FromPoint.X)
+            Press(chart, "visExtent")
+            Dim pane = chart.cControl.chartPane
+            Assert.True(pane.yMin < pane.yMax, "y extent " & pane.yMin & " to " & pane.yMax)
+        Finally
+            setSight("5", "1")
+            CloseChart(chart)
+        End Try
+    End Sub
 End Class

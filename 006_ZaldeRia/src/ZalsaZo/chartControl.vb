@@ -473,6 +473,7 @@ Public Class chartControl
             _title.Visible = My.Settings.TitleVisible
             _title.Left = My.Settings.TitleLeft
             _title.Top = My.Settings.TitleTop
+            Controls.Add(_title)
             'Initialize the chart's border
             _chartLine = New BaseLine(My.Settings.ChartLineColor)
             _chartLine.style = profileHelper.getDashStyle(My.Settings.ChartLineStyle)
@@ -730,7 +731,7 @@ Public Class chartControl
             Next
             'For control purposes only
             If _minHeight = 1000000000 Then _minHeight = 0
-            If _maxHeight = -1000000000 Then _maxHeight = _minHeight + 1
+            If _maxHeight <= _minHeight Then _maxHeight = _minHeight + 1
             'Verify Min and Max Heights for point profiles
             For Each pProfile In _colProfiles
                 If TypeOf pProfile Is pPoint Then
