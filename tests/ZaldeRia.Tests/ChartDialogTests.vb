@@ -23,34 +23,23 @@ Public Class ChartDialogTests
     End Sub
 
     <Fact>
-    Public Sub TheProfileSettingsChangeTheChartTitle()
-        Dim title = chart.cControl.ChartTitle.titleText
-        Dim setTitle = Sub(text As String) Answering(Sub() Press(chart, "tsmProfileSettings"), Sub(f)
-                                                                                                   Enter(f, "txtTitle", text, "btnApply")
-                                                                                                   Press(f, "btnClose")
-                                                                                               End Sub)
-        setTitle("Slope")
-        Assert.Equal("Slope", chart.cControl.ChartTitle.titleText)
-        setTitle(title)
-    End Sub
-
-    <Fact>
     Public Sub TheTitleIsShownOnTheChartAndFollowsTheSettings()
         Dim title = chart.cControl.ChartTitle
-        Dim setTitle = Sub(shown As Boolean) Answering(Sub() Press(chart, "tsmProfileSettings"), Sub(f)
-                                                                                                     DirectCast(Part(f, "chkTitle"), CheckBox).Checked = shown
-                                                                                                     Enter(f, "txtTitle", "Slope", "btnApply")
-                                                                                                     Press(f, "btnClose")
-                                                                                                 End Sub)
+        Dim text = title.titleText
+        Dim setTitle = Sub(shown As Boolean, newText As String) Answering(Sub() Press(chart, "tsmProfileSettings"), Sub(f)
+                                                                                                                        DirectCast(Part(f, "chkTitle"), CheckBox).Checked = shown
+                                                                                                                        Enter(f, "txtTitle", newText, "btnApply")
+                                                                                                                        Press(f, "btnClose")
+                                                                                                                    End Sub)
         Try
-            setTitle(False)
+            setTitle(False, "Slope")
             Assert.False(title.Visible)
-            setTitle(True)
+            setTitle(True, "Slope")
             Assert.Same(chart.cControl, title.Parent)
             Assert.True(title.Visible)
             Assert.Equal("Slope", title.titleText)
         Finally
-            setTitle(True)
+            setTitle(True, text)
         End Try
     End Sub
 
