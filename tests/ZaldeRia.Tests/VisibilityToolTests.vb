@@ -109,6 +109,7 @@ Public Class VisibilityToolTests
         Assert.Equal({"Observer point has NO DATA elevation"}, shown)
         Assert.Empty(Application.OpenForms.OfType(Of frmETS_Profile)())
     End Sub
+
     <Fact>
     Public Sub ASweepPausedWithTheSightOffTheGridLeavesAChartWhoseExtentCanBeRecalculated()
         Dim chart = DrawVisLine(Start())
