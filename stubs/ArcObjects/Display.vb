@@ -459,7 +459,8 @@ Namespace ESRI.ArcGIS.Display
             LastPress = New Drawing.Point(x, y)
         End Sub
         Public Shared Sub AddPoint(x As Integer, y As Integer)
-            s_fixed?.Add(New Drawing.Point(x, y))
+            ' a press at the pixel of the point before it (the double-click that ends a line) adds no vertex
+            If s_fixed IsNot Nothing AndAlso s_fixed.Last() <> New Drawing.Point(x, y) Then s_fixed.Add(New Drawing.Point(x, y))
             s_float = Nothing
         End Sub
         Public Shared Sub MoveTo(x As Integer, y As Integer)

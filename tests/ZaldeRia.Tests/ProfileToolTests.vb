@@ -29,6 +29,35 @@ Public Class ProfileToolTests
     End Sub
 
     <Fact>
+    Public Sub ALineEndedWithADoubleClickChartsTheRastersHeights()
+        ' Clicks at the first and second points and a double-click at the end, as the map panel gets them from the mouse: the
+        ' first press starts the rubber band, which takes the rest; a double-click is a press, a release, a press, a double-click.
+        Dim host = StartHost(WriteSlope(NewFolder()))
+        host.Press("ETS_DrawCrossSecLine")
+        Dim a = Px(host, 500005, 5000050), b = Px(host, 500105, 5000050), c = Px(host, 500195, 5000050)
+        Dim chart As frmETS_Profile = Nothing
+        Tracking.Interactive = True
+        Try
+            Using rest As New Timer With {.Interval = 40, .Enabled = True}
+                AddHandler rest.Tick, Sub()
+                                          rest.Stop()
+                                          host.MouseUp(a.X, a.Y)
+                                          host.Click(b.X, b.Y)
+                                          host.Click(c.X, c.Y)
+                                          host.MouseDown(c.X, c.Y)
+                                          host.DoubleClick()
+                                      End Sub
+                host.MouseDown(a.X, a.Y)
+            End Using
+            chart = Application.OpenForms.OfType(Of frmETS_Profile)().Last()
+            Assert.Equal({100.5F, 110.5F, 110.5F, 119.5F}, Samples(chart, "dem.tif").Select(Function(s) s.Height)) ' the vertices and every 100 m
+        Finally
+            Tracking.Interactive = False
+            CloseChart(chart)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TinAndEttinSurfacesAreSampledByTheirOwnBranches()
         ' Each gives its planes at the line's vertices and the triangle edges crossed. The TIN is a hill: corners at 100, its top
         ' (150) at (500100, 5000060), four triangles; the line crosses the edges from the south corners to the top at 141.7.
