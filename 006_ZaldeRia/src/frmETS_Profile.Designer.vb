@@ -408,6 +408,7 @@ Partial Class frmETS_Profile
         '
         Me.tsMeasureText.Name = "tsMeasureText"
         Me.tsMeasureText.Size = New System.Drawing.Size(60, 25)
+        Me.tsMeasureText.TextBox.MinimumSize = New System.Drawing.Size(60, 0)
         Me.tsMeasureText.TextBoxTextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.tsMeasureText.Visible = False
         '

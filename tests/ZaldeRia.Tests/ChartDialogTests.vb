@@ -217,7 +217,9 @@ Public Class ChartDialogTests
         Assert.Empty(labels)
         Dim a = Pixel(80, 105), b = Pixel(180, 115) ' not from station 0: with no window manager the table of contents covers the chart's left part
         DragChart(chart, "tMeasure", a.X, a.Y, b.X - a.X, b.Y - a.Y)
-        Assert.Matches("^Distance: (99|100)\.\d\d  Height: (9|10)\.\d\d", DirectCast(Part(chart, "tsMeasureText"), ToolStripItem).Text) ' to the pixel
+        Dim box = DirectCast(Part(chart, "tsMeasureText"), ToolStripItem)
+        Assert.Matches("^(99|100)\.\d\d$", box.Text) ' to the pixel
+        Assert.True(box.Bounds.Width > 0, "the measure box is laid out with no width")
         Dim scale = chart.cControl.chartPane.scaleX
         WheelChart(chart, b.X, b.Y)
         Assert.True(chart.cControl.chartPane.scaleX > scale)

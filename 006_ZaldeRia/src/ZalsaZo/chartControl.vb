@@ -1158,8 +1158,8 @@ Public Class chartControl
         _formAction = _tool
     End Sub
     ''' <summary>
-    ''' Pan moves the chart with the mouse; Measure shows the distance, height difference and
-    ''' slope from the pressed point in the parent form's measure box.
+    ''' Pan moves the chart with the mouse; Measure shows the distance along the profile from the
+    ''' pressed point in the parent form's measure box.
     ''' </summary>
     Private Sub chartControl_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseMove
         Try
@@ -1172,10 +1172,8 @@ Public Class chartControl
             ElseIf _formAction = "Measure" Then
                 _EndPoint = e.Location
                 Dim dDist As Double = (_EndPoint.X - _StartPoint.X) / _chartPane.scaleX
-                Dim dHeight As Double = (_StartPoint.Y - _EndPoint.Y) / _chartPane.scaleY
-                Dim sSlope As String = If(dDist = 0, "-", (dHeight / Math.Abs(dDist) * 100).ToString("F2"))
                 Dim frm As frmETS_Profile = TryCast(FindForm(), frmETS_Profile)
-                If Not frm Is Nothing Then frm.tsMeasureText.Text = "Distance: " & Math.Abs(dDist).ToString("F2") & "  Height: " & dHeight.ToString("F2") & "  Slope: " & sSlope & "%"
+                If Not frm Is Nothing Then frm.tsMeasureText.Text = Math.Abs(dDist).ToString("F2")
                 Call Me.Refresh()
                 Using g As Graphics = CreateGraphics()
                     g.DrawLine(Pens.Black, _StartPoint, _EndPoint)
