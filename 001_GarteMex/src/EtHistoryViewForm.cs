@@ -108,6 +108,7 @@ namespace GarteMex
         private void PopulateTree()
         {
             tvHistory.Nodes.Clear();
+            tvHistory.SelectedNode = null;
 
             foreach (var item in historyItems)
             {
@@ -255,6 +256,8 @@ namespace GarteMex
         {
             // Closes the modal dialog with OK. The caller then takes ReturnPath, which is set
             // whenever an allowed path node is selected.
+            if (!IsAddToMapAllowed(tvHistory.SelectedNode))
+                return;
             DialogResult = DialogResult.OK;
         }
 
