@@ -95,13 +95,18 @@ public class EtHistoryViewFormTests : IDisposable
                     }
             };
             timer.Start();
+            var tree = Get<TreeView>(form, "tvHistory");
+            tree.SelectedNode = tree.Nodes[0].Nodes[4];
             Get<Button>(form, "bDeleteAll").PerformClick();
             timer.Dispose();
-            Assert.Empty(Get<TreeView>(form, "tvHistory").Nodes);
+            Assert.Empty(tree.Nodes);
             var doc = new XmlDocument();
             doc.Load(file);
             Assert.Equal("root", doc.DocumentElement.Name);
             Assert.False(doc.DocumentElement.HasChildNodes);
+            // The cleared runs' paths are gone: Add to Map keeps the dialog open.
+            Get<Button>(form, "bAddToMap").PerformClick();
+            Assert.NotEqual(DialogResult.OK, form.DialogResult);
         }
     }
 
