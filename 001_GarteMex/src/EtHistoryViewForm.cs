@@ -114,17 +114,17 @@ namespace GarteMex
             {
                 var funcNode = new TreeNode(item.FunctionName);
 
-                var n1 = funcNode.Nodes.Add("Input: " + item.Input1); 
-                n1.Tag = tagInput;
-                n1.ContextMenuStrip = contextMenuInputOutput;
-                var n2 = funcNode.Nodes.Add("Input 2: " + item.Input2); 
-                n2.Tag = tagInput2;
-                n2.ContextMenuStrip = contextMenuInputOutput;
+                var inputNode = funcNode.Nodes.Add("Input: " + item.Input1); 
+                inputNode.Tag = tagInput;
+                inputNode.ContextMenuStrip = contextMenuInputOutput;
+                var input2Node = funcNode.Nodes.Add("Input 2: " + item.Input2); 
+                input2Node.Tag = tagInput2;
+                input2Node.ContextMenuStrip = contextMenuInputOutput;
                 funcNode.Nodes.Add("Parameters: " + item.Parameters);
                 funcNode.Nodes.Add("Success: " + item.Success.ToString());
-                var n3 = funcNode.Nodes.Add("Output: " + item.Output); 
-                n3.Tag = tagOutput;
-                n3.ContextMenuStrip = contextMenuInputOutput;
+                var outputNode = funcNode.Nodes.Add("Output: " + item.Output); 
+                outputNode.Tag = tagOutput;
+                outputNode.ContextMenuStrip = contextMenuInputOutput;
                 funcNode.Tag = item;
                 funcNode.ContextMenuStrip = contextMenuFunction;
 
@@ -138,18 +138,18 @@ namespace GarteMex
             // carry a HistoryItem, and Parameters and Success leaves carry no tag.
             if (node?.Tag is int tag)
             {
-                var node1 = node.Parent.Tag as HistoryItem;
+                var item = node.Parent.Tag as HistoryItem;
                 string path;
                 switch (tag)
                 {
                     case tagInput:
-                        path = node1?.Input1;
+                        path = item?.Input1;
                         break;
                     case tagInput2:
-                        path = node1?.Input2;
+                        path = item?.Input2;
                         break;
                     case tagOutput:
-                        path = node1?.Output;
+                        path = item?.Output;
                         break;
                     default:
                         path = "";
@@ -228,9 +228,8 @@ namespace GarteMex
         {
             // The tag is null unless a run node is selected, and DeleteNode then does nothing.
             var item = tvHistory.SelectedNode?.Tag as HistoryItem;
-            var node = item?.Node;
 
-            DeleteNode(node);
+            DeleteNode(item?.Node);
         }
 
         private void bDeleteAll_Click(object sender, EventArgs e)

@@ -258,10 +258,10 @@ Public Class Wizard
             changeService = Nothing
             If Me.SelectedPage IsNot Nothing Then
                 Dim selectionService As ISelectionService = CType(GetService(GetType(ISelectionService)), ISelectionService)
-                Dim m_SComponentTemp As New ArrayList
-                m_SComponentTemp.Add(SelectedPage)
+                Dim selection As New ArrayList
+                selection.Add(SelectedPage)
                 ' Selects the current page in the designer so its properties can be edited.
-                selectionService.SetSelectedComponents(m_SComponentTemp)
+                selectionService.SetSelectedComponents(selection)
             End If
         End If
     End Sub

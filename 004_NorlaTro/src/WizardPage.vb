@@ -26,7 +26,7 @@ Public Class WizardDesigner
     Private m_Wizard As Wizard = Nothing
     Private m_Verbs As DesignerVerbCollection = Nothing
     'used to remember whether a page is selected or not
-    Private m_bisOld As Boolean
+    Private m_bWasPageSelected As Boolean
 #End Region ' Private Members
 
 #Region " Public Methods "
@@ -80,8 +80,8 @@ Public Class WizardDesigner
 
             'event handler for selection change
             Dim selectionService As ISelectionService = DirectCast(MyBase.GetService(GetType(ISelectionService)), ISelectionService)
-            'reset m_bisSel
-            Dim m_bisSel As Boolean = False
+            'reset bPageSelected
+            Dim bPageSelected As Boolean = False
 
             'if the service is not available, no changes are needed
             If selectionService Is Nothing Then
@@ -91,18 +91,18 @@ Public Class WizardDesigner
 
             ' Check to see if a page is selected
             For Each oPage As WizardPage In m_Wizard.Pages
-                ' The loop does not stop at the first match; m_bisSel is True if any page is
+                ' The loop does not stop at the first match; bPageSelected is True if any page is
                 ' selected.
                 If selectionService.GetComponentSelected(oPage) Then
-                    m_bisSel = True
+                    bPageSelected = True
                 End If
             Next
 
             ' Repaint on every change while a page is selected, not only on a change of state,
             ' so moving the selection from one page to another still redraws. With no page
             ' selected, repaint only once, when the state drops from selected to not selected.
-            If m_bisSel <> m_bisOld OrElse m_bisSel = True Then
-                m_bisOld = m_bisSel
+            If bPageSelected <> m_bWasPageSelected OrElse bPageSelected = True Then
+                m_bWasPageSelected = bPageSelected
                 'changes need to be made
                 m_Wizard.Invalidate()
             End If
@@ -140,9 +140,7 @@ Public Class WizardDesigner
                 System.Math.Min(System.Threading.Interlocked.Increment(i), i - 1)
             End While
 
-            Dim oPageText As String
-            oPageText = ""
-            newPage.Text = oPageText
+            newPage.Text = ""
 
             'add it to collection
             m_Wizard.Pages.Add(newPage)

@@ -8,8 +8,8 @@ Friend Class ETS_UG
         Try
             ' The guide file is expected directly inside the install folder returned by
             ' ET_GetInstallPath.
-            Dim sPDFPath As String = ESFunc.ET_GetInstallPath() + "\FenlaNia.chm"
-            If File.Exists(sPDFPath) = False Then
+            Dim sCHMPath As String = ESFunc.ET_GetInstallPath() + "\FenlaNia.chm"
+            If File.Exists(sCHMPath) = False Then
                 MsgBox("ET Surface User Guide not found.")
                 Exit Sub
             End If
@@ -18,7 +18,7 @@ Friend Class ETS_UG
             psi = New ProcessStartInfo
             ' The file name is the help file itself, so Windows opens it with whatever viewer is
             ' associated with .chm.
-            psi.FileName = sPDFPath
+            psi.FileName = sCHMPath
             Dim p As Process = New Process
             p.StartInfo = psi
 
