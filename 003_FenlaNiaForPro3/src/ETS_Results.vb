@@ -17,8 +17,7 @@ Friend Class ETS_Results
         Exit Sub
       Else
         'Check if there is an active map to store result layers
-        Dim aMapFrame = ESFunc.GetCurrentMap()
-        If aMapFrame Is Nothing Then
+        If ESFunc.GetCurrentMap() Is Nothing Then
           MsgBox("Make a Map Active and try again")
           Exit Sub
         End If

@@ -30,11 +30,10 @@ Friend Class ETS_UG
       Mouse.OverrideCursor = Cursors.AppStarting
 
       ' UseShellExecute must be True on .NET 6 so the URL opens in the default browser.
-      Dim sInfo = New ProcessStartInfo() With {
+      Process.Start(New ProcessStartInfo() With {
         .FileName = sURL,
         .UseShellExecute = True
-      }
-      Process.Start(sInfo)
+      })
 
       Return True
 

@@ -534,7 +534,7 @@ Namespace ESRI.ArcGIS.Geometry
         End Property
         Public Sub AddGeometry(g As IGeometry) Implements IGeometryCollection.AddGeometry
             If TypeOf g Is MultiPart(Of Path) OrElse TypeOf g Is MultiPart(Of Ring) Then
-                For Each p In CType(CType(g, GeometryBase).Clone(), Object).Parts
+                For Each p In CType(g, GeometryBase).Clone().Parts
                     AddGeometry(p)
                 Next
             ElseIf TypeOf g Is T Then

@@ -62,7 +62,7 @@ Namespace ESRI.ArcGIS.Geometry
             If String.IsNullOrWhiteSpace(wkt) Then Return New UnknownCoordinateSystem
             Dim cs As PN.CoordinateSystem
             Try
-                cs = CType(New PN.CoordinateSystemFactory().CreateFromWkt(wkt), PN.CoordinateSystem)
+                cs = New PN.CoordinateSystemFactory().CreateFromWkt(wkt)
             Catch
                 Return New UnknownCoordinateSystem
             End Try

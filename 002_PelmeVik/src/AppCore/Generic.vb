@@ -1122,9 +1122,7 @@ Friend Class RasterBandInfo
         Catch ex As Exception
             ' On failure the error is shown and the constructor still returns, with the fields
             ' read so far and the rest at 0.
-            Dim ma As String = ex.Message & CheckErrorMsg()
-            Dim ca As String = "Error Getting Raster Number Format"
-            Dim res As Boolean = DisplayHandleErrorMessageBox(ma, ca, False)
+            DisplayHandleErrorMessageBox(ex.Message & CheckErrorMsg(), "Error Getting Raster Number Format", False)
         End Try
 
     End Sub
