@@ -61,7 +61,7 @@ Partial Public Class Driver
 
 	''' <summary>A new vector data source at the path; Nothing when GDAL cannot create it.</summary>
 	Public Function CreateDataSource(utf8_path As String, options As String()) As DataSource
-		Dim h As IntPtr = GDALCreate(Handle, utf8_path, 0, 0, 0, 0, CslOf(options))
+		Dim h As IntPtr = GDALCreate(Handle, utf8_path, 0, 0, 0, GDAL.DataType.GDT_Unknown, CslOf(options))
 		Return If(h = IntPtr.Zero, Nothing, New DataSource(h))
 	End Function
 End Class

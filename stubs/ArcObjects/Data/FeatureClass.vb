@@ -220,7 +220,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                 m_fields.AddField(New Field With {.Name = "Shape", .Type = esriFieldType.esriFieldTypeGeometry, .GeometryDef = m_def})
                 For i = 0 To OGR_FD_GetFieldCount(defn) - 1
                     Dim fd = OGR_FD_GetFieldDefn(defn, i), ot = OGR_Fld_GetType(fd)
-                    Dim ft = If(ot = 0 OrElse ot = 12, esriFieldType.esriFieldTypeInteger, If(ot = 2, esriFieldType.esriFieldTypeDouble, If(ot = 9 OrElse ot = 11, esriFieldType.esriFieldTypeDate, esriFieldType.esriFieldTypeString)))
+                    Dim ft = If(ot = OSGeo.OGR.FieldType.OFTInteger OrElse ot = OSGeo.OGR.FieldType.OFTInteger64, esriFieldType.esriFieldTypeInteger, If(ot = OSGeo.OGR.FieldType.OFTReal, esriFieldType.esriFieldTypeDouble, If(ot = OSGeo.OGR.FieldType.OFTDate OrElse ot = OSGeo.OGR.FieldType.OFTDateTime, esriFieldType.esriFieldTypeDate, esriFieldType.esriFieldTypeString)))
                     m_fields.AddField(New Field With {.Name = PtrStr(OGR_Fld_GetNameRef(fd)), .Type = ft, .Length = OGR_Fld_GetWidth(fd), .Precision = OGR_Fld_GetWidth(fd), .Scale = OGR_Fld_GetPrecision(fd)})
                 Next
             Finally
@@ -238,7 +238,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             Dim base = If(gd Is Nothing, 0, If(gd.GeometryType = G.esriGeometryType.esriGeometryPoint, 1, If(gd.GeometryType = G.esriGeometryType.esriGeometryPolyline, 2, If(gd.GeometryType = G.esriGeometryType.esriGeometryMultipoint, 4, 3))))
             ' OGR's shapefile driver takes Z alone as the 2.5D flag, Z with M or M alone as the ISO codes.
             If gd IsNot Nothing Then base = If(gd.HasZ AndAlso Not gd.HasM, base Or &H80000000, base + If(gd.HasM, If(gd.HasZ, 3000, 2000), 0))
-            Dim ds = GDALCreate(GDALGetDriverByName("ESRI Shapefile"), path, 0, 0, 0, 0, Nothing)
+            Dim ds = GDALCreate(GDALGetDriverByName("ESRI Shapefile"), path, 0, 0, 0, OSGeo.GDAL.DataType.GDT_Unknown, Nothing)
             If ds = IntPtr.Zero Then Throw New IOException("OGR cannot create " & path & ": " & OSGeo.GDAL.Gdal.GetLastErrorMsg())
             Dim wkt = TryCast(sr, G.SpatialReferenceBase)?.Wkt
             Dim srs = If(String.IsNullOrEmpty(wkt), IntPtr.Zero, OSRNewSpatialReference(wkt))
@@ -258,11 +258,11 @@ Namespace ESRI.ArcGIS.Geodatabase
         Private Shared Sub AddOgrField(lyr As IntPtr, f As IField)
             Dim ot As Integer, width As Integer, prec As Integer
             Select Case f.Type
-                Case esriFieldType.esriFieldTypeSmallInteger, esriFieldType.esriFieldTypeInteger : ot = 0 : width = f.Precision
-                Case esriFieldType.esriFieldTypeSingle, esriFieldType.esriFieldTypeDouble : ot = 2 : width = f.Precision : prec = CType(f, IFieldEdit).Scale
-                Case esriFieldType.esriFieldTypeString : ot = 4 : width = If(f.Length Is Nothing OrElse CInt(f.Length) = 0, If(f.Precision > 0, f.Precision, 254), CInt(f.Length))
-                Case esriFieldType.esriFieldTypeDate : ot = 9
-                Case esriFieldType.esriFieldTypeGUID, esriFieldType.esriFieldTypeGlobalID : ot = 4 : width = 38
+                Case esriFieldType.esriFieldTypeSmallInteger, esriFieldType.esriFieldTypeInteger : ot = OSGeo.OGR.FieldType.OFTInteger : width = f.Precision
+                Case esriFieldType.esriFieldTypeSingle, esriFieldType.esriFieldTypeDouble : ot = OSGeo.OGR.FieldType.OFTReal : width = f.Precision : prec = CType(f, IFieldEdit).Scale
+                Case esriFieldType.esriFieldTypeString : ot = OSGeo.OGR.FieldType.OFTString : width = If(f.Length Is Nothing OrElse CInt(f.Length) = 0, If(f.Precision > 0, f.Precision, 254), CInt(f.Length))
+                Case esriFieldType.esriFieldTypeDate : ot = OSGeo.OGR.FieldType.OFTDate
+                Case esriFieldType.esriFieldTypeGUID, esriFieldType.esriFieldTypeGlobalID : ot = OSGeo.OGR.FieldType.OFTString : width = 38
                 Case Else : Return
             End Select
             Dim fd = OGR_Fld_Create(f.Name, ot)

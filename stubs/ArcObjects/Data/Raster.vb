@@ -37,12 +37,12 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
         Public ReadOnly Property IsInteger As Boolean Implements DSR.IRasterProps.IsInteger
             Get
-                Return Ds.DataType >= 1 AndAlso Ds.DataType <= 5
+                Return Ds.DataType >= OSGeo.GDAL.DataType.GDT_Byte AndAlso Ds.DataType <= OSGeo.GDAL.DataType.GDT_Int32
             End Get
         End Property
         Public ReadOnly Property PixelType As rstPixelType Implements DSR.IRasterProps.PixelType
             Get
-                Return {rstPixelType.PT_DOUBLE, rstPixelType.PT_UCHAR, rstPixelType.PT_USHORT, rstPixelType.PT_SHORT, rstPixelType.PT_ULONG, rstPixelType.PT_LONG, rstPixelType.PT_FLOAT, rstPixelType.PT_DOUBLE}(If(Ds.DataType <= 7, Ds.DataType, 0))
+                Return {rstPixelType.PT_DOUBLE, rstPixelType.PT_UCHAR, rstPixelType.PT_USHORT, rstPixelType.PT_SHORT, rstPixelType.PT_ULONG, rstPixelType.PT_LONG, rstPixelType.PT_FLOAT, rstPixelType.PT_DOUBLE}(If(Ds.DataType <= OSGeo.GDAL.DataType.GDT_Float64, Ds.DataType, 0))
             End Get
         End Property
         Public ReadOnly Property SpatialReference As G.ISpatialReference2 Implements DSR.IRasterProps.SpatialReference
@@ -104,9 +104,9 @@ Namespace ESRI.ArcGIS.Geodatabase
             Get
                 If m_cells Is Nothing Then
                     Dim c(m_ds.Cols * m_ds.Rows - 1) As Double
-                    Dim h = GDALOpen(m_ds.FilePath, 0)
+                    Dim h = GDALOpen(m_ds.FilePath, OSGeo.GDAL.Access.GA_ReadOnly)
                     Try
-                        If GDALRasterIO(GDALGetRasterBand(h, m_index + 1), GF_Read, 0, 0, m_ds.Cols, m_ds.Rows, c, m_ds.Cols, m_ds.Rows, 7, 0, 0) <> 0 Then Throw New IOException(OSGeo.GDAL.Gdal.GetLastErrorMsg())
+                        If GDALRasterIO(GDALGetRasterBand(h, m_index + 1), GF_Read, 0, 0, m_ds.Cols, m_ds.Rows, c, m_ds.Cols, m_ds.Rows, OSGeo.GDAL.DataType.GDT_Float64, 0, 0) <> 0 Then Throw New IOException(OSGeo.GDAL.Gdal.GetLastErrorMsg())
                     Finally
                         GDALClose(h)
                     End Try
@@ -185,7 +185,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         ''' <summary>Reads the raster's description from the file GDAL opens (filePath) that holds the dataset called name in ws.</summary>
         Friend Sub New(ws As Workspace, filePath As String, name As String)
             m_ws = ws : Me.FilePath = filePath : Me.Name = name
-            Dim h = GDALOpen(filePath, 0)
+            Dim h = GDALOpen(filePath, OSGeo.GDAL.Access.GA_ReadOnly)
             If h = IntPtr.Zero Then Throw New IOException("GDAL cannot open " & filePath & ": " & OSGeo.GDAL.Gdal.GetLastErrorMsg())
             Try
                 Cols = GDALGetRasterXSize(h) : Rows = GDALGetRasterYSize(h)
@@ -245,7 +245,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         Public ReadOnly Property Present As Boolean Implements DSR.IRasterPyramid.Present, DSR.IRasterPyramid2.Present
             Get
-                Dim h = GDALOpen(FilePath, 0)
+                Dim h = GDALOpen(FilePath, OSGeo.GDAL.Access.GA_ReadOnly)
                 Try
                     Return GDALGetOverviewCount(GDALGetRasterBand(h, 1)) > 0
                 Finally
@@ -256,7 +256,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         ''' <summary>Builds overviews (halving until a side would fall under one cell), kept by GDAL beside the file.</summary>
         Public Sub Create() Implements DSR.IRasterPyramid.Create, DSR.IRasterPyramid2.Create
             Dim levels = Enumerable.Range(1, 10).Select(Function(i) 1 << i).Where(Function(l) Math.Min(Cols, Rows) \ l >= 1).DefaultIfEmpty(2).ToArray()
-            Dim h = GDALOpen(FilePath, 0)
+            Dim h = GDALOpen(FilePath, OSGeo.GDAL.Access.GA_ReadOnly)
             Try
                 If GDALBuildOverviews(h, "NEAREST", levels.Length, levels, 0, Nothing, IntPtr.Zero, IntPtr.Zero) <> 0 Then Throw New IOException(OSGeo.GDAL.Gdal.GetLastErrorMsg())
             Finally
@@ -281,7 +281,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Directory.CreateDirectory(target)
                 target = Path.Combine(target, Path.GetFileName(target) & ".tif")
             End If
-            Dim src = GDALOpen(FilePath, 0)
+            Dim src = GDALOpen(FilePath, OSGeo.GDAL.Access.GA_ReadOnly)
             If src = IntPtr.Zero Then Throw New IOException(OSGeo.GDAL.Gdal.GetLastErrorMsg())
             Try
                 Dim dst = GDALCreateCopy(GDALGetDriverByName(DriverFor(format)), target, src, 0, Nothing, IntPtr.Zero, IntPtr.Zero)
