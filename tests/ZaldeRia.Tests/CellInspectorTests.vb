@@ -1,4 +1,4 @@
-' Job 14 (ETS_RasterCellInspector) through the add-in as the host stand-in starts it, on WriteSlope's grid.
+' ETS_RasterCellInspector through the add-in as the host stand-in starts it, on WriteSlope's grid.
 Imports ArcMap
 Imports ZaldeRia
 

@@ -1,4 +1,4 @@
-' Job 3 (FenlaNiaMainDialog): the button starts the FenlaNiaWin replacement from the install path with the layer entries.
+' FenlaNiaMainDialog: the button starts the FenlaNiaWin replacement from the install path with the layer entries.
 Imports ESRI.ArcGIS.Geometry
 Imports Microsoft.Win32
 

@@ -1,4 +1,4 @@
-'' Jobs 1, 2 and 17 (extension enabled, surface combo, editor extension) through the add-in as the host stand-in starts it.
+' The extension enabled, the surface combo and the editor extension, through the add-in as the host stand-in starts it.
 Imports ESRI.ArcGIS.Geometry
 
 Public Class HostStartTests

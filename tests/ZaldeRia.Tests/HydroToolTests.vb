@@ -1,4 +1,4 @@
-' Jobs 15-16 (ETS_FlowTrace, ETS_PointWatershed) through the add-in as the host stand-in starts it, on WriteD8's raster (every
+' ETS_FlowTrace and ETS_PointWatershed through the add-in as the host stand-in starts it, on WriteD8's raster (every
 ' cell flows east); the tools run the ETSRun replacement from the install path the registry names.
 Imports ArcMap
 Imports ZaldeRia

@@ -1,4 +1,4 @@
-' Job 6 (ETS_ProfileFeature): with a line layer picked in the surface combo, a click on one of its features profiles it.
+' ETS_ProfileFeature: with a line layer picked in the surface combo, a click on one of its features profiles it.
 Imports ESRI.ArcGIS.Geometry
 Imports ZaldeRia
 

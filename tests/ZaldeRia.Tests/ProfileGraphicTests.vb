@@ -1,4 +1,4 @@
-' Job 5 (ETS_ProfileGraphic): a click on a map graphic profiles it.
+' ETS_ProfileGraphic: a click on a map graphic profiles it.
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Geometry
 Imports ZaldeRia

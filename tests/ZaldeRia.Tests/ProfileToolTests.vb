@@ -1,4 +1,4 @@
-' Job 4 (ETS_DrawCrossSecLine) and the profile engine it runs: raster, TIN and ETTIN surfaces and the licence rule.
+' ETS_DrawCrossSecLine and the profile engine it runs: raster, TIN and ETTIN surfaces and the licence rule.
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Display
 Imports ESRI.ArcGIS.Geometry

@@ -1,4 +1,4 @@
-' Job 13 (ETS_SelectGraphics): the dialog selects the map's graphics by name and type, groups and deletes them.
+' ETS_SelectGraphics: the dialog selects the map's graphics by name and type, groups and deletes them.
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Geometry
 

@@ -1,4 +1,4 @@
-' Jobs 10-12 (ETS_PointOnSurface, ETS_PolylineOnSurface, ETS_PolygonOnSurface) through the add-in as the host stand-in starts it,
+' ETS_PointOnSurface, ETS_PolylineOnSurface and ETS_PolygonOnSurface through the add-in as the host stand-in starts it,
 ' on WriteSlope's grid (height 100.5 in the west column, 1 m more a 10 m column to the east).
 Imports ArcMap
 Imports ZaldeRia

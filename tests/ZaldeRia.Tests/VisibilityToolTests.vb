@@ -1,4 +1,4 @@
-' Jobs 7-9 (line of sight: ETS_DrawVisLine, ETS_DrawVisObserver, ETS_DrawVisTarget) through the add-in as the host stand-in starts it.
+' Line of sight (ETS_DrawVisLine, ETS_DrawVisObserver, ETS_DrawVisTarget) through the add-in as the host stand-in starts it.
 Imports ArcMap
 Imports ZaldeRia
 
