@@ -782,7 +782,7 @@ Module ETSProfiles
                         Select Case pDef.pField ' this loop may be conditional or not
                             Case "Surface_Value"
                                 ' 9/12/2013: Use surface value instead of values in table records
-                                pElevPt.pHeight = CDbl(dZn)
+                                pElevPt.pHeight = dZn
                             Case Else
                                 ' 9/11/2013: get the field associated with this pDef
                                 Dim nIntervalPos As Integer = pFields.FindField(pDef.pField)
@@ -790,15 +790,15 @@ Module ETSProfiles
 
                                 ' 9/11/2013: depending on sRecordType, determine elevation value to assign to pHeight
                                 If sRecordType = "Elevation" Then
-                                    pElevPt.pHeight = CDbl(dZz)
+                                    pElevPt.pHeight = dZz
                                 ElseIf sRecordType = "Depth" Then 'Depth
                                     ' Depth is measured down from the surface. Example: surface
                                     ' 100, depth 12 gives height 88.
-                                    pElevPt.pHeight = CDbl(dZn - dZz)
+                                    pElevPt.pHeight = dZn - dZz
                                 ElseIf sRecordType = "Thickness" Then 'Thickness
                                     ' Thickness stacks downward from the previous result. Example:
                                     ' surface 100 with thicknesses 5 then 10 gives 95 then 85.
-                                    pElevPt.pHeight = CDbl(dZprev - dZz)
+                                    pElevPt.pHeight = dZprev - dZz
                                     dZprev = pElevPt.pHeight
                                 End If
                         End Select

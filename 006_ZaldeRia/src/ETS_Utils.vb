@@ -150,14 +150,14 @@ Module ETS_Utils
         Dim factor As Double
 
         Select Case sOutUnits
-            Case "Acres" : factor = CDbl(0.00024710538)
-            Case "Square Kilometers" : factor = CDbl(0.000001)
-            Case "Square Meters" : factor = CDbl(1.0)
-            Case "Square Miles" : factor = CDbl(0.0000003861022)
-            Case "Square Yards" : factor = CDbl(1.19599)
-            Case "Square Feet" : factor = CDbl(10.76391)
-            Case "Hectares" : factor = CDbl(0.0001)
-            Case Else : factor = CDbl(1.0)
+            Case "Acres" : factor = 0.00024710538
+            Case "Square Kilometers" : factor = 0.000001
+            Case "Square Meters" : factor = 1.0
+            Case "Square Miles" : factor = 0.0000003861022
+            Case "Square Yards" : factor = 1.19599
+            Case "Square Feet" : factor = 10.76391
+            Case "Hectares" : factor = 0.0001
+            Case Else : factor = 1.0
         End Select
 
         ET_ConvertArea = dAreaMeters * factor
@@ -170,14 +170,14 @@ Module ETS_Utils
     Friend Function ET_ConvertLength(ByRef dLengthMeters As Double, ByRef sOutUnits As String) As Double
         Dim factor As Double
         Select Case sOutUnits
-            Case "Kilometers" : factor = CDbl(0.001)
-            Case "Centimeters" : factor = CDbl(100)
-            Case "Millimeters" : factor = CDbl(1000)
-            Case "Miles" : factor = CDbl(0.00062137119)
-            Case "Yards" : factor = CDbl(1.0936133)
-            Case "Feet" : factor = CDbl(3.2808399)
-            Case "Inches" : factor = CDbl(39.370079)
-            Case Else : factor = CDbl(1.0)
+            Case "Kilometers" : factor = 0.001
+            Case "Centimeters" : factor = 100
+            Case "Millimeters" : factor = 1000
+            Case "Miles" : factor = 0.00062137119
+            Case "Yards" : factor = 1.0936133
+            Case "Feet" : factor = 3.2808399
+            Case "Inches" : factor = 39.370079
+            Case Else : factor = 1.0
         End Select
 
         ET_ConvertLength = dLengthMeters * factor

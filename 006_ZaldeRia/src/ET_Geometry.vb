@@ -312,22 +312,22 @@ Module ET_Geometry
                 Pp(I) = New ETPoint(0.0#, 0.0#)
             Next I
             '  Spline from nodes 1 to N'
-            h = CDbl(1.0# / CDbl(NPI - 1))
-            ZS = CDbl(Z * h)
-            alpha = CDbl(1.0# / h - Z / Sinh(ZS))
-            beta = CDbl(Z * 2.0# * Cosh(ZS) / Sinh(ZS) - 2.0# / h)
+            h = 1.0# / CDbl(NPI - 1)
+            ZS = Z * h
+            alpha = 1.0# / h - Z / Sinh(ZS)
+            beta = Z * 2.0# * Cosh(ZS) / Sinh(ZS) - 2.0# / h
             For I = 1 To NPI - 2
                 a(I) = alpha
                 d(I) = beta
                 e(I) = alpha
             Next I
-            M = CDbl(Z * Z / h)
+            M = Z * Z / h
             For I = 1 To NPI - 2
                 f = New ETPoint()
                 ' The right-hand side is the second difference scaled by Z^2/h. Example: X values
                 ' 0, 1, 4 give 2 * M.
-                f.X = CDbl((Pi(I + 1).X - 2.0 * Pi(I).X + Pi(I - 1).X) * M)
-                f.Y = CDbl((Pi(I + 1).Y - 2.0 * Pi(I).Y + Pi(I - 1).Y) * M)
+                f.X = (Pi(I + 1).X - 2.0 * Pi(I).X + Pi(I - 1).X) * M
+                f.Y = (Pi(I + 1).Y - 2.0 * Pi(I).Y + Pi(I - 1).Y) * M
                 ff(I) = f
             Next I
             ET_TriDiag(a, d, e, ff, Pp, NPI - 2)

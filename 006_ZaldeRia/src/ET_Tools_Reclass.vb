@@ -70,7 +70,7 @@ Public Class ETS_DrawVisTarget
         Catch ex As Exception
             MsgBox("Error in ETS_DrawVisTarget_OnClick Error:" + ex.Message)
         Finally
-            ETCommon.ET_ReleaseObject(CObj(pMxDoc))
+            ETCommon.ET_ReleaseObject(pMxDoc)
         End Try
 
         My.ArcMap.Application.CurrentTool = Nothing
@@ -107,8 +107,8 @@ Public Class ETS_DrawVisTarget
         Catch ex As Exception
             MsgBox("Error in ETS_DrawVisTarget_OnMouseDown Error:" + ex.Message)
         Finally
-            ETCommon.ET_ReleaseObject(CObj(pMxDoc))
-            ETCommon.ET_ReleaseObject(CObj(pMap))
+            ETCommon.ET_ReleaseObject(pMxDoc)
+            ETCommon.ET_ReleaseObject(pMap)
         End Try
     End Sub
 End Class
@@ -297,8 +297,8 @@ Public Class ETS_FlowTrace
         Finally
             ' Finally runs on every Return above as well, so these releases happen on each
             ' exit path.
-            ETCommon.ET_ReleaseObject(CObj(pMxDoc))
-            ETCommon.ET_ReleaseObject(CObj(pMap))
+            ETCommon.ET_ReleaseObject(pMxDoc)
+            ETCommon.ET_ReleaseObject(pMap)
         End Try
     End Sub
 End Class
@@ -356,7 +356,7 @@ Public Class ETS_PointOnSurface
         Catch ex As Exception
             MsgBox("Error in ETS_ProfileGraphic_OnClick Error:" + ex.Message)
         Finally
-            ETCommon.ET_ReleaseObject(CObj(pMxDoc))
+            ETCommon.ET_ReleaseObject(pMxDoc)
         End Try
 
         My.ArcMap.Application.CurrentTool = Nothing
@@ -471,8 +471,8 @@ Public Class ETS_PointOnSurface
         Catch ex As Exception
             MsgBox("Error in ETS_PointOnSurface_OnMouseDown Error:" + ex.Message)
         Finally
-            ETCommon.ET_ReleaseObject(CObj(pMxDoc))
-            ETCommon.ET_ReleaseObject(CObj(pMap))
+            ETCommon.ET_ReleaseObject(pMxDoc)
+            ETCommon.ET_ReleaseObject(pMap)
         End Try
     End Sub
 

@@ -165,9 +165,7 @@ Public Class frmETS_AddLayer
     End Sub
 
     Private Sub txtBuffer_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles txtBuffer.KeyPress
-        Dim textboxSender As TextBox = DirectCast(sender, TextBox)
-        Dim cfrmtTextBox As System.Windows.Forms.TextBox = DirectCast(textboxSender, System.Windows.Forms.TextBox)
-        e.Handled = ET_CheckNumber(cfrmtTextBox, e.KeyChar, False)
+        e.Handled = ET_CheckNumber(DirectCast(sender, TextBox), e.KeyChar, False)
     End Sub
     Private Sub ValidatePage1()
         If cmbLay.SelectedIndex < 0 Then

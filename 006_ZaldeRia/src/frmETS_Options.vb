@@ -644,7 +644,7 @@ Public Class frmETS_Options
             keyAscii = e.KeyChar
             ' A True result from ET_CheckNumber marks the key handled, which discards the typed
             ' character.
-            e.Handled = CBool(ET_CheckNumber(txtBox, keyAscii, False))
+            e.Handled = ET_CheckNumber(txtBox, keyAscii, False)
 
         Catch ex As Exception
 
@@ -657,7 +657,7 @@ Public Class frmETS_Options
             txtBox = DirectCast(sender, TextBox)
             keyAscii = e.KeyChar
             'apply check number function to prevent user from entering letters and what not
-            e.Handled = CBool(ET_CheckNumber(txtBox, keyAscii, False))
+            e.Handled = ET_CheckNumber(txtBox, keyAscii, False)
         Catch ex As Exception
         End Try
     End Sub
@@ -668,7 +668,7 @@ Public Class frmETS_Options
 
             txtBox = DirectCast(sender, TextBox)
             keyAscii = e.KeyChar
-            e.Handled = CBool(ET_CheckNumber(txtBox, keyAscii, False))
+            e.Handled = ET_CheckNumber(txtBox, keyAscii, False)
 
         Catch ex As Exception
 
@@ -682,7 +682,7 @@ Public Class frmETS_Options
 
             txtBox = DirectCast(sender, TextBox)
             keyAscii = e.KeyChar
-            e.Handled = CBool(ET_CheckNumber(txtBox, keyAscii, False))
+            e.Handled = ET_CheckNumber(txtBox, keyAscii, False)
 
         Catch ex As Exception
 
@@ -696,7 +696,7 @@ Public Class frmETS_Options
 
             txtBox = DirectCast(sender, TextBox)
             keyAscii = e.KeyChar
-            e.Handled = CBool(ET_CheckNumber(txtBox, keyAscii, False))
+            e.Handled = ET_CheckNumber(txtBox, keyAscii, False)
 
         Catch ex As Exception
 
@@ -710,7 +710,7 @@ Public Class frmETS_Options
 
             txtBox = DirectCast(sender, TextBox)
             keyAscii = e.KeyChar
-            e.Handled = CBool(ET_CheckNumber(txtBox, keyAscii, False))
+            e.Handled = ET_CheckNumber(txtBox, keyAscii, False)
 
         Catch ex As Exception
 
@@ -727,7 +727,7 @@ Public Class frmETS_Options
 
             txtBox = DirectCast(sender, TextBox)
             keyAscii = e.KeyChar
-            e.Handled = CBool(ET_CheckNumber(txtBox, keyAscii, False))
+            e.Handled = ET_CheckNumber(txtBox, keyAscii, False)
 
         Catch ex As Exception
 

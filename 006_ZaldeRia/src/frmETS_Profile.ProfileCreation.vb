@@ -313,7 +313,7 @@ Partial Public Class frmETS_Profile
                             tProf.pointList = lpoint
 
                             ' Get updated information.
-                            tProf.MinStationing = CType(0, Double)
+                            tProf.MinStationing = 0.0
                             tProf.MaxStationing = pPolyline.Length
                             ' Min is set above max, so the height range holds no real value.
                             tProf.MinHeight = 999999999.0
@@ -464,9 +464,9 @@ Partial Public Class frmETS_Profile
 
                 ' Stop all animation, delete animtion line from map and unload animation toolbar.
                 animStop = True
-                routePosition = CType(0, Double)
-                routeCrossSecLength = CType(0, Double)
-                routeCrossSecStep = CType(0, Double)
+                routePosition = 0.0
+                routeCrossSecLength = 0.0
+                routeCrossSecStep = 0.0
                 aniToolbar.Visible = False
                 routePolyline = Nothing
 
@@ -599,7 +599,7 @@ Partial Public Class frmETS_Profile
 
             ' Resize the chartControl according to the toc visibility,
             If _tocVisible = True Then
-                Dim TOCWidth As Integer = CType(tlvTOC.Width, Integer)
+                Dim TOCWidth As Integer = tlvTOC.Width
 
                 ' Resize the control to make sure that everything supposed to fit is visible.
                 cControl.Location = New System.Drawing.Point(TOCWidth, 25)
@@ -635,7 +635,7 @@ Partial Public Class frmETS_Profile
             If cControl IsNot Nothing Then
                 ' Resize the chartControl according to the toc visibility,
                 If _tocVisible = True Then
-                    Dim TOCWidth As Integer = CType(tlvTOC.Width, Integer)
+                    Dim TOCWidth As Integer = tlvTOC.Width
 
                     ' Resize the control to make sure that everything supposed to fit is visible.
                     cControl.Location = New System.Drawing.Point(TOCWidth, 25)

@@ -583,7 +583,7 @@ Public Class Symbol
 
                 Dim grPath As New Drawing2D.GraphicsPath()
                 Dim pList As New List(Of Drawing.PointF), pCoord As Drawing.PointF
-                Dim pMode As Integer = CInt(Me._labelPosition \ 10)
+                Dim pMode As Integer = Me._labelPosition \ 10
                 '------------------------------------------------------------------------------add symbols to path
                 For Each hPoint As sInter In symPoints
                     If (pMode = 0) Then

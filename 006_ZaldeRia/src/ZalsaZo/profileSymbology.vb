@@ -154,7 +154,7 @@ Public Class profileSymbology
                         Dim drawBar As Boolean = True
                         If pHeight <> 0 Then
                             rect = New RectangleF((grPath.PathPoints(0).X - barWidth / 2), grPath.PathPoints(0).Y, _
-                                                    barWidth, CSng(pHeight))
+                                                    barWidth, pHeight)
                         ElseIf pointRecord.pHeight = -1000000000 And pointRecord.bHeight = -1000000000 Then
                             rect = New RectangleF((grPath.PathPoints(0).X - barWidth / 2), (grPath.PathPoints(0).Y - barWidth / 2), barWidth, barWidth)
                         Else 'Probably points coincide
