@@ -322,7 +322,7 @@ Module ETSProfiles
                     ' A vertex without Z gets -1E+09 and is left out of the height range.
                     pProfPt.Height = -1.0E+09
                 End If
-                pProfPt.Type = 1
+                pProfPt.Type = ZaldeRia.ZalsaZo.profPointType.ptVertice
                 pProfList.Add(pProfPt)
                 If pProfPt.Height <> -1.0E+09 Then
                     If pProfPt.Height < dMinHeight Then

@@ -169,10 +169,8 @@ Module ProfileSupport
         'Purpose:   Calculate the degree angle from x-axis between points [line] 0 and 1
         '           Can return angle in degrees as Polar or Bearing form
         Dim dAngle, a, b, c As Double
-        Dim pi As Double
         Dim v1 As dVertex
         Dim v2 As dVertex
-        pi = ((4 * Math.Atan(1)))
         Try
             'get distance x and y from p0 to p1
             v1 = p0
@@ -187,7 +185,7 @@ Module ProfileSupport
             If (v2.x * v2.y) > 0 Then
                 ' Atan of the absolute slope gives the reference angle from 0 to 90, which each
                 ' branch places in its quadrant. x is nonzero here because the product is nonzero.
-                a = Math.Atan(Math.Abs(v2.y / v2.x)) * (180 / pi)
+                a = Math.Atan(Math.Abs(v2.y / v2.x)) * (180 / Math.PI)
                 If bPolar Then
                     If v2.y > 0 Then
                         dAngle = a
@@ -203,7 +201,7 @@ Module ProfileSupport
                 End If
             ElseIf (v2.x * v2.y) < 0 Then
                 'If the angle lies in the second or fourth quadrant, use addition
-                a = Math.Atan(Math.Abs(v2.y / v2.x)) * (180 / pi)
+                a = Math.Atan(Math.Abs(v2.y / v2.x)) * (180 / Math.PI)
                 If bPolar Then
                     If v2.y > 0 Then
                         dAngle = 180 - a

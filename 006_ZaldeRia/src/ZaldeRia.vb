@@ -513,13 +513,13 @@ Public Class ETS_PolygonOnSurface
                 pFeatureBuf.Shape = pProfilePoly
                 pInsertCursor.InsertFeature(pFeatureBuf)
                 m_pEditor.StopOperation("Digitize Polyline Interpolate Z from surface.")
-                pInvalidArea.Invalidate(-2)
+                pInvalidArea.Invalidate(esriScreenCache.esriAllScreenCaches)
             Else
                 pInvalidArea = New InvalidArea
                 pInvalidArea.Display = m_pActiveView.ScreenDisplay
                 pInvalidArea.Add(pProfilePoly)
                 Call ETS_DrawPolygonGraphic(pProfilePoly, "ETSGraphicZ")
-                pInvalidArea.Invalidate(-2)
+                pInvalidArea.Invalidate(esriScreenCache.esriAllScreenCaches)
             End If
 
 

@@ -197,9 +197,9 @@ Public Class frmETS_InterLineOptions
             If chkLabels.Checked = True Then
                 ' Any non-zero value reads back as visible, so 8 is just the value written for
                 ' "on".
-                workProfile.symbol.labelVisible = 8
+                workProfile.symbol.labelVisible = ShowFieldValues.symbol
             Else
-                workProfile.symbol.labelVisible = 0
+                workProfile.symbol.labelVisible = ShowFieldValues.none
             End If
             ' Label Position
             Dim LabelPosition As Integer

@@ -263,9 +263,9 @@ Public Class frmETS_InterPointOptions
             Me.workProfile.symbol.labelBackground = btnLabelBack.BackColor
             Me.workProfile.symbol.labelBorder = btnLabelLine.BackColor
             If chkLabels.Checked Then
-                Me.workProfile.symbol.labelVisible = 8
+                Me.workProfile.symbol.labelVisible = ShowFieldValues.symbol
             Else
-                Me.workProfile.symbol.labelVisible = 0
+                Me.workProfile.symbol.labelVisible = ShowFieldValues.none
             End If
 
             ' If no option is checked, labelPosition keeps its previous value.

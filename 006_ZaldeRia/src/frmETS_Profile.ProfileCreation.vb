@@ -583,9 +583,9 @@ Partial Public Class frmETS_Profile
             Dim pApp As IApplication
             pApp = ETHelperFunctions.m_App
 
-            ' -8 is GWL_HWNDPARENT. It makes the ArcMap window the owner of this form, so the form
+            ' GWL_HWNDPARENT makes the ArcMap window the owner of this form, so the form
             ' stays above it. The previous owner handle is returned into ArcMaphWnd.
-            ArcMaphWnd = SetWindowLong(Me.Handle.ToInt32, -8, pApp.hWnd)
+            ArcMaphWnd = SetWindowLong(Me.Handle.ToInt32, GWL_HWNDPARENT, pApp.hWnd)
 
         Catch ex As Exception
             Dim strError As String = ex.Message & ETCommon.ET_GetVerString() : Dim strRoutineName As String = Me.Name & ":frmETSProfile_Load" : ET_WriteLogEntry(strError, strRoutineName, False)

@@ -387,7 +387,7 @@ Public Class frmETS_ProfileOnView
             End If
 
             'Create perpendicular offset line
-            If (enumProfilePt.Type And 1) = 1 Then
+            If (enumProfilePt.Type And profPointType.ptVertice) = profPointType.ptVertice Then
 
               'Add the perp line to the end of the line array
               _profileVertices.Add(pVertLine)
@@ -430,7 +430,7 @@ Public Class frmETS_ProfileOnView
 
           Else
 
-            If (enumProfilePt.Type And 1) = 1 Then
+            If (enumProfilePt.Type And profPointType.ptVertice) = profPointType.ptVertice Then
 
               'Only occurs at bends - no pass determined
               'Add pProfilePt to pLine

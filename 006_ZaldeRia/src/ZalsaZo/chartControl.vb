@@ -593,7 +593,7 @@ Public Class chartControl
                     sym = New Symbol(symbolType.Circle, profileHelper.GetRandomColor)
                     sym.Size = 4
                     sym.Border = New BaseLine(Color.Black, 1, True)
-                    sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, 0)
+                    sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, LinearGradientMode.Horizontal)
                     sym.pointVisible = ShowFieldValues.profileValue
                     sym.labelFont = New Font("Arial", 8)
                     sym.labelColor = Color.Red
@@ -607,9 +607,9 @@ Public Class chartControl
                     sym.visible = False
                     If p.Type = "Point" Then
                         'Since this is a points profile, no need for lines
-                        sym.pointVisible = 8
-                        sym.labelVisible = 0
-                        sym.verticalVisible = 0
+                        sym.pointVisible = ShowFieldValues.symbol
+                        sym.labelVisible = ShowFieldValues.none
+                        sym.verticalVisible = ShowFieldValues.none
                     End If
                     ps = New profileSymbology(pName, line, fill)
                     ps.Type = "Surface"
@@ -901,7 +901,7 @@ Public Class chartControl
                         sym = New Symbol(symbolType.Circle, profileHelper.GetRandomColor)
                         sym.Size = 4
                         sym.Border = New BaseLine(Color.Black, 1, True)
-                        sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, 0)
+                        sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, LinearGradientMode.Horizontal)
                         sym.pointVisible = ShowFieldValues.profileValue
                         sym.labelFont = New Font("Arial", 8)
                         sym.labelColor = Color.Red
@@ -955,7 +955,7 @@ Public Class chartControl
                             fill = New Fill(profileHelper.GetRandomColor)
                             sym.Size = 4
                             sym.Border = New BaseLine(Color.Black, 1, True)
-                            sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, 0)
+                            sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, LinearGradientMode.Horizontal)
                             sym.pointVisible = ShowFieldValues.symbol
                             sym.labelFont = New Font("Arial", 8)
                             sym.labelColor = Color.Red
@@ -981,7 +981,7 @@ Public Class chartControl
                             sym = New Symbol(symbolType.Circle, profileHelper.GetRandomColor)
                             sym.Size = 4
                             sym.Border = New BaseLine(Color.Black, 1, True)
-                            sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, 0)
+                            sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, LinearGradientMode.Horizontal)
                             sym.pointVisible = ShowFieldValues.profileValue
                             sym.labelFont = New Font("Arial", 8)
                             sym.labelColor = Color.Red
@@ -1006,7 +1006,7 @@ Public Class chartControl
                             Dim sym As Symbol = New Symbol(symbolType.Circle, profileHelper.GetRandomColor)
                             sym.Size = 4
                             sym.Border = New BaseLine(Color.Black, 1, True)
-                            sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, 0)
+                            sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, LinearGradientMode.Horizontal)
                             sym.pointVisible = ShowFieldValues.profileValue
                             sym.labelFont = New Font("Arial", 8)
                             sym.labelColor = Color.Red
@@ -1059,7 +1059,7 @@ Public Class chartControl
                         Dim sym As Symbol = New Symbol(symbolType.Circle, profileHelper.GetRandomColor)
                         sym.Size = 4
                         sym.Border = New BaseLine(Color.Black, 1, True)
-                        sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, 0)
+                        sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, LinearGradientMode.Horizontal)
                         sym.pointVisible = ShowFieldValues.profileValue
                         sym.labelFont = New Font("Arial", 8)
                         sym.labelColor = Color.Red
@@ -1671,7 +1671,7 @@ Public Class chartControl
                 mySymbol = New Symbol(symbolType.Circle, profileHelper.GetRandomColor)
                 mySymbol.Size = 4
                 mySymbol.Border = New BaseLine(Color.Black, 1, True)
-                mySymbol.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, 0)
+                mySymbol.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, LinearGradientMode.Horizontal)
                 mySymbol.pointVisible = ShowFieldValues.profileValue
                 mySymbol.labelFont = New Font("Arial", 8)
                 mySymbol.labelColor = Color.Red
