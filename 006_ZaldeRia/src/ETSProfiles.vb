@@ -320,11 +320,11 @@ Module ETSProfiles
                     pProfPt.Height = CSng(pPoint.Z)
                 Else
                     ' A vertex without Z gets -1E+09 and is left out of the height range.
-                    pProfPt.Height = -1.0E+09
+                    pProfPt.Height = dNoData
                 End If
                 pProfPt.Type = ZaldeRia.ZalsaZo.profPointType.ptVertice
                 pProfList.Add(pProfPt)
-                If pProfPt.Height <> -1.0E+09 Then
+                If pProfPt.Height <> dNoData Then
                     If pProfPt.Height < dMinHeight Then
                         dMinHeight = pProfPt.Height
                     End If
@@ -762,7 +762,7 @@ Module ETSProfiles
                 ' fields to support a generalized approach for this, rather than multiple hard-coded 
                 ' fields like ET_SWL_BASE etc.
 
-                If Not dZn = -1 * 10 ^ 9 Then
+                If Not dZn = dNoData Then
                     'pPoint has Z value
                     dZprev = dZn
 
@@ -913,8 +913,8 @@ Module ETSProfiles
                     pProfPt1.Station = CSng(pLengths)
                     pProfPt1.Description = pFeature.Value(iFld).ToString
                     pProfPt1.pCategory = "NoData"
-                    pProfPt1.pHeight = CSng(-1 * 10 ^ 9)
-                    pProfPt1.bHeight = CSng(-1 * 10 ^ 9)
+                    pProfPt1.pHeight = dNoData
+                    pProfPt1.bHeight = dNoData
                     pProfList.Add(pProfPt1)
 
                 End If
@@ -1039,7 +1039,7 @@ NextPoint:
                 Else
                     currP = pPoint
                     With currP
-                        If Not ((.Height = -1.0E+09) Or (prevP.Height = -1.0E+09)) Then
+                        If Not ((.Height = dNoData) Or (prevP.Height = dNoData)) Then
                             ' interpolate
                             Dim dZ As Double = ((.Height - prevP.Height) / (.Station - prevP.Station))
                             ' Linear interpolation between the neighbouring profile points.
@@ -1047,7 +1047,7 @@ NextPoint:
                             dY = CSng(dZ * (station - prevP.Station) + prevP.Height)
                             Exit For
                         Else
-                            dY = -1.0E+09
+                            dY = dNoData
                             Exit For
                         End If
                     End With
@@ -1095,13 +1095,13 @@ NextPoint:
                 Else
                     currP = pPoint
                     With currP
-                        If Not ((.Height = -1.0E+09) Or (prevP.Height = -1.0E+09)) Then
+                        If Not ((.Height = dNoData) Or (prevP.Height = dNoData)) Then
                             ' interpolate
                             Dim dZ As Double = ((.Height - prevP.Height) / (.Station - prevP.Station))
                             startY = CSng(dZ * (startStation - prevP.Station) + prevP.Height)
                             Exit For
                         Else
-                            startY = -1.0E+09
+                            startY = dNoData
                             Exit For
                         End If
                     End With
@@ -1119,13 +1119,13 @@ NextPoint:
                 Else
                     currP = pPoint
                     With currP
-                        If Not ((.Height = -1.0E+09) Or (prevP.Height = -1.0E+09)) Then
+                        If Not ((.Height = dNoData) Or (prevP.Height = dNoData)) Then
                             Dim dZ As Double = ((.Height - prevP.Height) / (.Station - prevP.Station))
                             endY = CSng(dZ * (endStation - prevP.Station) + prevP.Height)
                             bEndFound = True
                             Exit For
                         Else
-                            endY = -1.0E+09
+                            endY = dNoData
                             bEndFound = True
                             Exit For
                         End If
@@ -1792,7 +1792,7 @@ NextPoint:
                 ' A NaN height is stored as the -1E+09 no-data value. Vertices with that value do
                 ' not move dYMin1 or dYMax1.
                 If Double.IsNaN(dZn) Then
-                    dZn = -1.0E+09
+                    dZn = dNoData
                 End If
                 If j = 0 Then
                     dStation = 0.0#
@@ -1806,7 +1806,7 @@ NextPoint:
                 aProfileArr(ptNow).station = Math.Round(dStation, 10)
                 aProfileArr(ptNow).height = dZn
                 aProfileArr(ptNow).typ = 1
-                If Not dZn = -1.0E+09 Then
+                If Not dZn = dNoData Then
                     If dZn < dYMin1 Then
                         dYMin1 = dZn
                     End If
@@ -1913,7 +1913,7 @@ NextPoint:
                     aProfileArr(ptNow).station = Math.Round(dStation, 10)
                     dZn = pPoint.Z
                     If Double.IsNaN(dZn) Then
-                        dZn = -1.0E+09
+                        dZn = dNoData
                     End If
                     aProfileArr(ptNow).height = dZn
 
@@ -2006,7 +2006,7 @@ NextPoint:
                 aProfileArr(ptCnt).station = Math.Round(dStation, 10)
                 aProfileArr(ptCnt).height = dZn
                 aProfileArr(ptCnt).typ = 1
-                If Not dZn = -1.0E+09 Then
+                If Not dZn = dNoData Then
                     If dZn < dYMin1 Then
                         dYMin1 = dZn
                     End If
@@ -2038,7 +2038,7 @@ NextPoint:
                     aProfileArr(ptCnt).station = dTestLen
                     aProfileArr(ptCnt).height = dZn
                     aProfileArr(ptCnt).typ = 0
-                    If Not dZn = -1.0E+09 Then
+                    If Not dZn = dNoData Then
                         If dZn < dYMin1 Then
                             dYMin1 = dZn
                         End If
@@ -2130,7 +2130,7 @@ NextPoint:
                 aProfileArr(ptCnt).station = Math.Round(dStation, 10)
                 aProfileArr(ptCnt).height = dZn
                 aProfileArr(ptCnt).typ = 1
-                If Not dZn = -1.0E+09 Then
+                If Not dZn = dNoData Then
                     If dZn < dYMin1 Then
                         dYMin1 = dZn
                     End If
@@ -2163,7 +2163,7 @@ NextPoint:
                     aProfileArr(ptCnt).station = dTestLen
                     aProfileArr(ptCnt).height = dZn
                     aProfileArr(ptCnt).typ = 0
-                    If Not dZn = -1.0E+09 Then
+                    If Not dZn = dNoData Then
                         If dZn < dYMin1 Then
                             dYMin1 = dZn
                         End If
@@ -2583,7 +2583,7 @@ NextPoint:
                     If Not ptFound.ContainsKey(i) Then
                         'add this point in
                         pPoint = pPC2.Point(i)
-                        dZn = -1.0E+09
+                        dZn = dNoData
                         pPl.QueryPointAndDistance(ESRI.ArcGIS.Geometry.esriSegmentExtension.esriNoExtension, pPoint, False, pPtZed, dStation, dDist, bRight)
                         dStation = Math.Round(dStation, 10)
                         aProfileArr(iSeqNo).station = dStation
@@ -2633,7 +2633,7 @@ NextPoint:
             ETS_GetTinPointValue = dUnknown
             Exit Function
         Catch ex As Exception
-            ETS_GetTinPointValue = -1.0E+09
+            ETS_GetTinPointValue = dNoData
             Exit Function
         End Try
     End Function
@@ -2651,13 +2651,13 @@ NextPoint:
             Dim dDblValue As String
             dDblValue = pRaster.GetPixelValue(0, iCol, iRow)
             If dDblValue = "" Then
-                ETS_GetRasterPointValue = -1.0E+09
+                ETS_GetRasterPointValue = dNoData
             Else
                 ETS_GetRasterPointValue = CDbl(dDblValue)
             End If
             Exit Function
         Catch ex As Exception
-            ETS_GetRasterPointValue = -1.0E+09
+            ETS_GetRasterPointValue = dNoData
             Exit Function
         End Try
     End Function
@@ -2693,7 +2693,7 @@ NextPoint:
 
             cntIn = pFC.FeatureCount(pSFilter)
             If cntIn = 0 Then
-                ETS_GetETTinPointValue = -1 * 10 ^ 9
+                ETS_GetETTinPointValue = dNoData
                 Exit Function
             ElseIf cntIn = 1 Then
                 pFeatCurse = pFC.Search(pSFilter, False)
@@ -2705,7 +2705,7 @@ NextPoint:
                     ETS_GetETTinPointValue = dZValue
                     Exit Function
                 Else
-                    ETS_GetETTinPointValue = -1 * 10 ^ 9
+                    ETS_GetETTinPointValue = dNoData
                     Exit Function
                 End If
 
@@ -2734,7 +2734,7 @@ NextPoint:
             End If
             Exit Function
         Catch ex As Exception
-            ETS_GetETTinPointValue = -1 * 10 ^ 9
+            ETS_GetETTinPointValue = dNoData
             Exit Function
         End Try
     End Function

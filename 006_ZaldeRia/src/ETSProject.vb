@@ -1357,7 +1357,7 @@ Module ETSProject
                                         ' pHeight 15), (-1000000000, 20) and (12, 8) give
                                         ' MinHeight 8 and MaxHeight 15, and the second point is
                                         ' ignored.
-                                        If elev.pHeight <> -1000000000 And elev.bHeight <> -1000000000 Then
+                                        If elev.pHeight <> dNoData And elev.bHeight <> dNoData Then
                                             jValue = Math.Min(elev.bHeight, elev.pHeight)
                                             iValue = Math.Max(elev.bHeight, elev.pHeight)
                                             If jValue < bValue Then
@@ -1375,19 +1375,19 @@ Module ETSProject
                                     If bValue <> 999999999 Then
                                         pPoint.MinHeight = bValue
                                     Else
-                                        pPoint.MinHeight = -1000000000
+                                        pPoint.MinHeight = dNoData
                                     End If
 
                                     If pValue <> -999999999 Then
                                         pPoint.MaxHeight = pValue
                                     Else
-                                        pPoint.MaxHeight = -1000000000
+                                        pPoint.MaxHeight = dNoData
                                     End If
                                 Else
                                     ' An empty point list gets the same marker for both heights as
                                     ' a list where every point was skipped.
-                                    pPoint.MinHeight = -1000000000
-                                    pPoint.MaxHeight = -1000000000
+                                    pPoint.MinHeight = dNoData
+                                    pPoint.MaxHeight = dNoData
                                 End If
                                 '-------------------------------
 

@@ -154,7 +154,7 @@ Public Class ETS_DrawVisLine
             ' The observer elevation comes from sVisibilitySurface. The -1000000000.0 no-data
             ' result leaves the shared points and symbols as they were.
             elevZ = ETS_GetPointZValue(ETSDeclarations.sVisibilitySurface, m_pVisObserver)
-            If elevZ = -1000000000.0 Then
+            If elevZ = dNoData Then
                 MsgBox("Observer point has NO DATA elevation", MsgBoxStyle.Critical)
                 Exit Sub
             End If

@@ -92,7 +92,7 @@ Public Class ETS_DrawVisObserver
             ' The elevation is sampled from the surface chosen in the surface combo. A result of
             ' -1000000000.0 means no data, and the observer is then left unchanged.
             elev = ETS_GetPointZValue(ETSDeclarations.sVisibilitySurface, clickPoint)
-            If elev = -1000000000.0 Then
+            If elev = dNoData Then
                 MsgBox("Observer point has NO DATA elevation", MsgBoxStyle.Critical)
                 Exit Sub
             End If

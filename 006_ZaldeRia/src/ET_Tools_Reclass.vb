@@ -418,7 +418,7 @@ Public Class ETS_PointOnSurface
             Dim dZ As Double = ETSProfiles.ETS_GetPointZValue(ETSDeclarations.sVisibilitySurface, pMapPoint)
             ' ETS_GetPointZValue reports NoData as exactly -1000000000.0. Any other value,
             ' including 0 or a negative height, is taken as a real elevation.
-            If dZ = -1000000000.0 Then
+            If dZ = dNoData Then
                 MsgBox("Point has NO DATA elevation", MsgBoxStyle.Critical)
                 Return
             End If

@@ -95,7 +95,7 @@ Public Class frmETS_OpenProject
                                 zValue = ETSProfiles.ETS_GetPointZValue(layerName, ETSDeclarations.pVisibilityObserver)
                                 ' The NoData sentinel is compared exactly, so ETS_GetPointZValue
                                 ' must return this exact value.
-                                If zValue = -1000000000.0 Then ' NoData point, can't do line of sight
+                                If zValue = dNoData Then ' NoData point, can't do line of sight
                                     Me.labMessage.Text = "The observer point has NoData value on surface " & layerName & ".  Line of sight can not be calculated."
                                     Me.btnSave.Enabled = False
                                 Else

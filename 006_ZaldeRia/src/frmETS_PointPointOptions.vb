@@ -350,7 +350,7 @@ Public Class frmETS_PointPointOptions
                     For Each sPt As ZalsaZo.sPoint In pcSPointList
                         ' A point counts only if both heights are present. For example, heights
                         ' (120, 100) and (95, 110) give a range of 95 to 120.
-                        If sPt.pHeight <> -10 ^ 9 And sPt.bHeight <> -10 ^ 9 Then
+                        If sPt.pHeight <> dNoData And sPt.bHeight <> dNoData Then
                             gMin = Math.Min(sPt.bHeight, sPt.pHeight)
                             gMax = Math.Max(sPt.bHeight, sPt.pHeight)
                             If gMin < minHeight Then minHeight = gMin
@@ -362,16 +362,16 @@ Public Class frmETS_PointPointOptions
                     If minHeight <> 999999999.0 Then
                         point.MinHeight = minHeight
                     Else
-                        point.MinHeight = -10 ^ 9
+                        point.MinHeight = dNoData
                     End If
                     If maxHeight <> -999999999.0 Then
                         point.MaxHeight = maxHeight
                     Else
-                        point.MaxHeight = -10 ^ 9
+                        point.MaxHeight = dNoData
                     End If
                 Else
-                    point.MinHeight = -10 ^ 9
-                    point.MaxHeight = -10 ^ 9
+                    point.MinHeight = dNoData
+                    point.MaxHeight = dNoData
                 End If
             End If
 

@@ -263,7 +263,7 @@ Partial Public Class frmETS_Profile
                             ' A point is skipped if either of its two heights is the
                             ' no-information value -1000000000. Otherwise both heights count
                             ' toward the range.
-                            If aPoint.pHeight <> -1000000000 And aPoint.bHeight <> -1000000000 Then 'Make sure heights are not the no information value
+                            If aPoint.pHeight <> dNoData And aPoint.bHeight <> dNoData Then 'Make sure heights are not the no information value
                                 tempMinHeight = Math.Min(aPoint.bHeight, aPoint.pHeight)
                                 tempMaxHeight = Math.Max(aPoint.bHeight, aPoint.pHeight)
                                 If tempMinHeight < minHeight Then minHeight = tempMinHeight
@@ -273,16 +273,16 @@ Partial Public Class frmETS_Profile
                         If minHeight <> 999999999 Then
                             objPPoint.MinHeight = minHeight
                         Else
-                            objPPoint.MinHeight = -1000000000
+                            objPPoint.MinHeight = dNoData
                         End If
                         If maxHeight <> -999999999 Then
                             objPPoint.MaxHeight = maxHeight
                         Else
-                            objPPoint.MaxHeight = -1000000000
+                            objPPoint.MaxHeight = dNoData
                         End If
                     Else
-                        objPPoint.MinHeight = -1000000000
-                        objPPoint.MaxHeight = -1000000000
+                        objPPoint.MinHeight = dNoData
+                        objPPoint.MaxHeight = dNoData
                     End If
 
                     addNewProfile(objPPoint)

@@ -302,12 +302,12 @@ Partial Public Class frmETS_Profile
                             ' below. As a Single it is exactly representable (10^9 = 512 x
                             ' 1953125, which fits the 24-bit mantissa), so it still equals the
                             ' Double literal after widening.
-                            point.Height = -1000000000.0F
+                            point.Height = dNoData
                             point.Type = ETEnumerations.pType.Vertex
                             lpoint.Add(point)
 
                             point.Station = pPolyline.Length
-                            point.Height = -1000000000.0F
+                            point.Height = dNoData
                             point.Type = ETEnumerations.pType.Vertex
                             lpoint.Add(point)
                             tProf.pointList = lpoint
@@ -340,12 +340,12 @@ Partial Public Class frmETS_Profile
                             Dim lpoint As New List(Of profPoint)
 
                             point.Station = 0
-                            point.Height = -1000000000.0F
+                            point.Height = dNoData
                             point.Type = ETEnumerations.pType.Vertex
                             lpoint.Add(point)
 
                             point.Station = pPolyline.Length
-                            point.Height = -1000000000.0F
+                            point.Height = dNoData
                             point.Type = ETEnumerations.pType.Vertex
                             lpoint.Add(point)
                             tProf.pointList = lpoint
@@ -419,8 +419,8 @@ Partial Public Class frmETS_Profile
 
                             ' A point counts toward the height range only when both its base and
                             ' point heights differ from the no-height marker.
-                            If pointelement.pHeight <> -1000000000.0 _
-                              And pointelement.bHeight <> -1000000000.0 Then
+                            If pointelement.pHeight <> dNoData _
+                              And pointelement.bHeight <> dNoData Then
 
                                 ' Either height may be the lower one. For example, bHeight 120 and
                                 ' pHeight 95 give pLow 95 and pHigh 120.
@@ -438,7 +438,7 @@ Partial Public Class frmETS_Profile
                             tProf.MinHeight = minHeight
                         Else
 
-                            tProf.MinHeight = -1000000000.0
+                            tProf.MinHeight = dNoData
                         End If
 
                         If maxHeight <> -999999999.0 Then
@@ -446,12 +446,12 @@ Partial Public Class frmETS_Profile
                             tProf.MaxHeight = maxHeight
                         Else
 
-                            tProf.MaxHeight = -1000000000.0
+                            tProf.MaxHeight = dNoData
                         End If
                     Else
 
-                        tProf.MinHeight = -1000000000.0
-                        tProf.MaxHeight = -1000000000.0
+                        tProf.MinHeight = dNoData
+                        tProf.MaxHeight = dNoData
                     End If
 
                 End If

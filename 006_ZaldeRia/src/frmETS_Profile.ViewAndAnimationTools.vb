@@ -468,8 +468,8 @@ Partial Public Class frmETS_Profile
                 ElseIf TypeOf (profile) Is pPoint Then
                     Dim ppointDef As pPoint = profile
                     ' pPoint heights equal to -1000000000 are left out of the range.
-                    If ppointDef.MinHeight <> -1000000000 AndAlso CSng(ppointDef.MinHeight) < minNewHeight Then minNewHeight = CSng(ppointDef.MinHeight)
-                    If ppointDef.MaxHeight <> -1000000000 AndAlso CSng(ppointDef.MaxHeight) > maxNewHeight Then maxNewHeight = CSng(ppointDef.MaxHeight)
+                    If ppointDef.MinHeight <> dNoData AndAlso CSng(ppointDef.MinHeight) < minNewHeight Then minNewHeight = CSng(ppointDef.MinHeight)
+                    If ppointDef.MaxHeight <> dNoData AndAlso CSng(ppointDef.MaxHeight) > maxNewHeight Then maxNewHeight = CSng(ppointDef.MaxHeight)
                 End If
             Next
             If minNewHeight < cControl.minHeight Or maxNewHeight > cControl.maxHeight Then cControl.configAnimationExtent(minNewHeight, maxNewHeight)

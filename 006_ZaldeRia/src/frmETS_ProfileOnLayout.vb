@@ -1172,7 +1172,7 @@ Public Class frmETS_ProfileOnLayout
                 ' reset Y for potential no data
                 Dim dLayoutY As Double
                 ' -1000000000 is the no-data height. Such points are drawn on the chart base.
-                If pNext.Height = -1000000000 Then
+                If pNext.Height = dNoData Then
                     ' no data -- close straight line to bottom of chart and set flag
                     dLayoutY = 0
                     ' A first point with no data has no earlier X to drop from, so it starts on
@@ -1226,7 +1226,7 @@ Public Class frmETS_ProfileOnLayout
                         Dim sLBL As String
                         ' Minimum takes precedence when a point carries both the Minimum and
                         ' Maximum flags.
-                        If pNext.Height = -1000000000 Then
+                        If pNext.Height = dNoData Then
                             sLBL = "No Data"
                         ElseIf (pNext.Type And profPoint.kData.Minimum) = profPoint.kData.Minimum Then
                             sLBL = "Min:" + pNext.Height.ToString(sFormat)
@@ -1374,7 +1374,7 @@ Public Class frmETS_ProfileOnLayout
                         ' convert to layout units
                         Dim dLabelX, dLabelY As Double
                         dLabelX = pLabelPoint.Station / dMapScale
-                        If pLabelPoint.Height = -1000000000 Then
+                        If pLabelPoint.Height = dNoData Then
                             ' no data -- set on bottom of chart
                             dLabelY = 0
                         Else
@@ -1463,7 +1463,7 @@ Public Class frmETS_ProfileOnLayout
                     ' convert to layout units
                     Dim dLayoutX, dLayoutY As Double
                     dLayoutX = ptList(0).X / dMapScale
-                    If ptList(0).Y = -1000000000 Then
+                    If ptList(0).Y = dNoData Then
                         ' no data -- set on bottom of chart
                         dLayoutY = 0
                     Else
@@ -1573,7 +1573,7 @@ Public Class frmETS_ProfileOnLayout
                         ' convert to layout units
                         dLayoutX = pNextF.X / dMapScale
                         ' reset Y for potential no data
-                        If pNextF.Y = -1000000000 Then
+                        If pNextF.Y = dNoData Then
                             ' no data -- close straight line to bottom of chart and set flag
                             If iCount = 0 Then
                                 dLayoutY = 0
@@ -1712,7 +1712,7 @@ Public Class frmETS_ProfileOnLayout
 
                 For Each pNext In tProfile.pointList
                     dLayoutX = pNext.Station / dMapScale
-                    If pNext.pHeight = -1000000000 Then
+                    If pNext.pHeight = dNoData Then
                         ' no data -- set on bottom of chart
                         dLayoutY = 0
                     Else
@@ -1817,13 +1817,13 @@ Public Class frmETS_ProfileOnLayout
                         Dim pPoint As IPoint
                         Dim dLayoutX As Double = pNext.Station / dMapScale
                         Dim dLayoutY As Double
-                        If pNext.pHeight = -1000000000 Then
+                        If pNext.pHeight = dNoData Then
                             dLayoutY = 0
                         Else
                             dLayoutY = (pNext.pHeight - chartBase) * zScale / dMapScale
                         End If
                         Dim dLy2 As Double
-                        If pNext.bHeight = -1000000000 Then
+                        If pNext.bHeight = dNoData Then
                             dLy2 = 0
                         Else
                             dLy2 = (pNext.bHeight - chartBase) * zScale / dMapScale
@@ -1932,13 +1932,13 @@ Public Class frmETS_ProfileOnLayout
                         Dim pPoint As IPoint
                         Dim dLayoutX As Double = pNext.Station / dMapScale
                         Dim dLayoutY As Double
-                        If pNext.pHeight = -1000000000 Then
+                        If pNext.pHeight = dNoData Then
                             dLayoutY = 0
                         Else
                             dLayoutY = (pNext.pHeight - chartBase) * zScale / dMapScale
                         End If
                         Dim dLy2 As Double
-                        If pNext.bHeight = -1000000000 Then
+                        If pNext.bHeight = dNoData Then
                             dLy2 = 0
                         Else
                             dLy2 = (pNext.bHeight - chartBase) * zScale / dMapScale
@@ -2083,7 +2083,7 @@ Public Class frmETS_ProfileOnLayout
                 For Each pPnt As Drawing.PointF In slist
                     Dim pointX As Double = pPnt.X / dMapScale
                     Dim pointY As Double
-                    If pPnt.Y = -1000000000 Then
+                    If pPnt.Y = dNoData Then
                         'close if no data
                         pointY = 0
                     Else

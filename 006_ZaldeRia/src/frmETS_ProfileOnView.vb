@@ -355,7 +355,7 @@ Public Class frmETS_ProfileOnView
           ' The first perpendicular is aimed toward the second vertex of the cross-section.
           pProfilePt = pPtCr.Point(1)
           'Create and add the first vertex viz a perpendicular
-          If enumProfilePt.Height <> -1000000000.0# Then
+          If enumProfilePt.Height <> dNoData Then
             ' Offset is height above base times Z scale, e.g. (120 - 100) * 2 = 40. It is passed
             ' to ET_PerpLine.
             profileVertAngle = (enumProfilePt.Height - _profileBase) * zFactor
@@ -374,7 +374,7 @@ Public Class frmETS_ProfileOnView
           ptNum = 0
         Else
           pProfilePt.PutCoords(startPoint.X, startPoint.Y)
-          If enumProfilePt.Height <> -1000000000.0# Then
+          If enumProfilePt.Height <> dNoData Then
             'Base off of perpendiculars to the last two arbitrary points (pProfilePt and perpPt)
             profileVertAngle = (enumProfilePt.Height - _profileBase) * zFactor
 

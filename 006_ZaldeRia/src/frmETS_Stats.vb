@@ -107,7 +107,7 @@ Public Class frmETS_Stats
 
                     ' A height of -1000000000.0 marks a point with no height data, so it cannot
                     ' seed the elevation range.
-                    If prevPnt.Height <> -1000000000.0 Then
+                    If prevPnt.Height <> dNoData Then
                         zMax = prevPnt.Height
                         zMin = prevPnt.Height
                     Else
@@ -128,7 +128,7 @@ Public Class frmETS_Stats
 
                     ' A segment with a no-data end adds only to the 2D length and the no-data
                     ' length. It never adds to the 3D, uphill, downhill or flat totals.
-                    If Not (prevPnt.Height = -1000000000.0) And Not (crntPnt.Height = -1000000000.0) Then
+                    If Not (prevPnt.Height = dNoData) And Not (crntPnt.Height = dNoData) Then
                         'calculate dist3D from dist2D and height delta
                         dHeigt = crntPnt.Height - prevPnt.Height    'Elevation change
                         dgrs = Math.Atan2(dHeigt, dist2D)           'Get Radians

@@ -259,7 +259,7 @@ Public Class Symbol
                 For Each symPt As sPoint In symPoints
                     ' -1000000000 marks a missing height. Such points are pinned to chartBase so
                     ' every station still yields exactly one path point.
-                    If symPt.pHeight <> -1000000000.0# Then
+                    If symPt.pHeight <> dNoData Then
                         plist.Add(New PointF(symPt.Station, symPt.pHeight))
                     Else
                         plist.Add(New PointF(symPt.Station, chartBase))
@@ -385,7 +385,7 @@ Public Class Symbol
             For Each pCoord In symPoint.grPath.PathPoints
                 ' pCoord is a copy of the path point, so pinning a missing height to chartBase
                 ' changes only the added value, not symPoint's path.
-                If (pCoord.Y = -1000000000.0#) Then pCoord.Y = chartBase
+                If (pCoord.Y = dNoData) Then pCoord.Y = chartBase
                 pList.Add(pCoord)
             Next
             grPath.AddLines(pList.ToArray)
@@ -467,12 +467,12 @@ Public Class Symbol
                 Dim pList1 As New List(Of PointF), pList2 As New List(Of PointF)
                 '---------------------------------------------------------------------------------add symbols to path
                 For Each h As sPoint In symPoints
-                    If h.pHeight <> -1000000000.0# Then
+                    If h.pHeight <> dNoData Then
                         pList1.Add(New PointF(h.Station, h.pHeight))
                     Else
                         pList1.Add(New PointF(h.Station, chartBase))
                     End If
-                    If h.bHeight <> -1000000000.0# Then
+                    If h.bHeight <> dNoData Then
                         pList2.Add(New PointF(h.Station, h.bHeight))
                     Else
                         pList2.Add(New PointF(h.Station, chartBase))
@@ -499,7 +499,7 @@ Public Class Symbol
                             pLabel = symPoints(pID).Description
                             ' A zero gap at a station with a real pHeight has nothing to label and
                             ' is skipped. A missing pHeight is still labelled.
-                            If pY = 0.0 And Not symPoints(pID).pHeight = -1000000000.0# Then
+                            If pY = 0.0 And Not symPoints(pID).pHeight = dNoData Then
                                 Continue For
                             Else
                                 If symPoints(pID).pCategory <> String.Empty Then
@@ -593,7 +593,7 @@ Public Class Symbol
                     ElseIf pMode = 2 Then
                         pCoord = hPoint.grPath.GetLastPoint()
                     End If
-                    If (pCoord.Y = -1000000000.0#) Then pCoord.Y = chartBase
+                    If (pCoord.Y = dNoData) Then pCoord.Y = chartBase
                     pList.Add(pCoord)
                 Next
                 grPath.AddLines(pList.ToArray)
@@ -827,7 +827,7 @@ Public Class Symbol
     Public Sub DrawLabelPoints(ByVal g As Graphics, ByRef symPoints As List(Of profPoint), ByRef trMatrix As Drawing2D.Matrix, ByRef chartBase As Single, ByVal label As String)
         Try
             For Each pp As profPoint In symPoints
-                Dim pts() As PointF = {New PointF(pp.Station, If(pp.Height = -1000000000.0#, chartBase, pp.Height))}
+                Dim pts() As PointF = {New PointF(pp.Station, If(pp.Height = dNoData, chartBase, pp.Height))}
                 trMatrix.TransformPoints(pts)
                 Me.Draw(g, New Point(CInt(pts(0).X), CInt(pts(0).Y)))
                 Me.DrawLabelText(g, pts(0).X, pts(0).Y, If(label = String.Empty, pp.Height.ToString("F" & Me._labelPrecision.ToString), label))

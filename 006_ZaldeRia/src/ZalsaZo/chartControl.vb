@@ -338,7 +338,7 @@ Public Class chartControl
                                 ' Points with this height are no data. They are moved down to the
                                 ' chart base so the filled path drops to the base line across the
                                 ' gap instead of spiking.
-                                If currentPoint.Y = -1000000000.0 Then
+                                If currentPoint.Y = dNoData Then
                                     'We have a gap in the profile, modify the Y points to draw the gap with the base line
                                     If i = 0 Then
                                         ' Move Y to the baseline
@@ -737,11 +737,11 @@ Public Class chartControl
                 If TypeOf pProfile Is pPoint Then
                     pt = pProfile
                     'Check for only useful extents
-                    If pt.MinHeight <> -1000000000.0 Then
+                    If pt.MinHeight <> dNoData Then
                         If pt.MinHeight < _minHeight Then _minHeight = CSng(pt.MinHeight)
                     End If
                     'Check for only useful extents
-                    If pt.MaxHeight <> -1000000000.0 Then
+                    If pt.MaxHeight <> dNoData Then
                         If pt.MaxHeight > _maxHeight Then _maxHeight = CSng(pt.MaxHeight)
                     End If
                 End If
@@ -1298,7 +1298,7 @@ Public Class chartControl
                     Else
                         'The new point is bigger that the identify, interpolate the heights
                         'First make sure that there is data for slope calculation
-                        If p.Height <> -1000000000.0 And prevPoint.Height <> -1000000000.0 Then
+                        If p.Height <> dNoData And prevPoint.Height <> dNoData Then
                             'Calculate the slope of the current segment that will be used
                             ' to find out the elevation that matches the clicked station
                             Dim tmpSlope As Double = (p.Height - prevPoint.Height) / (p.Station - prevPoint.Station)
@@ -1369,7 +1369,7 @@ Public Class chartControl
                                 prevPoint = p
                             ElseIf idPosition = p.Station Then
                                 'Found an exact match
-                                If p.Height <> -1000000000.0 And prevPoint.Height <> -1000000000.0 Then
+                                If p.Height <> dNoData And prevPoint.Height <> dNoData Then
                                     'Calculate the slope of the current segment that will be used
                                     Dim tmpSlope As Double = (p.Height - prevPoint.Height) / (p.Station - prevPoint.Station)
                                     pHeight = p.Height
@@ -1380,7 +1380,7 @@ Public Class chartControl
                             Else
                                 'The new point is bigger that the identify, interpolate the heights
                                 'First make sure that there is data for slope calculation
-                                If p.Height <> -1000000000.0 And prevPoint.Height <> -1000000000.0 Then
+                                If p.Height <> dNoData And prevPoint.Height <> dNoData Then
                                     'Calculate the slope of the current segment that will be used
                                     ' to find out the elevation that matches the clicked station
                                     Dim tmpSlope As Double = (p.Height - prevPoint.Height) / (p.Station - prevPoint.Station)
@@ -1547,7 +1547,7 @@ Public Class chartControl
                 End If
                 If i = 0 Then
                     ' Initialize the observer position
-                    If p.Height = -1000000000.0 Then
+                    If p.Height = dNoData Then
                         ' If the observer point has no data, the sub leaves at once. Any earlier
                         ' visCollection stays as it was and the chart is not refreshed.
                         Exit Sub
@@ -1556,7 +1556,7 @@ Public Class chartControl
                         s = "Visible"
                         terrainSlope = -999999
                     End If
-                ElseIf p.Height = -1000000000.0 Then
+                ElseIf p.Height = dNoData Then
                     yTarget = Me.chartPane.chartBase
                     s = "NoData"
                 Else

@@ -143,8 +143,8 @@ Public Class profileSymbology
                         Dim pHeightTmp, bHeightTmp As Single
                         ' A height of -1000000000 is not drawn at its value; chartBase takes its
                         ' place, so the bar runs to the chart base on that side.
-                        If pointRecord.pHeight <> -1000000000 Then pHeightTmp = pointRecord.pHeight Else pHeightTmp = chartBase
-                        If pointRecord.bHeight <> -1000000000 Then bHeightTmp = pointRecord.bHeight Else bHeightTmp = chartBase
+                        If pointRecord.pHeight <> dNoData Then pHeightTmp = pointRecord.pHeight Else pHeightTmp = chartBase
+                        If pointRecord.bHeight <> dNoData Then bHeightTmp = pointRecord.bHeight Else bHeightTmp = chartBase
                         grPath.AddLine(pointRecord.Station, pHeightTmp, pointRecord.Station, bHeightTmp)
                         grPath.Transform(trMatrix)
                         ' The height is measured after the transform, in drawing units, so the
@@ -155,7 +155,7 @@ Public Class profileSymbology
                         If pHeight <> 0 Then
                             rect = New RectangleF((grPath.PathPoints(0).X - barWidth / 2), grPath.PathPoints(0).Y, _
                                                     barWidth, pHeight)
-                        ElseIf pointRecord.pHeight = -1000000000 And pointRecord.bHeight = -1000000000 Then
+                        ElseIf pointRecord.pHeight = dNoData And pointRecord.bHeight = dNoData Then
                             rect = New RectangleF((grPath.PathPoints(0).X - barWidth / 2), (grPath.PathPoints(0).Y - barWidth / 2), barWidth, barWidth)
                         Else 'Probably points coincide
                             drawBar = False
@@ -205,8 +205,8 @@ Public Class profileSymbology
                     If _line.width > 0 Then
                         Dim grPath As New Drawing2D.GraphicsPath
                         Dim pHeightTmp, bHeightTmp As Single
-                        If pointRecord.pHeight <> -1000000000 Then pHeightTmp = pointRecord.pHeight Else pHeightTmp = chartBase
-                        If pointRecord.bHeight <> -1000000000 Then bHeightTmp = pointRecord.bHeight Else bHeightTmp = chartBase
+                        If pointRecord.pHeight <> dNoData Then pHeightTmp = pointRecord.pHeight Else pHeightTmp = chartBase
+                        If pointRecord.bHeight <> dNoData Then bHeightTmp = pointRecord.bHeight Else bHeightTmp = chartBase
                         grPath.AddLine(pointRecord.Station, pHeightTmp, pointRecord.Station, bHeightTmp)
                         grPath.Transform(trMatrix)
                         ' Measured from the untransformed heights, unlike the pixel height in
@@ -217,7 +217,7 @@ Public Class profileSymbology
                         If pHeight <> 0 Then
                             grPathFinal.AddPath(grPath, False)
                         Else
-                            If pointRecord.pHeight = -1000000000 And pointRecord.bHeight = -1000000000 Then
+                            If pointRecord.pHeight = dNoData And pointRecord.bHeight = dNoData Then
                                 ' When both heights are missing, the path has no length, so it is
                                 ' stretched to a vertical stroke as long as the line width,
                                 ' centred on chartBase.
@@ -325,7 +325,7 @@ Public Class profileSymbology
             Dim prevNoData As Boolean = False
             For i As Integer = 0 To pointList.Count - 1
                 Dim p As profPoint = pointList(i)
-                If p.Height = -1000000000.0# Then
+                If p.Height = dNoData Then
                     If i > 0 And Not prevNoData Then pts.Add(New PointF(pointList(i - 1).Station, chartBase))
                     pts.Add(New PointF(p.Station, chartBase))
                     prevNoData = True
@@ -349,14 +349,14 @@ Public Class profileSymbology
             Dim sFormat As String = "F" & _symbol.labelPrecision.ToString
             For Each p As profPoint In pointList
                 If p.Type = profPoint.kData.NotSet Then Continue For
-                Dim xy() As PointF = {New PointF(p.Station, If(p.Height = -1000000000.0#, chartBase, p.Height)), New PointF(p.Station, chartBase)}
+                Dim xy() As PointF = {New PointF(p.Station, If(p.Height = dNoData, chartBase, p.Height)), New PointF(p.Station, chartBase)}
                 trMatrix.TransformPoints(xy)
                 If (p.Type And _symbol.verticalVisible) = p.Type AndAlso Not _symbol.Vertical Is Nothing Then _symbol.Vertical.Draw(g, xy)
                 If (p.Type And _symbol.pointVisible) = p.Type Then _symbol.Draw(g, New Point(CInt(xy(0).X), CInt(xy(0).Y)))
                 If (p.Type And _symbol.labelVisible) = p.Type Then
                     Dim sLBL As String = p.Height.ToString(sFormat)
                     ' Minimum takes precedence over Maximum, as in the layout drawing.
-                    If p.Height = -1000000000.0# Then
+                    If p.Height = dNoData Then
                         sLBL = "No Data"
                     ElseIf (p.Type And profPoint.kData.Minimum) = profPoint.kData.Minimum Then
                         sLBL = "Min:" + sLBL
