@@ -474,8 +474,8 @@ Module ETHelperFunctions
             If bAns Then
                 Dim pGxOBJ As IGxObject
                 pGxOBJ = pDlg.InternalCatalog.SelectedObject
-                Dim ctegory As String
-                ctegory = pGxOBJ.Category
+                Dim sCategory As String
+                sCategory = pGxOBJ.Category
                 Dim clasID As String
                 clasID = pGxOBJ.ClassID.Value.ToString
                 ' outTinWS and outTinName are assigned before any check, so they hold the chosen
@@ -842,8 +842,7 @@ Module ETHelperFunctions
                 GxEnumObj.Reset()
                 pObj = GxEnumObj.Next
                 pn = pObj.InternalObjectName
-                Dim sName As String = pObj.FullName
-                Return sName
+                Return pObj.FullName
             Else
                 Return (String.Empty)
             End If

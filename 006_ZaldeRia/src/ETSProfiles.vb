@@ -2648,12 +2648,12 @@ NextPoint:
             Dim iRow As Integer
             iCol = pRaster.ToPixelColumn(pPoint.X)
             iRow = pRaster.ToPixelRow(pPoint.Y)
-            Dim dDblValue As String
-            dDblValue = pRaster.GetPixelValue(0, iCol, iRow)
-            If dDblValue = "" Then
+            Dim sPixelValue As String
+            sPixelValue = pRaster.GetPixelValue(0, iCol, iRow)
+            If sPixelValue = "" Then
                 ETS_GetRasterPointValue = dNoData
             Else
-                ETS_GetRasterPointValue = CDbl(dDblValue)
+                ETS_GetRasterPointValue = CDbl(sPixelValue)
             End If
             Exit Function
         Catch ex As Exception

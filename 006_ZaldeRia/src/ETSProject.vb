@@ -1095,11 +1095,11 @@ Module ETSProject
             typeAttr = projNode.Attributes.GetNamedItem(cProjectType)
             projType = typeAttr.InnerText
 
-            Dim constrolNode, chartNode, titleNode, axisXNode, axisYNode, losNode As XmlNode
+            Dim controlNode, chartNode, titleNode, axisXNode, axisYNode, losNode As XmlNode
 
             ' A missing section gives Nothing here. The matching update routine then fails inside
             ' its own Try, which reports the error without stopping the load.
-            constrolNode = projNode.SelectSingleNode(constControl)
+            controlNode = projNode.SelectSingleNode(constControl)
             chartNode = projNode.SelectSingleNode(cChart)
             titleNode = projNode.SelectSingleNode(cTitle)
             axisXNode = projNode.SelectSingleNode(cAxisX)
@@ -1415,7 +1415,7 @@ Module ETSProject
             Next
             'End of second "For Each" loop
 
-            ETS_UpdateControl(constrolNode)
+            ETS_UpdateControl(controlNode)
             ' Each section update catches its own errors, shows a message box and returns. A bad
             ' Control, Chart, Title or axis node therefore leaves that section partly applied to
             ' My.Settings, and the load still returns True. Settings assigned before the failing
@@ -1512,51 +1512,51 @@ Module ETSProject
         ' node. On failure it logs and returns Nothing, and the caller appends that result
         ' directly.
         Try
-            Dim constrolNode As XmlNode
+            Dim controlNode As XmlNode
             Dim fFillType, fFillColor, fFillColor2, fGradientStyle, fHatchStyle, fTransparency As XmlNode
             Dim fBorderColor, fBorderWidth, fBorderStyle As XmlNode
 
             'Instantiate control node
-            constrolNode = projDoc.CreateNode(XmlNodeType.Element, constControl, "")
+            controlNode = projDoc.CreateNode(XmlNodeType.Element, constControl, "")
             fFillType = projDoc.CreateNode(XmlNodeType.Element, cControlFillType, "")
             ' The fill type, gradient, hatch and border style are string settings and are written
             ' as they stand. ETS_UpdateControl stores them back without conversion.
             fFillType.InnerText = My.Settings.ControlFillType
-            constrolNode.AppendChild(fFillType)
+            controlNode.AppendChild(fFillType)
 
             fFillColor = projDoc.CreateNode(XmlNodeType.Element, cControlFillColor, "")
             fFillColor.InnerText = My.Settings.ControlFillColor.ToArgb().ToString()
-            constrolNode.AppendChild(fFillColor)
+            controlNode.AppendChild(fFillColor)
 
             fFillColor2 = projDoc.CreateNode(XmlNodeType.Element, cControlFillColor2, "")
             fFillColor2.InnerText = My.Settings.ControlFillColor2.ToArgb().ToString()
-            constrolNode.AppendChild(fFillColor2)
+            controlNode.AppendChild(fFillColor2)
 
             fGradientStyle = projDoc.CreateNode(XmlNodeType.Element, cControlFillGradientStyle, "")
             fGradientStyle.InnerText = My.Settings.ControlFillGradientStyle
-            constrolNode.AppendChild(fGradientStyle)
+            controlNode.AppendChild(fGradientStyle)
 
             fHatchStyle = projDoc.CreateNode(XmlNodeType.Element, cControlFillHatchStyle, "")
             fHatchStyle.InnerText = My.Settings.ControlFillHatchStyle
-            constrolNode.AppendChild(fHatchStyle)
+            controlNode.AppendChild(fHatchStyle)
 
             fTransparency = projDoc.CreateNode(XmlNodeType.Element, cControlFillTransparency, "")
             fTransparency.InnerText = My.Settings.ControlFillTransparency.ToString()
-            constrolNode.AppendChild(fTransparency)
+            controlNode.AppendChild(fTransparency)
 
             fBorderColor = projDoc.CreateNode(XmlNodeType.Element, cControlBorderColor, "")
             fBorderColor.InnerText = My.Settings.ControlBorderColor.ToArgb().ToString()
-            constrolNode.AppendChild(fBorderColor)
+            controlNode.AppendChild(fBorderColor)
 
             fBorderWidth = projDoc.CreateNode(XmlNodeType.Element, cControlBorderWidth, "")
             fBorderWidth.InnerText = My.Settings.ControlBorderWidth.ToString()
-            constrolNode.AppendChild(fBorderWidth)
+            controlNode.AppendChild(fBorderWidth)
 
             fBorderStyle = projDoc.CreateNode(XmlNodeType.Element, cControlBorderStyle, "")
             fBorderStyle.InnerText = My.Settings.ControlBorderStyle
-            constrolNode.AppendChild(fBorderStyle)
+            controlNode.AppendChild(fBorderStyle)
 
-            Return constrolNode
+            Return controlNode
         Catch ex As Exception
             Dim msg As String
             msg = ex.Message & ETCommon.ET_GetVerString()

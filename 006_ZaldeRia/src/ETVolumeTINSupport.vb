@@ -172,9 +172,7 @@ Module ETVolumeTINSupport
 
             Dim kwadrat As Double = (x1 - x0 - dx * k) * (x1 - x0 - dx * k) + (y1 - y0 - dy * k) * (y1 - y0 - dy * k) + (z1 - z0 - dz * k) * (z1 - z0 - dz * k)
 
-            Dim dist As Double = Math.Sqrt(kwadrat)
-
-            Return dist
+            Return Math.Sqrt(kwadrat)
 
         Catch
             Return 0.0
@@ -254,9 +252,7 @@ Module ETVolumeTINSupport
             Dim B As Double = (dz1 * dx2 - dz2 * dx1) / (dy1 * dx2 - dy2 * dx1)
             Dim C As Double = z0 - A * x0 - B * y0
 
-            Dim dResZ As Double = A * x + B * y + C
-
-            Return dResZ
+            Return A * x + B * y + C
 
         Catch
             'Return z of the first element in string
@@ -339,9 +335,7 @@ Module ETVolumeTINSupport
             Dim B As Double = (ddz1 * ddx2 - ddz2 * ddx1) / (ddy1 * ddx2 - ddy2 * ddx1)
             Dim C As Double = dz0 - A * dx0 - B * dy0
 
-            Dim dResZ As Double = A * dpX + B * dpY + C
-
-            Return dResZ
+            Return A * dpX + B * dpY + C
 
         Catch
             Return dz0

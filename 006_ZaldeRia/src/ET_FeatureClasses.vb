@@ -786,8 +786,7 @@ Module ET_FeatureClasses
 			Dim obj As Object = CreateObject("esriDataSourcesGDB.FileGDBWorkspaceFactory")
 			Dim pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			' Any failure returns Nothing with no log entry.
-			Dim pWSName As IWorkspaceName = pWorkspaceFactory.Create(sPath, sName, Nothing, 0)
-			Return pWSName
+			Return pWorkspaceFactory.Create(sPath, sName, Nothing, 0)
 
 		Catch
 			Return Nothing
@@ -809,8 +808,7 @@ Module ET_FeatureClasses
 			Dim obj As Object = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
 			Dim pWorkspaceFactory = CType(obj, IWorkspaceFactory)
 			' Any failure returns Nothing with no log entry.
-			Dim pWSName As IWorkspaceName = pWorkspaceFactory.Create(sPath, sName, Nothing, 0)
-			Return pWSName
+			Return pWorkspaceFactory.Create(sPath, sName, Nothing, 0)
 
 		Catch
 			Return Nothing
@@ -1176,12 +1174,12 @@ Module ET_FeatureClasses
 			''Add ET_ID column
 			Dim fNewName = "ET_ID"
 			' ET_ID is added last, after the copied fields, so callers find it by name.
-			Dim fldAlias = "lng"
-			Dim fdType = 8
-			Dim fldPrec = 0
-			Dim fNillable = "t"
+			Dim sFieldType = "lng"
+			Dim iFieldWidth = 8
+			Dim iFieldDecimals = 0
+			Dim sDefault = "t"
 			Dim fDefVal = 0
-			ETS_Utils.ET_AddField(newFc, fNewName, fldAlias, fdType, fldPrec, fNillable, fDefVal)
+			ETS_Utils.ET_AddField(newFc, fNewName, sFieldType, iFieldWidth, iFieldDecimals, sDefault, fDefVal)
 			w = 7
 
 			Return newFc
@@ -2604,8 +2602,8 @@ Module ET_FeatureClasses
 			Dim idx As Integer = pFClass.FindField(sFieldName)
 			Dim pFields As IFields = pFClass.Fields
 			Dim pField As IField = pFields.Field(idx)
-			Dim iecodl As Integer = pField.Type
-			Select Case iecodl
+			Dim iFieldType As Integer = pField.Type
+			Select Case iFieldType
 				Case esriFieldType.esriFieldTypeSmallInteger,
 				esriFieldType.esriFieldTypeInteger,
 				esriFieldType.esriFieldTypeSingle,

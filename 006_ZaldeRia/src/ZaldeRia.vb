@@ -48,8 +48,8 @@ Public Class ETS_PointWatershed
             'Check whether focus is a Map
             If TypeOf m_pActiveView Is IMap Then
                 If sVisibilitySurface <> String.Empty Then
-                    Dim visibilitySurface As String = ET_SurfaceLayerType(sVisibilitySurface)
-                    If visibilitySurface = "None" Then
+                    Dim sSurfaceType As String = ET_SurfaceLayerType(sVisibilitySurface)
+                    If sSurfaceType = "None" Then
                         m_bEnabled = False
                     Else
                         m_bEnabled = True

@@ -514,7 +514,7 @@ Public Class frmETS_CellInspector
 
     Private Sub CalculateSlopeAspect()
         Dim z(8) As Double
-        Dim sAspect As Double
+        Dim dCentreZ As Double
         Dim Rad2Deg As Double = 180.0 / Math.PI
 
         Try
@@ -523,10 +523,10 @@ Public Class frmETS_CellInspector
                 Exit Sub
             End If
 
-            sAspect = _cellValues(4)
+            dCentreZ = _cellValues(4)
 
             'Guard for nodata
-            If sAspect = _NoData Then
+            If dCentreZ = _NoData Then
                 _calcValue1 = _NoData
                 _calcValue2 = _NoData
                 Exit Sub
@@ -536,7 +536,7 @@ Public Class frmETS_CellInspector
             ' large sentinel value. The centre itself is checked above.
             For i As Integer = 0 To 8
                 If _cellValues(i) = _NoData Then
-                    z(i) = sAspect
+                    z(i) = dCentreZ
                 Else
                     z(i) = _cellValues(i)
                 End If
@@ -574,7 +574,7 @@ Public Class frmETS_CellInspector
 
     Private Sub CalculateCurvature()
         Dim z(8) As Double
-        Dim sCurvature As Double
+        Dim dCentreZ As Double
         ' length is 2 × cellSize, the span between the two neighbours used for first differences.
         ' length2 is cellSize squared.
         Dim length As Double = _cellSize * 2
@@ -590,10 +590,10 @@ Public Class frmETS_CellInspector
                 Exit Sub
             End If
 
-            sCurvature = _cellValues(4)
+            dCentreZ = _cellValues(4)
 
             'Guard for nodata
-            If sCurvature = _NoData Then
+            If dCentreZ = _NoData Then
                 _calcValue1 = _NoData
                 _calcValue2 = _NoData
                 Exit Sub
@@ -601,7 +601,7 @@ Public Class frmETS_CellInspector
 
             For i As Integer = 0 To 8
                 If _cellValues(i) = _NoData Then
-                    z(i) = sCurvature
+                    z(i) = dCentreZ
                 Else
                     z(i) = _cellValues(i)
                 End If
@@ -623,8 +623,8 @@ Public Class frmETS_CellInspector
 
             ' Second differences use one cell on each side and are divided by cellSize squared.
             ' The cross term uses the four corners over 4 × cellSize squared.
-            Dim d2ZdX2 As Double = (((z(3) + z(5)) / 2) - sCurvature) / length2
-            Dim d2ZdY2 As Double = (((z(1) + z(7)) / 2) - sCurvature) / length2
+            Dim d2ZdX2 As Double = (((z(3) + z(5)) / 2) - dCentreZ) / length2
+            Dim d2ZdY2 As Double = (((z(1) + z(7)) / 2) - dCentreZ) / length2
             Dim d2ZdXY As Double = ((-z(0)) + z(2) + z(6) - z(8)) / (length4s)
             ' The -200 and 200 below are the formula's factor of 2 times 100. Plan curvature pairs
             ' d2ZdX2 with the N-S gradient squared and d2ZdY2 with the E-W one, which is the
@@ -653,7 +653,7 @@ Public Class frmETS_CellInspector
     Private Sub CalculateFlowDirection()
 
         Dim z(7) As Double
-        Dim sMax As Double
+        Dim dCentreZ As Double
         Dim s As Double
         Dim flowDirection As Integer
         Dim maxFlow As Double = Double.MinValue
@@ -664,7 +664,7 @@ Public Class frmETS_CellInspector
         Dim elev1 As Double
         Dim elev2 As Double
         Dim facetAngle As Double
-        Dim sDist As Double
+        Dim dSlope As Double
         Dim downSlopeC1 As Double
         Dim downSlopeC2 As Double
         ' Weights follow the index of z: even (orthogonal) entries get the square root of 2, odd
@@ -678,10 +678,10 @@ Public Class frmETS_CellInspector
                 Exit Sub
             End If
 
-            sMax = _cellValues(4)
+            dCentreZ = _cellValues(4)
 
             'Guard for nodata
-            If sMax = _NoData Then
+            If dCentreZ = _NoData Then
                 _calcValue1 = _NoData
                 _calcValue2 = _NoData
                 Exit Sub
@@ -707,7 +707,7 @@ Public Class frmETS_CellInspector
                 Else
 
                     ' Calc direction of steepest descent
-                    s = CSng(((sMax - z(i)) / _cellSize) * dd(i))
+                    s = CSng(((dCentreZ - z(i)) / _cellSize) * dd(i))
 
                     If s > maxFlow Then
                         maxFlow = s
@@ -751,14 +751,14 @@ Public Class frmETS_CellInspector
             'Largest angle within a facet (45 degrees)
             Dim angle45 As Double = Math.Atan(1)
             'Diagonal distance between cell centres
-            Dim d4toDem0 As Double = _cellSize * 1.4142135623730951
+            Dim dDiagonalDist As Double = _cellSize * 1.4142135623730951
 
             ' Resets the running maximum left by the D8 pass. A facet with no lower neighbour
             ' never updates it, so maxFlow <= 0 below means no downhill facet.
             maxFlow = Single.MinValue
             Dim dinfDirection As Double = 360
 
-            ' Because of >= below, a tie on sDist goes to the later facet, whereas the D8 loop
+            ' Because of >= below, a tie on dSlope goes to the later facet, whereas the D8 loop
             ' keeps the first steepest neighbour.
             For i As Integer = 0 To 7
 
@@ -781,24 +781,24 @@ Public Class frmETS_CellInspector
                     'Guard against nodata values
                     If elev1 <> _NoData AndAlso elev2 <> _NoData Then
 
-                        If sMax > elev1 AndAlso sMax > elev2 Then
+                        If dCentreZ > elev1 AndAlso dCentreZ > elev2 Then
 
                             'Slope towards the first neighbour
-                            downSlopeC1 = (sMax - elev1) / _cellSize
+                            downSlopeC1 = (dCentreZ - elev1) / _cellSize
                             If downSlopeC1 = 0 Then downSlopeC1 = 1.0E-05
                             'Slope from the first to the second neighbour
                             downSlopeC2 = (elev1 - elev2) / _cellSize
 
                             ' Worked example with cell size 10, centre 100, first neighbour (E) 90
                             ' and second neighbour (NE) 85: downSlopeC1 = 1, downSlopeC2 = 0.5,
-                            ' the facet angle is atan(0.5) = 26.57 degrees and sDist = 1.118.
+                            ' the facet angle is atan(0.5) = 26.57 degrees and dSlope = 1.118.
                             facetAngle = Math.Atan(downSlopeC2 / downSlopeC1)
 
-                            sDist = Math.Pow(Math.Pow(downSlopeC1, 2.0) + Math.Pow(downSlopeC2, 2.0), 0.5)
-                            If downSlopeC1 < 0 AndAlso downSlopeC2 < 0 Then sDist = -1 * sDist
-                            If downSlopeC1 < 0 AndAlso downSlopeC2 = 0 Then sDist = -1 * sDist
-                            If downSlopeC1 = 0 AndAlso downSlopeC2 < 0 Then sDist = -1 * sDist
-                            If downSlopeC1 = 0.001 AndAlso downSlopeC2 < 0 Then sDist = -1 * sDist
+                            dSlope = Math.Pow(Math.Pow(downSlopeC1, 2.0) + Math.Pow(downSlopeC2, 2.0), 0.5)
+                            If downSlopeC1 < 0 AndAlso downSlopeC2 < 0 Then dSlope = -1 * dSlope
+                            If downSlopeC1 < 0 AndAlso downSlopeC2 = 0 Then dSlope = -1 * dSlope
+                            If downSlopeC1 = 0 AndAlso downSlopeC2 < 0 Then dSlope = -1 * dSlope
+                            If downSlopeC1 = 0.001 AndAlso downSlopeC2 < 0 Then dSlope = -1 * dSlope
 
                             'Keep the direction within the facet
                             If facetAngle < 0 OrElse facetAngle > angle45 Then
@@ -809,17 +809,17 @@ Public Class frmETS_CellInspector
                                 ' whose slope uses the diagonal distance.
                                 If facetAngle < 0 Then
                                     facetAngle = 0
-                                    sDist = downSlopeC1
+                                    dSlope = downSlopeC1
                                 Else
                                     facetAngle = angle45
-                                    sDist = (sMax - elev2) / d4toDem0
+                                    dSlope = (dCentreZ - elev2) / dDiagonalDist
                                 End If
 
                             End If
 
                             ' Save flow direction if the slope is the steepest so far
-                            If sDist >= maxFlow AndAlso sDist <> 1.0E-05 Then
-                                maxFlow = sDist
+                            If dSlope >= maxFlow AndAlso dSlope <> 1.0E-05 Then
+                                maxFlow = dSlope
                                 ' Facets run counter-clockwise from East. Facet i starts on the
                                 ' edge at facetAc × 90 degrees, and facetAf (+1 or -1) adds or
                                 ' subtracts the facet angle. Facet 0 (E to NE) adds the angle to
@@ -827,21 +827,21 @@ Public Class frmETS_CellInspector
                                 dinfDirection = facetAf * facetAngle + facetAc * (Math.PI / 2.0)
                             End If
 
-                        ElseIf sMax > elev1 OrElse sMax > elev2 Then
+                        ElseIf dCentreZ > elev1 OrElse dCentreZ > elev2 Then
 
                             ' Only one neighbour of the facet is lower, so flow follows that edge:
                             ' angle 0 toward the orthogonal neighbour, or 45 degrees toward the
                             ' diagonal one.
-                            If sMax > elev1 Then
+                            If dCentreZ > elev1 Then
                                 facetAngle = 0
-                                sDist = (sMax - elev1) / _cellSize
+                                dSlope = (dCentreZ - elev1) / _cellSize
                             Else
                                 facetAngle = angle45
-                                sDist = (sMax - elev2) / d4toDem0
+                                dSlope = (dCentreZ - elev2) / dDiagonalDist
                             End If
 
-                            If sDist >= maxFlow AndAlso sDist <> 1.0E-05 Then
-                                maxFlow = sDist
+                            If dSlope >= maxFlow AndAlso dSlope <> 1.0E-05 Then
+                                maxFlow = dSlope
                                 dinfDirection = facetAf * facetAngle + facetAc * (Math.PI / 2.0)
                             End If
 

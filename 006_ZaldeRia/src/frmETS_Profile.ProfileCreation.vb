@@ -238,7 +238,7 @@ Partial Public Class frmETS_Profile
     Public Sub newProfile(ByVal pPolyline As IPolyline)
         Dim colList As Collection
         Dim pZAware As IZAware
-        Dim enumLayerName As Object
+        Dim oProfile As Object
         Dim layerDef As layerDef
         Dim layerName As String
 
@@ -266,13 +266,13 @@ Partial Public Class frmETS_Profile
                 ' Collection.Item with a string key raises an exception when the key is absent.
                 ' Every pName in colNames must therefore have an entry in ColProfiles under the
                 ' same key, or the update stops at the Catch below.
-                enumLayerName = cControl.ColProfiles.Item(layerName)
+                oProfile = cControl.ColProfiles.Item(layerName)
 
                 ' Check if the current object is a profile.
-                If TypeOf enumLayerName Is Profile Then
+                If TypeOf oProfile Is Profile Then
 
                     Dim tProf As Profile
-                    tProf = enumLayerName
+                    tProf = oProfile
 
                     ' Profiles of type "PolylineZ" come from the line's own Z values. All others
                     ' are sampled again from the layer of the same name.
@@ -368,14 +368,14 @@ Partial Public Class frmETS_Profile
                 layerName = layerDef.pName
 
                 ' Get the element from the profile collection to propertly process it.
-                enumLayerName = cControl.ColProfiles.Item(layerName)
+                oProfile = cControl.ColProfiles.Item(layerName)
 
                 ' Check if the current object is a interpolation layer.
-                If TypeOf enumLayerName Is pInter Then
+                If TypeOf oProfile Is pInter Then
 
                     ' Convert to sampling layer.
                     Dim tProf As pInter
-                    tProf = enumLayerName
+                    tProf = oProfile
 
                     Dim colPoints As List(Of sInter)
 
@@ -390,11 +390,11 @@ Partial Public Class frmETS_Profile
                     ' previous line.
                     tempSurf = cControl.ColProfiles.Item(tProf.Surface)
                     ETS_calculateInterPaths(tProf, tempSurf)
-                ElseIf TypeOf enumLayerName Is pPoint Then
+                ElseIf TypeOf oProfile Is pPoint Then
 
                     ' Cast the object from the profile collection to the pPoint type.
                     Dim tProf As pPoint
-                    tProf = CType(enumLayerName, pPoint)
+                    tProf = CType(oProfile, pPoint)
 
                     ' Get updated information.
                     Dim colPoints As List(Of sPoint)

@@ -792,9 +792,9 @@ Public Class Symbol
         Try
             Dim pStart As Drawing.PointF = grPath.PathPoints(0)
             Dim pEnd As Drawing.PointF = grPath.GetLastPoint()
-            Dim pX As Single = pStart.X
-            Dim pY As Single = pEnd.X
-            Dim mX As Single = (pX + pY) / 2
+            Dim startX As Single = pStart.X
+            Dim endX As Single = pEnd.X
+            Dim mX As Single = (startX + endX) / 2
             Dim pMid As New Drawing.PointF()
             Dim mY As Single = 0.0
 
@@ -810,8 +810,7 @@ Public Class Symbol
                     Exit For
                 End If
             Next
-            Dim point As New Drawing.PointF(mX, mY)
-            Return point
+            Return New Drawing.PointF(mX, mY)
         Catch ex As Exception
             ' Nothing for a structure is its default, so any failure yields the point (0,0).
             Return Nothing

@@ -1483,7 +1483,7 @@ Public Class chartControl
     ''' <param name="iProfile">Profile needed to calculate visibility.</param>
     Friend Sub calculateVisibility(ByRef iProfile As Profile)
         Try
-            Dim g As Boolean
+            Dim bEarthCurv As Boolean
             Dim dEc As Double 'earth curvature
             Dim org As profPoint
             Dim i As Integer
@@ -1509,7 +1509,7 @@ Public Class chartControl
 
             visCollection = New Collection
             pVisible = New List(Of PointF)
-            g = My.Settings.VisEarthCurv
+            bEarthCurv = My.Settings.VisEarthCurv
             dEc = 0
             observerOffset = My.Settings.VisObserverOffset
             targetOffset = My.Settings.VisTargetOffset
@@ -1540,7 +1540,7 @@ Public Class chartControl
             ' observer; this assumes the first point sits at station 0.
             For Each p As profPoint In iProfile.pointList
                 'Determine if we actually calculate the curvature and refraction index
-                If g Then
+                If bEarthCurv Then
                     dEc = earthCurv(p.Station)
                 Else
                     dEc = 0
