@@ -48,8 +48,8 @@ Public Class ETS_PointWatershed
             'Check whether focus is a Map
             If TypeOf m_pActiveView Is IMap Then
                 If sVisibilitySurface <> String.Empty Then
-                    Dim visibilitySurface As String = ET_SurfaceLayerType(sVisibilitySurface)
-                    If visibilitySurface = "None" Then
+                    Dim sSurfaceType As String = ET_SurfaceLayerType(sVisibilitySurface)
+                    If sSurfaceType = "None" Then
                         m_bEnabled = False
                     Else
                         m_bEnabled = True
@@ -513,13 +513,13 @@ Public Class ETS_PolygonOnSurface
                 pFeatureBuf.Shape = pProfilePoly
                 pInsertCursor.InsertFeature(pFeatureBuf)
                 m_pEditor.StopOperation("Digitize Polyline Interpolate Z from surface.")
-                pInvalidArea.Invalidate(-2)
+                pInvalidArea.Invalidate(esriScreenCache.esriAllScreenCaches)
             Else
                 pInvalidArea = New InvalidArea
                 pInvalidArea.Display = m_pActiveView.ScreenDisplay
                 pInvalidArea.Add(pProfilePoly)
                 Call ETS_DrawPolygonGraphic(pProfilePoly, "ETSGraphicZ")
-                pInvalidArea.Invalidate(-2)
+                pInvalidArea.Invalidate(esriScreenCache.esriAllScreenCaches)
             End If
 
 

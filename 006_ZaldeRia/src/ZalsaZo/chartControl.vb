@@ -338,7 +338,7 @@ Public Class chartControl
                                 ' Points with this height are no data. They are moved down to the
                                 ' chart base so the filled path drops to the base line across the
                                 ' gap instead of spiking.
-                                If currentPoint.Y = -1000000000.0 Then
+                                If currentPoint.Y = dNoData Then
                                     'We have a gap in the profile, modify the Y points to draw the gap with the base line
                                     If i = 0 Then
                                         ' Move Y to the baseline
@@ -593,7 +593,7 @@ Public Class chartControl
                     sym = New Symbol(symbolType.Circle, profileHelper.GetRandomColor)
                     sym.Size = 4
                     sym.Border = New BaseLine(Color.Black, 1, True)
-                    sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, 0)
+                    sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, LinearGradientMode.Horizontal)
                     sym.pointVisible = ShowFieldValues.profileValue
                     sym.labelFont = New Font("Arial", 8)
                     sym.labelColor = Color.Red
@@ -607,9 +607,9 @@ Public Class chartControl
                     sym.visible = False
                     If p.Type = "Point" Then
                         'Since this is a points profile, no need for lines
-                        sym.pointVisible = 8
-                        sym.labelVisible = 0
-                        sym.verticalVisible = 0
+                        sym.pointVisible = ShowFieldValues.symbol
+                        sym.labelVisible = ShowFieldValues.none
+                        sym.verticalVisible = ShowFieldValues.none
                     End If
                     ps = New profileSymbology(pName, line, fill)
                     ps.Type = "Surface"
@@ -737,11 +737,11 @@ Public Class chartControl
                 If TypeOf pProfile Is pPoint Then
                     pt = pProfile
                     'Check for only useful extents
-                    If pt.MinHeight <> -1000000000.0 Then
+                    If pt.MinHeight <> dNoData Then
                         If pt.MinHeight < _minHeight Then _minHeight = CSng(pt.MinHeight)
                     End If
                     'Check for only useful extents
-                    If pt.MaxHeight <> -1000000000.0 Then
+                    If pt.MaxHeight <> dNoData Then
                         If pt.MaxHeight > _maxHeight Then _maxHeight = CSng(pt.MaxHeight)
                     End If
                 End If
@@ -901,7 +901,7 @@ Public Class chartControl
                         sym = New Symbol(symbolType.Circle, profileHelper.GetRandomColor)
                         sym.Size = 4
                         sym.Border = New BaseLine(Color.Black, 1, True)
-                        sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, 0)
+                        sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, LinearGradientMode.Horizontal)
                         sym.pointVisible = ShowFieldValues.profileValue
                         sym.labelFont = New Font("Arial", 8)
                         sym.labelColor = Color.Red
@@ -955,7 +955,7 @@ Public Class chartControl
                             fill = New Fill(profileHelper.GetRandomColor)
                             sym.Size = 4
                             sym.Border = New BaseLine(Color.Black, 1, True)
-                            sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, 0)
+                            sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, LinearGradientMode.Horizontal)
                             sym.pointVisible = ShowFieldValues.symbol
                             sym.labelFont = New Font("Arial", 8)
                             sym.labelColor = Color.Red
@@ -981,7 +981,7 @@ Public Class chartControl
                             sym = New Symbol(symbolType.Circle, profileHelper.GetRandomColor)
                             sym.Size = 4
                             sym.Border = New BaseLine(Color.Black, 1, True)
-                            sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, 0)
+                            sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, LinearGradientMode.Horizontal)
                             sym.pointVisible = ShowFieldValues.profileValue
                             sym.labelFont = New Font("Arial", 8)
                             sym.labelColor = Color.Red
@@ -1006,7 +1006,7 @@ Public Class chartControl
                             Dim sym As Symbol = New Symbol(symbolType.Circle, profileHelper.GetRandomColor)
                             sym.Size = 4
                             sym.Border = New BaseLine(Color.Black, 1, True)
-                            sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, 0)
+                            sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, LinearGradientMode.Horizontal)
                             sym.pointVisible = ShowFieldValues.profileValue
                             sym.labelFont = New Font("Arial", 8)
                             sym.labelColor = Color.Red
@@ -1059,7 +1059,7 @@ Public Class chartControl
                         Dim sym As Symbol = New Symbol(symbolType.Circle, profileHelper.GetRandomColor)
                         sym.Size = 4
                         sym.Border = New BaseLine(Color.Black, 1, True)
-                        sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, 0)
+                        sym.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, LinearGradientMode.Horizontal)
                         sym.pointVisible = ShowFieldValues.profileValue
                         sym.labelFont = New Font("Arial", 8)
                         sym.labelColor = Color.Red
@@ -1298,7 +1298,7 @@ Public Class chartControl
                     Else
                         'The new point is bigger that the identify, interpolate the heights
                         'First make sure that there is data for slope calculation
-                        If p.Height <> -1000000000.0 And prevPoint.Height <> -1000000000.0 Then
+                        If p.Height <> dNoData And prevPoint.Height <> dNoData Then
                             'Calculate the slope of the current segment that will be used
                             ' to find out the elevation that matches the clicked station
                             Dim tmpSlope As Double = (p.Height - prevPoint.Height) / (p.Station - prevPoint.Station)
@@ -1369,7 +1369,7 @@ Public Class chartControl
                                 prevPoint = p
                             ElseIf idPosition = p.Station Then
                                 'Found an exact match
-                                If p.Height <> -1000000000.0 And prevPoint.Height <> -1000000000.0 Then
+                                If p.Height <> dNoData And prevPoint.Height <> dNoData Then
                                     'Calculate the slope of the current segment that will be used
                                     Dim tmpSlope As Double = (p.Height - prevPoint.Height) / (p.Station - prevPoint.Station)
                                     pHeight = p.Height
@@ -1380,7 +1380,7 @@ Public Class chartControl
                             Else
                                 'The new point is bigger that the identify, interpolate the heights
                                 'First make sure that there is data for slope calculation
-                                If p.Height <> -1000000000.0 And prevPoint.Height <> -1000000000.0 Then
+                                If p.Height <> dNoData And prevPoint.Height <> dNoData Then
                                     'Calculate the slope of the current segment that will be used
                                     ' to find out the elevation that matches the clicked station
                                     Dim tmpSlope As Double = (p.Height - prevPoint.Height) / (p.Station - prevPoint.Station)
@@ -1483,7 +1483,7 @@ Public Class chartControl
     ''' <param name="iProfile">Profile needed to calculate visibility.</param>
     Friend Sub calculateVisibility(ByRef iProfile As Profile)
         Try
-            Dim g As Boolean
+            Dim bEarthCurv As Boolean
             Dim dEc As Double 'earth curvature
             Dim org As profPoint
             Dim i As Integer
@@ -1509,7 +1509,7 @@ Public Class chartControl
 
             visCollection = New Collection
             pVisible = New List(Of PointF)
-            g = My.Settings.VisEarthCurv
+            bEarthCurv = My.Settings.VisEarthCurv
             dEc = 0
             observerOffset = My.Settings.VisObserverOffset
             targetOffset = My.Settings.VisTargetOffset
@@ -1540,14 +1540,14 @@ Public Class chartControl
             ' observer; this assumes the first point sits at station 0.
             For Each p As profPoint In iProfile.pointList
                 'Determine if we actually calculate the curvature and refraction index
-                If g Then
+                If bEarthCurv Then
                     dEc = earthCurv(p.Station)
                 Else
                     dEc = 0
                 End If
                 If i = 0 Then
                     ' Initialize the observer position
-                    If p.Height = -1000000000.0 Then
+                    If p.Height = dNoData Then
                         ' If the observer point has no data, the sub leaves at once. Any earlier
                         ' visCollection stays as it was and the chart is not refreshed.
                         Exit Sub
@@ -1556,7 +1556,7 @@ Public Class chartControl
                         s = "Visible"
                         terrainSlope = -999999
                     End If
-                ElseIf p.Height = -1000000000.0 Then
+                ElseIf p.Height = dNoData Then
                     yTarget = Me.chartPane.chartBase
                     s = "NoData"
                 Else
@@ -1671,7 +1671,7 @@ Public Class chartControl
                 mySymbol = New Symbol(symbolType.Circle, profileHelper.GetRandomColor)
                 mySymbol.Size = 4
                 mySymbol.Border = New BaseLine(Color.Black, 1, True)
-                mySymbol.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, 0)
+                mySymbol.Fill = New Fill(profileHelper.GetRandomColor, profileHelper.GetRandomColor, LinearGradientMode.Horizontal)
                 mySymbol.pointVisible = ShowFieldValues.profileValue
                 mySymbol.labelFont = New Font("Arial", 8)
                 mySymbol.labelColor = Color.Red

@@ -238,7 +238,7 @@ Partial Public Class frmETS_Profile
     Public Sub newProfile(ByVal pPolyline As IPolyline)
         Dim colList As Collection
         Dim pZAware As IZAware
-        Dim enumLayerName As Object
+        Dim oProfile As Object
         Dim layerDef As layerDef
         Dim layerName As String
 
@@ -266,13 +266,13 @@ Partial Public Class frmETS_Profile
                 ' Collection.Item with a string key raises an exception when the key is absent.
                 ' Every pName in colNames must therefore have an entry in ColProfiles under the
                 ' same key, or the update stops at the Catch below.
-                enumLayerName = cControl.ColProfiles.Item(layerName)
+                oProfile = cControl.ColProfiles.Item(layerName)
 
                 ' Check if the current object is a profile.
-                If TypeOf enumLayerName Is Profile Then
+                If TypeOf oProfile Is Profile Then
 
                     Dim tProf As Profile
-                    tProf = enumLayerName
+                    tProf = oProfile
 
                     ' Profiles of type "PolylineZ" come from the line's own Z values. All others
                     ' are sampled again from the layer of the same name.
@@ -302,18 +302,18 @@ Partial Public Class frmETS_Profile
                             ' below. As a Single it is exactly representable (10^9 = 512 x
                             ' 1953125, which fits the 24-bit mantissa), so it still equals the
                             ' Double literal after widening.
-                            point.Height = -1000000000.0F
+                            point.Height = dNoData
                             point.Type = ETEnumerations.pType.Vertex
                             lpoint.Add(point)
 
                             point.Station = pPolyline.Length
-                            point.Height = -1000000000.0F
+                            point.Height = dNoData
                             point.Type = ETEnumerations.pType.Vertex
                             lpoint.Add(point)
                             tProf.pointList = lpoint
 
                             ' Get updated information.
-                            tProf.MinStationing = CType(0, Double)
+                            tProf.MinStationing = 0.0
                             tProf.MaxStationing = pPolyline.Length
                             ' Min is set above max, so the height range holds no real value.
                             tProf.MinHeight = 999999999.0
@@ -340,12 +340,12 @@ Partial Public Class frmETS_Profile
                             Dim lpoint As New List(Of profPoint)
 
                             point.Station = 0
-                            point.Height = -1000000000.0F
+                            point.Height = dNoData
                             point.Type = ETEnumerations.pType.Vertex
                             lpoint.Add(point)
 
                             point.Station = pPolyline.Length
-                            point.Height = -1000000000.0F
+                            point.Height = dNoData
                             point.Type = ETEnumerations.pType.Vertex
                             lpoint.Add(point)
                             tProf.pointList = lpoint
@@ -368,14 +368,14 @@ Partial Public Class frmETS_Profile
                 layerName = layerDef.pName
 
                 ' Get the element from the profile collection to propertly process it.
-                enumLayerName = cControl.ColProfiles.Item(layerName)
+                oProfile = cControl.ColProfiles.Item(layerName)
 
                 ' Check if the current object is a interpolation layer.
-                If TypeOf enumLayerName Is pInter Then
+                If TypeOf oProfile Is pInter Then
 
                     ' Convert to sampling layer.
                     Dim tProf As pInter
-                    tProf = enumLayerName
+                    tProf = oProfile
 
                     Dim colPoints As List(Of sInter)
 
@@ -390,11 +390,11 @@ Partial Public Class frmETS_Profile
                     ' previous line.
                     tempSurf = cControl.ColProfiles.Item(tProf.Surface)
                     ETS_calculateInterPaths(tProf, tempSurf)
-                ElseIf TypeOf enumLayerName Is pPoint Then
+                ElseIf TypeOf oProfile Is pPoint Then
 
                     ' Cast the object from the profile collection to the pPoint type.
                     Dim tProf As pPoint
-                    tProf = CType(enumLayerName, pPoint)
+                    tProf = CType(oProfile, pPoint)
 
                     ' Get updated information.
                     Dim colPoints As List(Of sPoint)
@@ -419,8 +419,8 @@ Partial Public Class frmETS_Profile
 
                             ' A point counts toward the height range only when both its base and
                             ' point heights differ from the no-height marker.
-                            If pointelement.pHeight <> -1000000000.0 _
-                              And pointelement.bHeight <> -1000000000.0 Then
+                            If pointelement.pHeight <> dNoData _
+                              And pointelement.bHeight <> dNoData Then
 
                                 ' Either height may be the lower one. For example, bHeight 120 and
                                 ' pHeight 95 give pLow 95 and pHigh 120.
@@ -438,7 +438,7 @@ Partial Public Class frmETS_Profile
                             tProf.MinHeight = minHeight
                         Else
 
-                            tProf.MinHeight = -1000000000.0
+                            tProf.MinHeight = dNoData
                         End If
 
                         If maxHeight <> -999999999.0 Then
@@ -446,12 +446,12 @@ Partial Public Class frmETS_Profile
                             tProf.MaxHeight = maxHeight
                         Else
 
-                            tProf.MaxHeight = -1000000000.0
+                            tProf.MaxHeight = dNoData
                         End If
                     Else
 
-                        tProf.MinHeight = -1000000000.0
-                        tProf.MaxHeight = -1000000000.0
+                        tProf.MinHeight = dNoData
+                        tProf.MaxHeight = dNoData
                     End If
 
                 End If
@@ -464,9 +464,9 @@ Partial Public Class frmETS_Profile
 
                 ' Stop all animation, delete animtion line from map and unload animation toolbar.
                 animStop = True
-                routePosition = CType(0, Double)
-                routeCrossSecLength = CType(0, Double)
-                routeCrossSecStep = CType(0, Double)
+                routePosition = 0.0
+                routeCrossSecLength = 0.0
+                routeCrossSecStep = 0.0
                 aniToolbar.Visible = False
                 routePolyline = Nothing
 
@@ -583,9 +583,9 @@ Partial Public Class frmETS_Profile
             Dim pApp As IApplication
             pApp = ETHelperFunctions.m_App
 
-            ' -8 is GWL_HWNDPARENT. It makes the ArcMap window the owner of this form, so the form
+            ' GWL_HWNDPARENT makes the ArcMap window the owner of this form, so the form
             ' stays above it. The previous owner handle is returned into ArcMaphWnd.
-            ArcMaphWnd = SetWindowLong(Me.Handle.ToInt32, -8, pApp.hWnd)
+            ArcMaphWnd = SetWindowLong(Me.Handle.ToInt32, GWL_HWNDPARENT, pApp.hWnd)
 
         Catch ex As Exception
             Dim strError As String = ex.Message & ETCommon.ET_GetVerString() : Dim strRoutineName As String = Me.Name & ":frmETSProfile_Load" : ET_WriteLogEntry(strError, strRoutineName, False)
@@ -599,7 +599,7 @@ Partial Public Class frmETS_Profile
 
             ' Resize the chartControl according to the toc visibility,
             If _tocVisible = True Then
-                Dim TOCWidth As Integer = CType(tlvTOC.Width, Integer)
+                Dim TOCWidth As Integer = tlvTOC.Width
 
                 ' Resize the control to make sure that everything supposed to fit is visible.
                 cControl.Location = New System.Drawing.Point(TOCWidth, 25)
@@ -635,7 +635,7 @@ Partial Public Class frmETS_Profile
             If cControl IsNot Nothing Then
                 ' Resize the chartControl according to the toc visibility,
                 If _tocVisible = True Then
-                    Dim TOCWidth As Integer = CType(tlvTOC.Width, Integer)
+                    Dim TOCWidth As Integer = tlvTOC.Width
 
                     ' Resize the control to make sure that everything supposed to fit is visible.
                     cControl.Location = New System.Drawing.Point(TOCWidth, 25)
