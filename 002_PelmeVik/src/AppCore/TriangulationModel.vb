@@ -32,7 +32,7 @@ Friend Class TriangulationModel
         NoteText = String.Empty
 
         Dim bytes As Byte() = New Byte(3) {}
-        bytes(0) = 255
+        bytes(0) = 127
         bytes(1) = 127
         bytes(2) = 255
         bytes(3) = 255
