@@ -349,6 +349,7 @@ Partial Public Class ElmeRo
         Dim bProcess As Boolean
         Dim sTaskRun As String = "Polygon Z TIN to TIN"
         Dim sCurrentTitle As String = EmbeddedResources.GetString(13428)
+        Dim cCurrFc As VectorSource = Nothing
 
         sCurrentLongMsg = String.Empty
 
@@ -358,7 +359,7 @@ Partial Public Class ElmeRo
             swTotalTiming.Start()
 
             'Test if input exist
-            Dim cCurrFc As VectorSource = VectorSource.Open(sInFeatureName, "", False)
+            cCurrFc = VectorSource.Open(sInFeatureName, "", False)
 
             If cCurrFc Is Nothing Then
                 sCurrentMsg = EmbeddedResources.GetString(11441) + WindowNative.GetMessageSuffix()
@@ -444,6 +445,10 @@ Partial Public Class ElmeRo
             Return 1000098
         Finally
             swTotalTiming.Stop()
+            If Not cCurrFc Is Nothing Then
+                cCurrFc.Layer.Dispose()
+                cCurrFc.DataSource.Dispose()
+            End If
             GC.Collect()
         End Try
 
