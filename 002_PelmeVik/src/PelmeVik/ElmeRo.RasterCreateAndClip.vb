@@ -61,11 +61,19 @@ Partial Public Class ElmeRo
             If bExtentsFromReference Then
                 If sExtentDataset <> String.Empty Then
                     refData = ExtentSource.Open(sExtentDataset)
+                    If refData Is Nothing Then
+                        msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                        WindowNative.ReportMessage(msg, sFn, False)
+                        retValue = 1
+                        Exit Try
+                    End If
                     refName = refData.Name
                     metaExtent = refData.Extent
                 Else
                     msg = "You have chosen to derive the output raster dataset extents from a reference layer, but have not specified a valid reference layer." & vbCrLf & "Pleaese specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
                     WindowNative.ReportMessage(msg, sFn, False)
+                    retValue = 1
+                    Exit Try
                 End If
             Else
                 ' All four values at their 0.0 default means no extent was entered. Any other set
@@ -75,10 +83,14 @@ Partial Public Class ElmeRo
                 If (envXmin = 0 And envXmax = 0 And envYmin = 0 And envYmax = 0) Then
                     msg = EmbeddedResources.GetString(15884) & WindowNative.LineBreak()
                     WindowNative.ReportMessage(msg, sFn, False)
+                    retValue = 1
+                    Exit Try
                 ElseIf (envXmax <= envXmin Or envYmax <= envYmin) Then
                     'Check if the extent coordinates are valid
                     msg = EmbeddedResources.GetString(15884) & WindowNative.LineBreak()
                     WindowNative.ReportMessage(msg, sFn, False)
+                    retValue = 1
+                    Exit Try
                 Else
                     'Prepare metadata extent object
                     metaExtent = New Envelope(envXmin, envXmax, envYmin, envYmax)
@@ -86,6 +98,12 @@ Partial Public Class ElmeRo
                     ' output metadata. Its extent is not used.
                     If sExtentDataset <> String.Empty Then
                         refData = ExtentSource.Open(sExtentDataset)
+                        If refData Is Nothing Then
+                            msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                            WindowNative.ReportMessage(msg, sFn, False)
+                            retValue = 1
+                            Exit Try
+                        End If
                         refName = refData.Name
                     End If
                 End If
@@ -224,25 +242,43 @@ Partial Public Class ElmeRo
             If bExtentsFromReference Then
                 If sExtentDataset <> String.Empty Then
                     refData = ExtentSource.Open(sExtentDataset)
+                    If refData Is Nothing Then
+                        msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                        WindowNative.ReportMessage(msg, sFn, False)
+                        retValue = 1
+                        Exit Try
+                    End If
                     refName = refData.Name
                     metaExtent = refData.Extent
                 Else
                     msg = "You have chosen to derive the output raster dataset extents from a reference layer, but have not specified a valid reference layer." & vbCrLf & "Pleaese specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
                     WindowNative.ReportMessage(msg, sFn, False)
+                    retValue = 1
+                    Exit Try
                 End If
             Else
                 If (envXmin = 0 And envXmax = 0 And envYmin = 0 And envYmax = 0) Then
                     msg = EmbeddedResources.GetString(15884) & WindowNative.LineBreak()
                     WindowNative.ReportMessage(msg, sFn, False)
+                    retValue = 1
+                    Exit Try
                 ElseIf (envXmax <= envXmin Or envYmax <= envYmin) Then
                     'Check if the extent coordinates are valid
                     msg = EmbeddedResources.GetString(15884) & WindowNative.LineBreak()
                     WindowNative.ReportMessage(msg, sFn, False)
+                    retValue = 1
+                    Exit Try
                 Else
                     'Prepare metadata extent object
                     metaExtent = New Envelope(envXmin, envXmax, envYmin, envYmax)
                     If sExtentDataset <> String.Empty Then
                         refData = ExtentSource.Open(sExtentDataset)
+                        If refData Is Nothing Then
+                            msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                            WindowNative.ReportMessage(msg, sFn, False)
+                            retValue = 1
+                            Exit Try
+                        End If
                         refName = refData.Name
                     End If
                 End If
@@ -340,11 +376,12 @@ Partial Public Class ElmeRo
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
+        Dim inRaster As RasterSource = Nothing
         Try
 
             swatch.Reset()
             swatch.Start()
-            Dim inRaster As RasterSource = New RasterSource(sRasterIn)
+            inRaster = New RasterSource(sRasterIn)
             If inRaster Is Nothing Then
                 msg = EmbeddedResources.GetString(16183) & WindowNative.LineBreak()
                 WindowNative.ReportMessage(msg, sFn, False)
@@ -406,7 +443,7 @@ Partial Public Class ElmeRo
                         If transform Is Nothing Then
                             msg = "Extent reference and input raster dataset coordinate systems are not the same." & vbCrLf & "Cannot create the coordinate transformation." & vbCrLf & "Please check the Extent Coordinate System and the Input Raster Dataset Coordinate System then run the tool again." & WindowNative.LineBreak()
                             WindowNative.ReportMessage(msg, sFn, False)
-                            retValue = 0
+                            retValue = 1
                             Exit Try
                         Else
                             ' The reference extent is moved into the input raster's coordinate
@@ -416,6 +453,11 @@ Partial Public Class ElmeRo
                     Else
                         exRect = refExtent
                     End If
+                Else
+                    msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                    WindowNative.ReportMessage(msg, sFn, False)
+                    retValue = 1
+                    Exit Try
                 End If
             Else
                 'check environment settings in arcmap for extent
@@ -477,6 +519,7 @@ Partial Public Class ElmeRo
             ' The input is released as soon as the factory returns, before the output is tested.
             ' It is therefore let go on both the success and the failure path.
             Dim bSetDelete0 As Boolean = inRaster.Release()
+            inRaster = Nothing
             If outRaster IsNot Nothing Then
                 ' Compression runs whenever UseFallback is set, including when an earlier run set
                 ' it. Its Boolean result is not looked at, so a failed compress still ends as
@@ -513,6 +556,9 @@ Partial Public Class ElmeRo
             retValue = 1000098
 
         Finally
+            If inRaster IsNot Nothing Then
+                inRaster.Release()
+            End If
             swatch.Stop()
             GC.Collect()
         End Try
@@ -536,11 +582,12 @@ Partial Public Class ElmeRo
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
+        Dim inRaster As RasterSource = Nothing
         Try
 
             swatch.Reset()
             swatch.Start()
-            Dim inRaster As RasterSource = New RasterSource(sRasterIn)
+            inRaster = New RasterSource(sRasterIn)
             If inRaster Is Nothing Then
                 msg = EmbeddedResources.GetString(16183) & WindowNative.LineBreak()
                 WindowNative.ReportMessage(msg, sFn, False)
@@ -612,6 +659,7 @@ Partial Public Class ElmeRo
                 ' The input is released straight after the factory call, whether or not an output
                 ' came back.
                 Dim bSetDelete0 As Boolean = inRaster.Release()
+                inRaster = Nothing
                 If outRaster IsNot Nothing Then
                     If ProcessingLimits.UseFallback Then
                         Dim bHack As Boolean = RasterPostProcessor.Compress(outRaster)
@@ -651,6 +699,9 @@ Partial Public Class ElmeRo
             retValue = 1000098
 
         Finally
+            If inRaster IsNot Nothing Then
+                inRaster.Release()
+            End If
             swatch.Stop()
             GC.Collect()
         End Try
@@ -673,11 +724,12 @@ Partial Public Class ElmeRo
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
+        Dim inRaster As RasterSource = Nothing
         Try
 
             swatch.Reset()
             swatch.Start()
-            Dim inRaster As RasterSource = New RasterSource(sRasterIn)
+            inRaster = New RasterSource(sRasterIn)
             If inRaster Is Nothing Then
                 msg = EmbeddedResources.GetString(16183) & WindowNative.LineBreak()
                 WindowNative.ReportMessage(msg, sFn, False)
@@ -745,6 +797,7 @@ Partial Public Class ElmeRo
                 ' The input is released straight after the factory call, whether or not an output
                 ' came back.
                 Dim bSetDelete0 As Boolean = inRaster.Release()
+                inRaster = Nothing
                 If outRaster IsNot Nothing Then
                     If ProcessingLimits.UseFallback Then
                         Dim bHack As Boolean = RasterPostProcessor.Compress(outRaster)
@@ -784,6 +837,9 @@ Partial Public Class ElmeRo
             retValue = 1000098
 
         Finally
+            If inRaster IsNot Nothing Then
+                inRaster.Release()
+            End If
             swatch.Stop()
             GC.Collect()
         End Try
@@ -806,12 +862,13 @@ Partial Public Class ElmeRo
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
+        Dim inRaster As RasterSource = Nothing
         Try
 
             swatch.Reset()
             swatch.Start()
 
-            Dim inRaster As RasterSource = New RasterSource(sRasterIn)
+            inRaster = New RasterSource(sRasterIn)
             If inRaster Is Nothing Then
                 msg = EmbeddedResources.GetString(16183) & WindowNative.LineBreak()
                 WindowNative.ReportMessage(msg, sFn, False)
@@ -867,6 +924,7 @@ Partial Public Class ElmeRo
                 ' filterSize reaches the factory only as 3 or 5.
                 Dim outRaster As RasterSource = ConstantRasterFactory.Smooth(inRaster, sRasterOut, filterSize)
                 Dim bSetDelete0 As Boolean = inRaster.Release()
+                inRaster = Nothing
                 If outRaster IsNot Nothing Then
                     If ProcessingLimits.UseFallback Then
                         ' The Boolean result of Compress is discarded here, so a failed compress
@@ -905,6 +963,9 @@ Partial Public Class ElmeRo
             WindowNative.ReportMessage(msg, toolName, False)
             retValue = 1000098
         Finally
+            If inRaster IsNot Nothing Then
+                inRaster.Release()
+            End If
             swatch.Stop()
             GC.Collect()
         End Try
@@ -927,12 +988,13 @@ Partial Public Class ElmeRo
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
+        Dim inRaster As RasterSource = Nothing
         Try
 
             swatch.Reset()
             swatch.Start()
 
-            Dim inRaster As RasterSource = New RasterSource(sRasterIn)
+            inRaster = New RasterSource(sRasterIn)
             If inRaster Is Nothing Then
                 msg = EmbeddedResources.GetString(16183) & WindowNative.LineBreak()
                 WindowNative.ReportMessage(msg, sFn, False)
@@ -982,6 +1044,7 @@ Partial Public Class ElmeRo
                 ' The input is released straight after the factory call, whether or not an output
                 ' came back.
                 Dim bSetDelete0 As Boolean = inRaster.Release()
+                inRaster = Nothing
                 If outRaster IsNot Nothing Then
                     If ProcessingLimits.UseFallback Then
                         Dim bHack As Boolean = RasterPostProcessor.Compress(outRaster)
@@ -1018,6 +1081,9 @@ Partial Public Class ElmeRo
             retValue = 1000098
 
         Finally
+            If inRaster IsNot Nothing Then
+                inRaster.Release()
+            End If
             swatch.Stop()
             GC.Collect()
         End Try
