@@ -21,13 +21,14 @@ Partial Public Class ElmeRo
         Dim msStatusTitle As String = EmbeddedResources.GetString(16927)
         Dim error_message As String = String.Empty
         Dim ss As New Stopwatch()
+        Dim oiRaster As RasterSource = Nothing
 
         Try
 
             ss.Reset()
             ss.Start()
 
-            Dim oiRaster As RasterSource = New RasterSource(sRasterIn)
+            oiRaster = New RasterSource(sRasterIn)
 
             If oiRaster Is Nothing Then
                 msFinishText = "Problem reading Raster data." & WindowNative.GetMessageSuffix()
@@ -98,6 +99,7 @@ Partial Public Class ElmeRo
                 ' The input is closed as soon as the factory returns, on both the success and the
                 ' failure branch. No later step may use oiRaster.
                 Dim iReturn = oiRaster.Close()
+                oiRaster = Nothing
 
                 ' A Nothing result here follows passing checks, so error_message holds only what
                 ' those checks left in it. The message may then carry just the resource text.
@@ -149,7 +151,8 @@ Partial Public Class ElmeRo
             ss.Stop()
 
             ' Finally runs on every exit, including the early Return 1 paths. Each time it stops
-            ' the stopwatch and forces a full collection.
+            ' the stopwatch, closes an input still open, and forces a full collection.
+            If oiRaster IsNot Nothing Then oiRaster.Close()
             GC.Collect()
 
         End Try
@@ -166,13 +169,14 @@ Partial Public Class ElmeRo
         Dim msStatusTitle As String = EmbeddedResources.GetString(17090)
         Dim error_message As String = String.Empty
         Dim ss As New Stopwatch()
+        Dim oiRaster As RasterSource = Nothing
 
         Try
 
             ss.Reset()
             ss.Start()
 
-            Dim oiRaster As RasterSource = New RasterSource(sRasterIn)
+            oiRaster = New RasterSource(sRasterIn)
 
             If oiRaster Is Nothing Then
                 msFinishText = "Problem reading Raster data." & WindowNative.GetMessageSuffix()
@@ -223,6 +227,7 @@ Partial Public Class ElmeRo
                 Dim oRaster As RasterSource = ConstantRasterFactory.ChangeType(oiRaster, sRasterOut, sType)
 
                 Dim iReturn = oiRaster.Close()
+                oiRaster = Nothing
 
                 If oRaster Is Nothing Then
                     msFinishText = EmbeddedResources.GetString(11845) & error_message
@@ -265,6 +270,7 @@ Partial Public Class ElmeRo
 
             ss.Stop()
 
+            If oiRaster IsNot Nothing Then oiRaster.Close()
             GC.Collect()
 
         End Try
@@ -283,13 +289,14 @@ Partial Public Class ElmeRo
         Dim msStatusTitle As String = EmbeddedResources.GetString(17154)
         Dim error_message As String = String.Empty
         Dim ss As New Stopwatch()
+        Dim oiRaster As RasterSource = Nothing
 
         Try
 
             ss.Reset()
             ss.Start()
 
-            Dim oiRaster As RasterSource = New RasterSource(sRasterIn)
+            oiRaster = New RasterSource(sRasterIn)
 
             If oiRaster Is Nothing Then
                 msFinishText = "Problem reading Raster data." & WindowNative.GetMessageSuffix()
@@ -303,11 +310,11 @@ Partial Public Class ElmeRo
                 Return 1
             End If
 
-            ' If Open returns Nothing, reading .Extent throws. The Catch then returns 1000098
-            ' instead of showing the message below.
+            ' If Open returns Nothing, refExtent stays Nothing and the message below is shown.
             Dim AOIFull As ExtentSource = ExtentSource.Open(sRefLayerName)
 
-            Dim refExtent As Envelope = AOIFull.Extent
+            Dim refExtent As Envelope = Nothing
+            If AOIFull IsNot Nothing Then refExtent = AOIFull.Extent
             If refExtent Is Nothing Then
                 msFinishText = "No Defined reference Raster layer " & WindowNative.GetMessageSuffix()
                 WindowNative.ShowMessage(msFinishText, msTitle, False)
@@ -354,6 +361,7 @@ Partial Public Class ElmeRo
                 Dim oRaster As RasterSource = ConstantRasterFactory.Project(oiRaster, sRasterOut, outSpatialRef, srsWKT)
 
                 Dim iReturn = oiRaster.Close()
+                oiRaster = Nothing
 
                 If oRaster Is Nothing Then
                     msFinishText = EmbeddedResources.GetString(11845) & error_message
@@ -397,6 +405,7 @@ Partial Public Class ElmeRo
 
             ss.Stop()
 
+            If oiRaster IsNot Nothing Then oiRaster.Close()
             GC.Collect()
 
         End Try
@@ -409,13 +418,14 @@ Partial Public Class ElmeRo
         Dim msStatusTitle As String = EmbeddedResources.GetString(17273)
         Dim error_message As String = String.Empty
         Dim ss As New Stopwatch()
+        Dim oiRaster As RasterSource = Nothing
 
         Try
 
             ss.Reset()
             ss.Start()
 
-            Dim oiRaster As RasterSource = New RasterSource(sRasterIn)
+            oiRaster = New RasterSource(sRasterIn)
 
             If oiRaster Is Nothing Then
                 msFinishText = "Problem reading Raster data." & WindowNative.GetMessageSuffix()
@@ -536,6 +546,7 @@ Partial Public Class ElmeRo
                 Dim oRaster As RasterSource = ConstantRasterFactory.Resample(oiRaster, sRasterOut, outCellSize, envInput)
 
                 Dim iReturn = oiRaster.Close()
+                oiRaster = Nothing
 
                 If oRaster Is Nothing Then
                     msFinishText = EmbeddedResources.GetString(11845) & error_message
@@ -581,6 +592,7 @@ Partial Public Class ElmeRo
 
             ss.Stop()
 
+            If oiRaster IsNot Nothing Then oiRaster.Close()
             GC.Collect()
 
         End Try
@@ -594,13 +606,14 @@ Partial Public Class ElmeRo
         Dim msStatusTitle As String = EmbeddedResources.GetString(17346)
         Dim error_message As String = String.Empty
         Dim ss As New Stopwatch()
+        Dim oiRaster As RasterSource = Nothing
 
         Try
 
             ss.Reset()
             ss.Start()
 
-            Dim oiRaster As RasterSource = New RasterSource(sRasterIn)
+            oiRaster = New RasterSource(sRasterIn)
 
             If oiRaster Is Nothing Then
                 msFinishText = "Problem reading Raster data." & WindowNative.GetMessageSuffix()
@@ -661,6 +674,7 @@ Partial Public Class ElmeRo
                 Dim oRaster As RasterSource = ConstantRasterFactory.Reclassify(oiRaster, sRasterOut, reclass, bNoData)
 
                 Dim iReturn = oiRaster.Close()
+                oiRaster = Nothing
 
                 If oRaster Is Nothing Then
                     msFinishText = EmbeddedResources.GetString(11845) & error_message
@@ -707,6 +721,7 @@ Partial Public Class ElmeRo
 
             ss.Stop()
 
+            If oiRaster IsNot Nothing Then oiRaster.Close()
             GC.Collect()
 
         End Try
@@ -725,13 +740,15 @@ Partial Public Class ElmeRo
         Dim msStatusTitle As String = EmbeddedResources.GetString(17420)
         Dim error_message As String = String.Empty
         Dim ss As New Stopwatch()
+        Dim oiLayer As VectorSource = Nothing
+        Dim oiRaster As RasterSource = Nothing
 
         Try
 
             ss.Reset()
             ss.Start()
 
-            Dim oiLayer As VectorSource = VectorSource.Open(sLayerIn, String.Empty, True)
+            oiLayer = VectorSource.Open(sLayerIn, String.Empty, True)
             If oiLayer Is Nothing Then
                 msFinishText = EmbeddedResources.GetString(11441) & WindowNative.GetMessageSuffix()
                 WindowNative.ShowMessage(msFinishText, msTitle, False)
@@ -747,7 +764,7 @@ Partial Public Class ElmeRo
                 Return 1
             End If
 
-            Dim oiRaster As RasterSource = New RasterSource(sRasterIn)
+            oiRaster = New RasterSource(sRasterIn)
 
             If oiRaster Is Nothing Then
                 msFinishText = "Problem reading Raster data." & WindowNative.GetMessageSuffix()
@@ -793,10 +810,11 @@ Partial Public Class ElmeRo
                 Dim blExtract As Boolean = ConstantRasterFactory.ExtractValues(oiLayer, oiRaster, sFieldName)
 
                 If blExtract Then
-                    ' The layer is released before the data source that owns it. Both are released
-                    ' only on this success branch.
+                    ' The layer is released before the data source that owns it. On the other
+                    ' branches Finally releases both.
                     oiLayer.Layer.Dispose()
                     oiLayer.DataSource.Dispose()
+                    oiLayer = Nothing
 
                     WindowNative.LogCommand(msTitle, sLayerIn, "", EmbeddedResources.GetString(11726), sFieldName, sRasterIn)
 
@@ -831,6 +849,11 @@ Partial Public Class ElmeRo
 
             ss.Stop()
 
+            If oiRaster IsNot Nothing Then oiRaster.Close()
+            If oiLayer IsNot Nothing Then
+                oiLayer.Layer.Dispose()
+                oiLayer.DataSource.Dispose()
+            End If
             GC.Collect()
 
         End Try
@@ -845,13 +868,14 @@ Partial Public Class ElmeRo
         Dim msStatusTitle As String = "Raster Slope"
         Dim error_message As String = String.Empty
         Dim ss As New Stopwatch()
+        Dim oiRaster As RasterSource = Nothing
 
         Try
 
             ss.Reset()
             ss.Start()
 
-            Dim oiRaster As RasterSource = New RasterSource(sRasterIn)
+            oiRaster = New RasterSource(sRasterIn)
 
             If oiRaster Is Nothing Then
                 msFinishText = "Problem reading Raster data." & WindowNative.GetMessageSuffix()
@@ -917,6 +941,7 @@ Partial Public Class ElmeRo
                 Dim oRaster As RasterSource = ConstantRasterFactory.Slope(oiRaster, sRasterOut, bDegrees)
 
                 Dim iReturn = oiRaster.Close()
+                oiRaster = Nothing
 
                 If oRaster Is Nothing Then
                     msFinishText = EmbeddedResources.GetString(11845) & error_message
@@ -960,6 +985,7 @@ Partial Public Class ElmeRo
 
             ss.Stop()
 
+            If oiRaster IsNot Nothing Then oiRaster.Close()
             GC.Collect()
 
         End Try
