@@ -20,6 +20,7 @@ Partial Public Class ElmeRo
         ' caught. The checks run in a fixed order: open input, projection, output existence,
         ' licence, format, extension. The analysis starts only after all of them pass.
         Dim sFIDS As String = EmbeddedResources.GetString(17735)
+        Dim oRasterFrom As RasterSource = Nothing
         Dim sMessage As String
         Dim sLogProcess As String = EmbeddedResources.GetString(17760)
         sMessage = String.Empty
@@ -31,7 +32,7 @@ Partial Public Class ElmeRo
             sw.Reset()
             sw.Start()
 
-            Dim oRasterFrom As RasterSource = New RasterSource(sRasterIn)
+            oRasterFrom = New RasterSource(sRasterIn)
             If oRasterFrom Is Nothing Then
                 sMessage = EmbeddedResources.GetString(16183) & WindowNative.NewLine()
                 WindowNative.bWriteLogLn(sMessage, sFIDS, False)
@@ -97,6 +98,7 @@ Partial Public Class ElmeRo
                 ' The input is released right after the factory call and before the result is
                 ' tested, so it is closed on both the success and the Nothing path.
                 oRasterFrom.Dispose()
+                oRasterFrom = Nothing
                 If Not (oResult Is Nothing) Then
                     ' The flag is read after this call's format decision, so a fallback taken
                     ' above applies the dataset-name update to this result.
@@ -141,6 +143,7 @@ Partial Public Class ElmeRo
             ' success and the exception path. The stopwatch is stopped and a full collection is
             ' forced each time, after the return value is already fixed.
             sw.Stop()
+            If Not (oRasterFrom Is Nothing) Then oRasterFrom.Dispose()
             GC.Collect()
         End Try
 
@@ -160,6 +163,7 @@ Partial Public Class ElmeRo
         ' RasterHillshade follows the same check sequence and return codes as RasterAspect. dAz
         ' and dAlt are passed to GHillshade unchanged, with no range check here.
         Dim sFIDS As String = EmbeddedResources.GetString(17787)
+        Dim oRasterFrom As RasterSource = Nothing
         Dim sMessage As String
         Dim sLogProcess As String = EmbeddedResources.GetString(17818)
         sMessage = String.Empty
@@ -171,7 +175,7 @@ Partial Public Class ElmeRo
             sw.Reset()
             sw.Start()
 
-            Dim oRasterFrom As RasterSource = New RasterSource(sRasterIn)
+            oRasterFrom = New RasterSource(sRasterIn)
             If oRasterFrom Is Nothing Then
                 sMessage = EmbeddedResources.GetString(16183) & WindowNative.NewLine()
                 WindowNative.bWriteLogLn(sMessage, sFIDS, False)
@@ -221,6 +225,7 @@ Partial Public Class ElmeRo
                 'RasterHillshade
                 Dim oResult As RasterSource = ConstantRasterFactory.GHillshade(oRasterFrom, sRasterOut, dAz, dAlt)
                 oRasterFrom.Dispose()
+                oRasterFrom = Nothing
                 If Not (oResult Is Nothing) Then
 
                     If ProcessingLimits.gbIsGeotiff Then
@@ -257,6 +262,7 @@ Partial Public Class ElmeRo
             Return 1000098
         Finally
             sw.Stop()
+            If Not (oRasterFrom Is Nothing) Then oRasterFrom.Dispose()
             GC.Collect()
         End Try
 
@@ -276,6 +282,8 @@ Partial Public Class ElmeRo
         ' RasterVolume uses the same check sequence as RasterAspect, with one extra step: an
         ' optional second raster is checked after the output test and before the licence test.
         Dim sFIDS As String = EmbeddedResources.GetString(17851)
+        Dim oRasterFrom As RasterSource = Nothing
+        Dim oAfterRaster As RasterSource = Nothing
         Dim sMessage As String
         Dim sLogProcess As String = EmbeddedResources.GetString(17876)
         sMessage = String.Empty
@@ -287,7 +295,7 @@ Partial Public Class ElmeRo
             sw.Reset()
             sw.Start()
 
-            Dim oRasterFrom As RasterSource = New RasterSource(sRasterIn)
+            oRasterFrom = New RasterSource(sRasterIn)
             If oRasterFrom Is Nothing Then
                 sMessage = EmbeddedResources.GetString(16183) & WindowNative.NewLine()
                 WindowNative.bWriteLogLn(sMessage, sFIDS, False)
@@ -310,7 +318,7 @@ Partial Public Class ElmeRo
                 Return 1
             End If
 
-            Dim oAfterRaster As RasterSource = Nothing
+            oAfterRaster = Nothing
             ' An empty sAfterRaster leaves oAfterRaster as Nothing, and GVolume receives Nothing.
             ' The default empty sOption is passed through as is.
             If sAfterRaster <> String.Empty Then
@@ -354,6 +362,7 @@ Partial Public Class ElmeRo
                 'RasterVolume
                 Dim oResult As RasterSource = ConstantRasterFactory.GVolume(oRasterFrom, sRasterOut, sOption, dLevel, oAfterRaster)
                 oRasterFrom.Dispose()
+                oRasterFrom = Nothing
                 If Not (oResult Is Nothing) Then
 
                     If ProcessingLimits.gbIsGeotiff Then
@@ -392,6 +401,8 @@ Partial Public Class ElmeRo
             Return 1000098
         Finally
             sw.Stop()
+            If Not (oRasterFrom Is Nothing) Then oRasterFrom.Dispose()
+            If Not (oAfterRaster Is Nothing) Then oAfterRaster.Dispose()
             GC.Collect()
         End Try
 
@@ -414,6 +425,8 @@ Partial Public Class ElmeRo
         ' with sElField, its name must match resource 3839, its source path must differ from
         ' resource 3875, and it must hold at least one feature.
         Dim sFIDS As String = EmbeddedResources.GetString(18079)
+        Dim oRasterFrom As RasterSource = Nothing
+        Dim oLayerIn As VectorSource = Nothing
         Dim sMessage As String
         Dim sLogProcess As String = EmbeddedResources.GetString(18106)
         sMessage = String.Empty
@@ -425,7 +438,7 @@ Partial Public Class ElmeRo
             sw.Reset()
             sw.Start()
 
-            Dim oLayerIn As VectorSource = VectorSource.Open(sLayerIn, sElField, False)
+            oLayerIn = VectorSource.Open(sLayerIn, sElField, False)
             If oLayerIn Is Nothing Then
                 sMessage = EmbeddedResources.GetString(18137) & WindowNative.NewLine()
                 WindowNative.bWriteLogLn(sMessage, sFIDS, False)
@@ -455,7 +468,7 @@ Partial Public Class ElmeRo
                 Return 1
             End If
 
-            Dim oRasterFrom As RasterSource = New RasterSource(sRasterIn)
+            oRasterFrom = New RasterSource(sRasterIn)
             If oRasterFrom Is Nothing Then
                 sMessage = EmbeddedResources.GetString(16183) & WindowNative.NewLine()
                 WindowNative.bWriteLogLn(sMessage, sFIDS, False)
@@ -505,6 +518,7 @@ Partial Public Class ElmeRo
                 'Raster Cutfill
                 Dim oResult As RasterSource = ConstantRasterFactory.GCutFill(oRasterFrom, sRasterOut, oLayerIn, sElField)
                 oRasterFrom.Dispose()
+                oRasterFrom = Nothing
                 If Not (oResult Is Nothing) Then
 
                     oResult.Dispose()
@@ -538,6 +552,11 @@ Partial Public Class ElmeRo
             Return 1000098
         Finally
             sw.Stop()
+            If Not (oRasterFrom Is Nothing) Then oRasterFrom.Dispose()
+            If Not (oLayerIn Is Nothing) Then
+                oLayerIn.Layer.Dispose()
+                oLayerIn.DataSource.Dispose()
+            End If
             GC.Collect()
         End Try
 
@@ -566,6 +585,8 @@ Partial Public Class ElmeRo
         ' feature. With the defaults, the offset is 0, the cutoff is 0, curvature is off,
         ' refraction is 0 and dRadio is 1.
         Dim sFIDS As String = EmbeddedResources.GetString(18377)
+        Dim oLayerIn As VectorSource = Nothing
+        Dim oRasterFrom As RasterSource = Nothing
         Dim sMessage As String
         Dim sLogProcess As String = EmbeddedResources.GetString(18406)
         sMessage = String.Empty
@@ -577,7 +598,7 @@ Partial Public Class ElmeRo
             sw.Reset()
             sw.Start()
 
-            Dim oLayerIn As VectorSource = VectorSource.Open(sLayerIn, sOffsetFieldName, False)
+            oLayerIn = VectorSource.Open(sLayerIn, sOffsetFieldName, False)
             If oLayerIn Is Nothing Then
                 sMessage = EmbeddedResources.GetString(11441) & WindowNative.NewLine()
                 WindowNative.bWriteLogLn(sMessage, sFIDS, False)
@@ -597,7 +618,7 @@ Partial Public Class ElmeRo
                 Return 1
             End If
 
-            Dim oRasterFrom As RasterSource = New RasterSource(sRasterIn)
+            oRasterFrom = New RasterSource(sRasterIn)
             If oRasterFrom Is Nothing Then
                 sMessage = EmbeddedResources.GetString(16183) & WindowNative.NewLine()
                 WindowNative.bWriteLogLn(sMessage, sFIDS, False)
@@ -683,6 +704,11 @@ Partial Public Class ElmeRo
             Return 1000098
         Finally
             sw.Stop()
+            If Not (oRasterFrom Is Nothing) Then oRasterFrom.Dispose()
+            If Not (oLayerIn Is Nothing) Then
+                oLayerIn.Layer.Dispose()
+                oLayerIn.DataSource.Dispose()
+            End If
             GC.Collect()
         End Try
 
@@ -706,6 +732,7 @@ Partial Public Class ElmeRo
         ' licence and format checks apply, and dBaseValue, dInterval, iSmooth and bZ are passed
         ' unchanged with no range check here.
         Dim sFIDS As String = EmbeddedResources.GetString(18484)
+        Dim oRasterFrom As RasterSource = Nothing
         Dim sMessage As String
         Dim sLogProcess As String = EmbeddedResources.GetString(18537)
         sMessage = String.Empty
@@ -717,7 +744,7 @@ Partial Public Class ElmeRo
             sw.Reset()
             sw.Start()
 
-            Dim oRasterFrom As RasterSource = New RasterSource(sRasterIn)
+            oRasterFrom = New RasterSource(sRasterIn)
             If oRasterFrom Is Nothing Then
                 sMessage = EmbeddedResources.GetString(16183) & WindowNative.NewLine()
                 WindowNative.bWriteLogLn(sMessage, sFIDS, False)
@@ -804,6 +831,7 @@ Partial Public Class ElmeRo
             Return 1000098
         Finally
             sw.Stop()
+            If Not (oRasterFrom Is Nothing) Then oRasterFrom.Dispose()
             GC.Collect()
         End Try
 
