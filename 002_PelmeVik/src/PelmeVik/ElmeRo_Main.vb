@@ -780,11 +780,17 @@ Partial Public Class ElmeRo
             If bExtentsFromReference Then
                 If (sExtentDataset <> "") Then
                     tDataset = ExtentSource.GetDefFromName(sExtentDataset)
+                    If tDataset Is Nothing Then
+                        sMsg = gcsErrorUnableToFindRefExtent & WindowNative.sFileName
+                        bSuccess = WindowNative.WriteToLogFile(sMsg, sFunction, False)
+                        Return 1
+                    End If
                     pOutExtent = tDataset.sSpatialRefWkt
                     outEnvelope = tDataset.pProcessingExtent
                 Else
                     sMsg = gcsErrorRefRasterMissing & WindowNative.sFileName
                     bSuccess = WindowNative.WriteToLogFile(sMsg, sFunction, False)
+                    Return 1
                 End If
             Else
                 ' All four values at 0, their defaults, is read as no extent given. An extent that
@@ -792,13 +798,20 @@ Partial Public Class ElmeRo
                 If (envXmin = 0) And (envXmax = 0) And (envYmin = 0) And (envYmax = 0) Then ' Environment extents do not seem to have been given
                     sMsg = gcsErrorBadEnvelope & WindowNative.sFileName
                     bSuccess = WindowNative.WriteToLogFile(sMsg, sFunction, False)
+                    Return 1
                 ElseIf (envXmax <= envXmin) Or (envYmax <= envYmin) Then                    ' Environment extents should be non-empty
                     sMsg = gcsErrorBadEnvelope & WindowNative.sFileName
                     bSuccess = WindowNative.WriteToLogFile(sMsg, sFunction, False)
+                    Return 1
                 Else
                     outEnvelope = New Envelope(envXmin, envXmax, envYmin, envYmax)
                     If (sExtentDataset <> "") Then
                         tDataset = ExtentSource.GetDefFromName(sExtentDataset)
+                        If tDataset Is Nothing Then
+                            sMsg = gcsErrorUnableToFindRefExtent & WindowNative.sFileName
+                            bSuccess = WindowNative.WriteToLogFile(sMsg, sFunction, False)
+                            Return 1
+                        End If
                         pOutExtent = tDataset.sSpatialRefWkt
                     End If
                 End If
