@@ -23,13 +23,14 @@ Friend Class ETS_Results
         End If
       End If
 
-      Dim frmETSHist As New GarteMex.EtHistoryViewForm(sHistoryFile) With {.Text = "ET Surface Results"}
+      Using frmETSHist As New GarteMex.EtHistoryViewForm(sHistoryFile) With {.Text = "ET Surface Results"}
 
       ' A layer is added only when the form closes with OK.
       If frmETSHist.ShowDialog = System.Windows.Forms.DialogResult.OK Then
         Call ESFunc.ET_AddLayerToCurrentMap(frmETSHist.ReturnPath)
 
       End If
+      End Using
 
     Catch ex As Exception
       MsgBox(Err.Description)

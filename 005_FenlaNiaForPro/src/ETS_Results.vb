@@ -21,7 +21,7 @@ Friend Class ETS_Results
                 Exit Sub
             End If
 
-            Dim ETHistView As New GarteMex.EtHistoryViewForm(sXMLHistFile)
+            Using ETHistView As New GarteMex.EtHistoryViewForm(sXMLHistFile)
             ETHistView.Text = "ET GeoWizards Results"
 
             ' Only OK adds the chosen output; cancelling leaves the map unchanged.
@@ -29,6 +29,7 @@ Friend Class ETS_Results
                 ESFunc.ET_AddLayerToCurrentMap(ETHistView.ReturnPath)
 
             End If
+            End Using
 
         Catch ex As Exception
             ' Inside this Catch, Err carries the caught exception's message.

@@ -25,12 +25,13 @@ Public Class ETS_Results
             ' ET_Temp subfolder.
             sHistoryFile = System.Environment.GetEnvironmentVariable("temp", EnvironmentVariableTarget.User)
             sHistoryFile &= "\ET_Temp\ETS_History.xml"
-            Dim ETW As New EtHistoryViewForm(sHistoryFile)
-            ETW.Text = "ET Surface Results"
-            RetVal = ETW.ShowDialog()
-            ' Cancelling the dialog adds nothing; only OK reads the chosen path.
-            If RetVal = DialogResult.OK Then
+            Using ETW As New EtHistoryViewForm(sHistoryFile)
+                ETW.Text = "ET Surface Results"
+                RetVal = ETW.ShowDialog()
                 sDatasetPath = ETW.ReturnPath
+            End Using
+            ' Cancelling the dialog adds nothing; only OK uses the chosen path.
+            If RetVal = DialogResult.OK Then
                 ' Only the exact strings Feature, Raster and Tin are handled; any other type ends
                 ' with no layer and no message.
                 Dim sDatasetType As String = ETS_DatasetType(sDatasetPath)
