@@ -9,10 +9,11 @@ Friend Class RunFenlaNiaForPro
 
     Dim slProject As Project = Project.Current
 
-    ' Any error from the layer scan is caught here, so the click shows nothing.
+    ' Any error from the layer scan is caught here and shown to the user.
     Try
       Call ESFunc.ET_GetAllLayersInProject()
     Catch ex As Exception
+      MsgBox(Err.Description)
     Finally
     End Try
 

@@ -13,13 +13,12 @@ Friend Class RunFenlaNiaForPro
         Try
 
 
-            ' Any exception while reading the layers is caught and ignored, so this click never
-            ' shows an error.
+            ' Any exception while reading the layers is caught and shown to the user.
             Dim TestLyrs As System.Collections.Generic.List(Of Layer) = ESFunc.ET_GetAllLayersInProject()
 
 
         Catch ex As Exception
-
+            MsgBox(Err.Description)
         Finally
 
         End Try
