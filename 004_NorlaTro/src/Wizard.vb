@@ -306,6 +306,9 @@ Public Class Wizard
             If Not (wp Is Nothing) Then
                 Me.Controls.Remove(wp)
             End If
+            If m_lCurrentItem > Pages.Count - 1 Then m_lCurrentItem = Pages.Count - 1
+            If m_lCurrentItem < 0 Then m_lCurrentItem = 0
+            DisplayCurrentPage()
             ' Repaints at once instead of waiting for the next paint message.
             Me.Refresh()
         Catch ex As Exception

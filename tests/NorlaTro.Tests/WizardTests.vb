@@ -71,6 +71,11 @@ Public Class WizardTests
         Assert.Equal(2, wizard.Pages.Count)
         Assert.Equal(1, wizard.Pages.IndexOf(pages(2)))
         Assert.Null(wizard.Pages(5))
+        ' Removing the shown last page shows the page before it.
+        wizard.cmdNext.PerformClick()
+        wizard.Pages.Remove(pages(2))
+        Assert.Same(pages(0), wizard.CurrentPage)
+        Assert.True(pages(0).Visible)
     End Sub
 
 End Class
