@@ -630,7 +630,7 @@ Module ETG_SupportFunctions
             End If
             ' Away from zero the values are compared by ratio, so the tolerance grows with the
             ' magnitude. For nodata -3.4E+38, any value within about 3.4E+28 of it matches.
-            dRatio = Math.Abs(dVal / dNodata)
+            dRatio = dVal / dNodata
             If Math.Abs(1 - dRatio) < dEpsilon Then
                 Return True
 
