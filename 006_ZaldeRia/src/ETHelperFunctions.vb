@@ -65,7 +65,9 @@ Module ETHelperFunctions
     Public Function ET_CheckOutput(ByRef checkFC As FCdetails, ByRef sMessage As String) As Boolean
         ' ET_IsFolderWriteble tests the parent of the path it is given. For "C:\data\out.gdb" that
         ' is "C:\data".
-        If ET_IsFolderWriteble(checkFC.locationPath) = False Then
+        Dim sCheckPath As String = checkFC.locationPath
+        If checkFC.locationCategory = "Folder" Then sCheckPath = checkFC.fullName
+        If ET_IsFolderWriteble(sCheckPath) = False Then
             sMessage = "The selected folder is read only!!!" & vbNewLine & "Select different folder and try again"
             Return False
             Exit Function
@@ -106,7 +108,8 @@ Module ETHelperFunctions
     End Function
     ''' <summary>
     ''' Matches on workspace path and dataset browse name, both compared case-insensitively against
-    ''' locationPath and baseName. Any exception returns False.
+    ''' locationPath and baseName. A layer or table that cannot be read is skipped; any other
+    ''' exception returns False.
     ''' </summary>
     Public Function ET_IsItInTheMap(ByVal checkFC As FCdetails) As Boolean
         Try
@@ -137,13 +140,16 @@ Module ETHelperFunctions
             pFeatLayer = pFColl.Next
             While Not pFeatLayer Is Nothing
                 If TypeOf pFeatLayer Is IFeatureLayer Then
-                    pDataSet = pFeatLayer
-                    pWorkspace = pDataSet.Workspace
-                    If UCase(pWorkspace.PathName) = UCase(checkFC.locationPath) _
-                        And UCase(pDataSet.BrowseName) = UCase(checkFC.baseName) Then
-                        Return True
-                        Exit Function
-                    End If
+                    Try
+                        pDataSet = pFeatLayer
+                        pWorkspace = pDataSet.Workspace
+                        If UCase(pWorkspace.PathName) = UCase(checkFC.locationPath) _
+                            And UCase(pDataSet.BrowseName) = UCase(checkFC.baseName) Then
+                            Return True
+                            Exit Function
+                        End If
+                    Catch exLayer As Exception
+                    End Try
                 End If
                 pFeatLayer = pFColl.Next
             End While
@@ -156,14 +162,17 @@ Module ETHelperFunctions
             ' Standalone tables are compared the same way, because a table output can be loaded
             ' without a layer.
             For i = 0 To pTableCollection.StandaloneTableCount - 1
-                pTable = pTableCollection.StandaloneTable(i)
-                pDataSet = pTable
-                pWorkspace = pDataSet.Workspace
-                If UCase(pWorkspace.PathName) = UCase(checkFC.locationPath) _
-                    And UCase(pDataSet.BrowseName) = UCase(checkFC.baseName) Then
-                    Return True
-                    Exit Function
-                End If
+                Try
+                    pTable = pTableCollection.StandaloneTable(i)
+                    pDataSet = pTable
+                    pWorkspace = pDataSet.Workspace
+                    If UCase(pWorkspace.PathName) = UCase(checkFC.locationPath) _
+                        And UCase(pDataSet.BrowseName) = UCase(checkFC.baseName) Then
+                        Return True
+                        Exit Function
+                    End If
+                Catch exTable As Exception
+                End Try
             Next
             Return False
 
@@ -713,7 +722,7 @@ Module ETHelperFunctions
                     End If
                     ' A .dbf that shares its name with a shapefile is that shapefile's attribute
                     ' table, so overwriting it would damage the shapefile.
-                    If My.Computer.FileSystem.FileExists(outputFC.locationPath & "\" & outputFC.className & ".shp") = True Then
+                    If My.Computer.FileSystem.FileExists(outputFC.locationPath & "\" & outputFC.baseName & ".shp") = True Then
                         MsgBox("The selected output name participates in existing shapefile. Replacing it will corrupt the shapefile. Sellect a different output name.", vbOKOnly, "ET Surface")
                         Return False
                         Exit Function
