@@ -623,7 +623,7 @@ Module ETLayers
 
     ' Routine to get surface datalayer names. Silently ignores layers which aren't valid CS.
     Public Function ET_GfenlaNiaLayers(ByVal pTyp As String, Optional bVis As Boolean = False,
-                                         Optional ByVal lInvalidCount As Integer = 0) As Collection
+                                         Optional ByRef lInvalidCount As Integer = 0) As Collection
         ' pTyp selects "RASTER", "TIN", "RT" (raster or TIN), or the variants ending in ETT that
         ' also add ETTIN polygon layers. The result is Nothing for an empty map, for a map with no
         ' matching data layers, or on any error.
