@@ -142,7 +142,7 @@ Module ETLogs
             Dim fileLogFile As New FileInfo(sLogFilePath)
 
             If fileLogFile.Exists Then
-                Dim sr As StreamReader = fileLogFile.OpenText()
+                Using sr As StreamReader = fileLogFile.OpenText()
                 ' Peek returns -1 at end of stream, which ends the loop.
                 While sr.Peek >= 0
                     ' Each line is preceded by a newline, so the returned text always starts with
@@ -161,6 +161,7 @@ Module ETLogs
                     End If
                 End While
                 sr.Close()
+                End Using
                 strLog = sLine
                 ET_ReadLog = True
                 Exit Function
