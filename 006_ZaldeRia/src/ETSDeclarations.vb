@@ -12,7 +12,7 @@ Module ETSDeclarations
     ''' declaration binds the ANSI entry point.
     ''' </summary>
     Declare Function SetWindowLong Lib "user32" Alias "SetWindowLongA" (ByVal hwnd As Integer, ByVal nIndex As Integer, ByVal wNewLong As Integer) As Long 'APIs declarations
-    Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Long) As Long 'APIs declarations
+    Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Integer) As Long 'APIs declarations
     Public Const GWL_HWNDPARENT As Integer = (-8)
     Declare Function GetWindowRect Lib "user32.dll" (ByVal hwnd As Integer, ByRef lpRect As RECT) As Integer
     ''' <summary>
