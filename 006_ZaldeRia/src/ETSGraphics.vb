@@ -801,7 +801,7 @@ Module ETSGraphics
     ''' raster, TIN or ET TIN surface. Finally, the layer's geographic coordinate system name must
     ''' equal the map's.
     ''' </summary>
-    Public Function ETS_IsValidSurfaceCS(pLayer As ILayer, bNotValidSurface As Boolean) As Boolean
+    Public Function ETS_IsValidSurfaceCS(pLayer As ILayer, ByRef bNotValidSurface As Boolean) As Boolean
         'similar to IsValidSurface but do not require Spatial Analyst extension in check for raster OR TIN extension availability
         Dim bValid As Boolean
         Dim sDatum As String
@@ -1557,6 +1557,7 @@ Module ETSGraphics
             Dim strProc As String = ex.Message & ETCommon.ET_GetVerString()
             ET_WriteLogEntry(strProc, "ETS_PopulateGraphicsDialog", False)
         Finally
+            oForm.Dispose()
             ET_ReleaseObject(pMxDocument)
             ET_ReleaseObject(pMap)
         End Try
