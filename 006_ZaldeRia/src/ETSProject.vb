@@ -221,11 +221,10 @@ Module ETSProject
         Private Const cLayerSymbol As String = "LayerSymbol"
 
     Friend Function ETS_SaveProject(ByVal projName As String, ByVal projType As String, ByRef ccontrol As ZalsaZo.chartControl) As Boolean
-        ' The file is opened with FileMode.Create before the document is built, which truncates an
-        ' existing file at once. If a later step throws, the file is left empty, because nothing
-        ' is written until Save. If the constructor itself throws, for example on an invalid path
-        ' or a locked file, the exception reaches the caller instead of returning False.
-        Dim fs As New FileStream(projName, FileMode.Create)
+        ' The file is opened with FileMode.Create only after the document is built, so a failure
+        ' while building leaves an existing file untouched. If opening the file throws, for
+        ' example on an invalid path or a locked file, the error is logged and False is returned.
+        Dim fs As FileStream = Nothing
         Dim projDoc As XmlDocument
         Dim projNode As XmlNode
 
@@ -746,6 +745,7 @@ Module ETSProject
 
             ' This is the only write to the stream. Everything above builds the document in
             ' memory.
+            fs = New FileStream(projName, FileMode.Create)
             projDoc.Save(fs)
             Return True
 
@@ -756,8 +756,8 @@ Module ETSProject
             ETLogs.ET_WriteLogEntry(msg, "ETS_SaveProject", False)
             Return False
         Finally
-            ' The stream is closed on every path, including when building the document threw.
-            fs.Close()
+            ' The stream is closed on every path on which it was opened.
+            If Not fs Is Nothing Then fs.Close()
         End Try
 
 

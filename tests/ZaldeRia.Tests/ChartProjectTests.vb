@@ -107,4 +107,18 @@ Public Class ChartProjectTests
         Assert.Equal("Data saved as Points to prof", shown.Single())
         Assert.Equal({100.5, 110.5, 119.5}, Zs(host.Map.LayerList.OfType(Of IFeatureLayer)().Single(Function(l) l.Name = "prof")))
     End Sub
+
+    <Fact>
+    Public Sub AFailedSaveKeepsTheProjectSavedBefore()
+        Dim project = IO.Path.Combine(dir, "p.xml")
+        Answering(Sub() Press(chart, "tsmSaveProjectAs"), FileName(project))
+        Dim saved = File.ReadAllText(project)
+        chart.cControl.colNames.Add(New ZalsaZo.layerDef("gone", "Surface", Nothing)) ' a chart layer with no profile: building the document throws
+        Try
+            Assert.Equal({"Error saving the project. See Log file for details."}, Answering(Sub() Press(chart, "tsmSaveProject")))
+        Finally
+            chart.cControl.colNames.RemoveAt(chart.cControl.colNames.Count - 1)
+        End Try
+        Assert.Equal(saved, File.ReadAllText(project))
+    End Sub
 End Class
