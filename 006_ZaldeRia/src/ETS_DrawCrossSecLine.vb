@@ -75,7 +75,6 @@ Public Class ETS_DrawCrossSecLine
                 Else
                     m_bEnabled = True
                 End If
-                m_bEnabled = True
             Else
                 m_bEnabled = False
             End If
