@@ -151,6 +151,7 @@ Public Class ETS_DrawVisLine
             ' so the rubber line ends even when the observer has no data.
             m_pLineFeedback.MoveTo(m_pDispTrans.ToMapPoint(x, y))
             m_pLineFeedback.Stop()
+            m_pLineFeedback = Nothing
             ' The observer elevation comes from sVisibilitySurface. The -1000000000.0 no-data
             ' result leaves the shared points and symbols as they were.
             elevZ = ETS_GetPointZValue(ETSDeclarations.sVisibilitySurface, m_pVisObserver)
