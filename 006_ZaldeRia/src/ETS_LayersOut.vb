@@ -247,6 +247,7 @@ NextLayer:
             'get error message from unsuccessful layer name
             'trying to retrieve
             'possible errors: no layers in focus map
+            MsgBox(ex.Message)
             ET_GetAllFeatureLayers = Nothing
         Finally
             ET_ReleaseObject(m_Document)
