@@ -94,7 +94,7 @@ Public Class ETS_PolylineOnSurface
 
         Try
             If arg.KeyCode = Keys.S Then
-                Dim frmSampleDistance As New frmETS_SampleDistance
+                Using frmSampleDistance As New frmETS_SampleDistance
                 frmSampleDistance.labProfile.Visible = False
                 frmSampleDistance.labLength.Text = "0"
                 frmSampleDistance.labLength.Visible = False
@@ -111,6 +111,7 @@ Public Class ETS_PolylineOnSurface
                         My.Settings.SampleDistance = newDistance
                     End If
                 End If
+                End Using
 
             End If
 
@@ -142,7 +143,7 @@ Public Class ETS_PolylineOnSurface
     End Sub
 
     Protected Overrides Sub OnMouseMove(ByVal arg As ESRI.ArcGIS.Desktop.AddIns.Tool.MouseEventArgs)
-        MyBase.OnMouseDown(arg)
+        MyBase.OnMouseMove(arg)
 
         Dim bLineEdit As Boolean
 
@@ -202,6 +203,7 @@ Public Class ETS_PolylineOnSurface
         Dim pLayer As ILayer
         Dim pProfile As ZalsaZo.Profile
         Dim pMouseCursor As IMouseCursor
+        Dim bOperationStarted As Boolean = False
 
         Try
 
@@ -299,6 +301,7 @@ Public Class ETS_PolylineOnSurface
                 ' The insert sits inside one edit operation, so the new feature can be undone as a
                 ' single step under the name given to StopOperation.
                 m_pEditor.StartOperation()
+                bOperationStarted = True
                 'Start Edit Operation
 
                 'Draw the feature if needed
@@ -308,9 +311,12 @@ Public Class ETS_PolylineOnSurface
                 pFBuf = pFC.CreateFeatureBuffer
                 pFBuf.Shape = pPolyline
                 pFCursor.InsertFeature(pFBuf)
+                pFCursor.Flush()
+                ET_ReleaseObject(pFCursor)
 
                 'Stop Edit Operation
                 m_pEditor.StopOperation("Digitize Polyline Interpolate Z from surface.")
+                bOperationStarted = False
                 ' Redraw only after the insert, so the new feature shows without a full refresh.
                 pInvalidArea.Invalidate(esriScreenCache.esriAllScreenCaches)
             Else
@@ -327,6 +333,7 @@ Public Class ETS_PolylineOnSurface
             MsgBox("Error in ETS_PolylineOnSurface Error:" & ex.Message)
             Dim sErrorMsg As String = ex.Message & ET_GetVerString()
             ET_WriteLogEntry(sErrorMsg, "ETS_PolylineOnSurface_OnDblClick", False)
+            If bOperationStarted Then m_pEditor.AbortOperation()
 
         Finally
             ' This runs on every exit, including the early Exit Sub paths, so the next click

@@ -31,6 +31,7 @@ Namespace ESRI.ArcGIS.Editor
         ReadOnly Property EditState As esriEditState
         Sub InvertAgent(p1 As IPoint, p2 As Integer)
         ReadOnly Property Parent As Framework.IApplication
+        Sub AbortOperation()
         Sub StartOperation()
         Sub StopOperation(p1 As String)
     End Interface
@@ -89,6 +90,10 @@ Namespace ESRI.ArcGIS.Editor
         Public Sub StartOperation() Implements IEditor.StartOperation
             If m_inOperation Then Throw New InvalidOperationException("An edit operation is already started.")
             m_inOperation = True
+        End Sub
+        ''' <summary>Ends the operation unrecorded; features already written stay in the file.</summary>
+        Public Sub AbortOperation() Implements IEditor.AbortOperation
+            m_inOperation = False
         End Sub
         Public Sub StopOperation(name As String) Implements IEditor.StopOperation
             m_inOperation = False

@@ -187,6 +187,9 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Sub InsertFeature(buffer As IFeatureBuffer) Implements IFeatureCursor.InsertFeature
             m_fc.Write(CType(buffer, Feature))
         End Sub
+        ''' <summary>Each insert is written at once, so no buffered feature is left to write.</summary>
+        Public Sub Flush() Implements IFeatureCursor.Flush
+        End Sub
     End Class
 
     Public Class FeatureClass

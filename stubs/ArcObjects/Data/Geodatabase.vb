@@ -107,6 +107,7 @@ Public Interface IFeatureClass
     ReadOnly Property ShapeType As Geometry.esriGeometryType
 End Interface
 Public Interface IFeatureCursor
+    Sub Flush()
     Sub InsertFeature(p1 As IFeatureBuffer)
     Function NextFeature() As IFeature
 End Interface
