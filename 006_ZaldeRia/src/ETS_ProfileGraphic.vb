@@ -67,7 +67,6 @@ Public Class ETS_ProfileGraphic : Inherits ESRI.ArcGIS.Desktop.AddIns.Tool
                         m_bEnabled = True
                     End If
                 End If
-                m_bEnabled = True
             Else
                 m_bEnabled = False
             End If
@@ -76,6 +75,11 @@ Public Class ETS_ProfileGraphic : Inherits ESRI.ArcGIS.Desktop.AddIns.Tool
             MsgBox(ex.Message)
         End Try
         Me.Enabled = m_bEnabled
+    End Sub
+
+    Protected Overrides Sub OnActivate()
+        MyBase.OnActivate()
+        OnClick()
     End Sub
 
     Protected Sub OnClick()
@@ -90,7 +94,6 @@ Public Class ETS_ProfileGraphic : Inherits ESRI.ArcGIS.Desktop.AddIns.Tool
         Finally
             ET_ReleaseObject(pMxDoc)
         End Try
-        My.ArcMap.Application.CurrentTool = Nothing
     End Sub
 
     Protected Overrides Sub OnMouseDown(ByVal arg As MouseEventArgs)

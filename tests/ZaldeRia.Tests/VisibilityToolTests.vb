@@ -137,4 +137,17 @@ Public Class VisibilityToolTests
             CloseChart(chart)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub TheProfileToolsAreDisabledBesideALineOfSightChart()
+        Dim host = Start()
+        Dim chart = DrawVisLine(host)
+        Try
+            host.UpdateAll()
+            Assert.False(host.Press("ETS_DrawCrossSecLine"))
+            Assert.False(host.Press("ETS_ProfileGraphic"))
+        Finally
+            CloseChart(chart)
+        End Try
+    End Sub
 End Class
