@@ -43,6 +43,7 @@ Public Class ETS_RasterCellInspector
     Private m_pRow As Integer
     Private WithEvents m_pGraphicsContainerEvents As IGraphicsContainerEvents_Event
     Private m_pActive As Boolean = False
+    Private m_sFormSurface As String = String.Empty
 
 #End Region
 
@@ -144,11 +145,19 @@ Public Class ETS_RasterCellInspector
             End If
             ' The form, m_pRaster and m_pExtent are set only through createForm. The extent test
             ' below depends on it having run.
-            If formCellInspector Is Nothing Then
+            If formCellInspector Is Nothing OrElse formCellInspector.IsDisposed OrElse m_sFormSurface <> sVisibilitySurface Then
+                If formCellInspector IsNot Nothing AndAlso Not formCellInspector.IsDisposed Then
+                    formCellInspector.Dispose()
+                End If
+                m_pExtent = Nothing
+                m_sFormSurface = sVisibilitySurface
                 Dim sType As String = ET_SurfaceLayerType(sVisibilitySurface)
                 If sType = "RASTER" Then
                     createForm()
                 End If
+            End If
+            If m_pExtent Is Nothing OrElse formCellInspector Is Nothing OrElse formCellInspector.IsDisposed Then
+                Exit Sub
             End If
             ' Marks a drag in progress. OnMouseMove updates only while it is set, and OnMouseUp
             ' clears it.

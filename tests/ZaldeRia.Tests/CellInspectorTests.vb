@@ -37,4 +37,29 @@ Public Class CellInspectorTests
             form.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub APressAfterPickingAnotherRasterInspectsThatRaster()
+        CloseCharts()
+        Dim dir = NewFolder()
+        Dim flat(9, 19) As Double
+        For r = 0 To 9
+            For c = 0 To 19
+                flat(r, c) = 50
+            Next
+        Next
+        Dim host = StartHost(WriteSlope(dir), WriteGrid(dir, "flat", flat, 10, 500000, 5000000))
+        UseSurface(host, "dem")
+        Assert.True(host.Press("ETS_RasterCellInspector"))
+        Assert.Empty(Answering(Sub() ClickAt(host, 500055, 5000055)))
+        UseSurface(host, "flat")
+        Assert.Empty(Answering(Sub() ClickAt(host, 500055, 5000055)))
+        Dim form = Application.OpenForms.OfType(Of frmETS_CellInspector)().Single()
+        Try
+            Dim grid = DirectCast(Part(form, "dgvCells"), DataGridView)
+            Assert.Equal("50.00", CStr(grid.Rows(1).Cells(1).Value))
+        Finally
+            form.Close()
+        End Try
+    End Sub
 End Class
