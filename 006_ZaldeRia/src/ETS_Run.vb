@@ -14,11 +14,11 @@ Friend Module ETS_Run
             Dim key1 As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.CurrentUser, RegistryView.Registry64)
 
             key = key.OpenSubKey(skeyname)
-            If Not key Is Nothing Then
+            If Not key Is Nothing AndAlso Not key.GetValue(sValueName) Is Nothing Then
                 sbasefolder = key.GetValue(sValueName).ToString
             Else
                 key1 = key1.OpenSubKey(skeyname)
-                If Not key1 Is Nothing Then
+                If Not key1 Is Nothing AndAlso Not key1.GetValue(sValueName) Is Nothing Then
                     sbasefolder = key1.GetValue(sValueName).ToString
                 End If
             End If
@@ -31,6 +31,7 @@ Friend Module ETS_Run
             End If
             ETS_GetETS70RunEXE = srunEXE
         Catch ex As Exception
+            ETLogs.ET_WriteLogEntry(ex.Message + ETCommon.ET_GetVerString(), "GetETS70RunEXE", False)
             ETS_GetETS70RunEXE = ""
         End Try
     End Function
