@@ -59,7 +59,10 @@ Public Class ETS_SurfaceLayerCombo
         Try
             Dim sel As Integer = s_comboBoxSL.Selected
             If sel >= 0 Then
-                Return s_comboBoxSL.items(sel).ToString
+                For Each item As ESRI.ArcGIS.Desktop.AddIns.ComboBox.Item In s_comboBoxSL.items
+                    If (sel = item.Cookie) Then Return item.Caption
+                Next
+                Return String.Empty
             Else
                 Return String.Empty
             End If
