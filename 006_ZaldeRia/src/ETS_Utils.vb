@@ -66,6 +66,16 @@ Module ETS_Utils
                     If InStr(sOutFieldName, ".") Then
                         sOutFieldName = Replace(sOutFieldName, ".", "_")
                     End If
+                    If dicoFields.ContainsKey(sOutFieldName) Then
+                        lCounter = 1
+                        While dicoFields.ContainsKey(sOutFieldName)
+                            sOutFieldName = Replace(Left(sInFieldName, 8), ".", "_") & lCounter
+                            lCounter += 1
+                            If lCounter > 98 Then
+                                Exit While
+                            End If
+                        End While
+                    End If
                 End If
                 ' The guard keeps Add from throwing when the name is already recorded.
                 If (Not dicoFields.ContainsKey(sOutFieldName)) Then dicoFields.Add(sOutFieldName, "1")
