@@ -438,6 +438,7 @@ Module ET_FeatureClasses
 				' This call also tries to create the temporary personal geodatabase, and returns
 				' <temp>\et_tempGDB.mdb\etx_Temp.
 				sPGDBFullName = ET_GetTempPGDBFCPath(sFCName)
+				If ET_GetWorkspaceFromString(sPGDBFullName) Is Nothing Then Return String.Empty
 				Dim sName As String = String.Empty
 				' Splitting that path sets sFolder to the .mdb and sFCName back to etx_Temp, the
 				' stem for the numbered candidates.
@@ -465,6 +466,7 @@ Module ET_FeatureClasses
 			ElseIf sOutputType = "FGDB" Then
 				' Same scheme as the personal geodatabase branch, inside <temp>\et_tempFGDB.gdb.
 				sPGDBFullName = ET_GetTempFGDBFCPath(sFCName)
+				If ET_GetWorkspaceFromString(sPGDBFullName) Is Nothing Then Return String.Empty
 				Dim sName As String = String.Empty
 				Dim sPath = ET_PathAndNameFromString(sPGDBFullName, sFolder, sFCName)
 				Dim sFCFullName As String = String.Empty
@@ -873,8 +875,8 @@ Module ET_FeatureClasses
 			' Everything from the first .shp on is dropped, so C:\a\roads.shp is checked as
 			' roads.shp, roads.dbf and roads.shx. A name without .shp has the three extensions
 			' appended as it is.
-			If InStr(1, pPath, ".shp") > 0 Then
-				pFullPath = Left(pPath, InStr(1, pPath, ".shp") - 1)
+			If InStr(1, pPath, ".shp", CompareMethod.Text) > 0 Then
+				pFullPath = Left(pPath, InStr(1, pPath, ".shp", CompareMethod.Text) - 1)
 			Else
 				pFullPath = pPath
 			End If
@@ -1705,7 +1707,7 @@ Module ET_FeatureClasses
 
 		Catch ex As Exception
 			Dim sMessage As String = ex.Message & ET_GetVerString()
-			ETLogs.ET_WriteLogEntry(sMessage, "ET_InsertFeature " & pF.Name)
+			ETLogs.ET_WriteLogEntry(sMessage, "ET_InsertFeature " & If(pF Is Nothing, "", pF.Name))
 		End Try
 	End Sub
 
@@ -1725,7 +1727,7 @@ Module ET_FeatureClasses
 		Dim i As Integer
 		Dim pF As IField = Nothing
 		''Calculate proportion
-		Dim prop As Double
+		Dim prop As Double = 1
 		Try
 			'' get the proportion of the new geometry in the old geometry
 			If fDic Is Nothing Then
@@ -1862,7 +1864,7 @@ Module ET_FeatureClasses
 
 		Catch ex As Exception
 			Dim sMessage As String = ex.Message & ET_GetVerString()
-			ETLogs.ET_WriteLogEntry(sMessage, "ET_InsertFeatureSplitAtt " & pF.Name)
+			ETLogs.ET_WriteLogEntry(sMessage, "ET_InsertFeatureSplitAtt " & If(pF Is Nothing, "", pF.Name))
 		End Try
 	End Sub
 
