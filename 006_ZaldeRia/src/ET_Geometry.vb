@@ -266,7 +266,7 @@ Module ET_Geometry
             For usingindex = 1 To nn - 1
                 Ht = CDbl(usingindex / nn)
                 ' Clamping keeps j - 1 and j inside Pi at Ht near 1.
-                j = CInt(Ht * knout) + 1
+                j = CInt(Math.Floor(Ht * knout)) + 1
                 If j > knout Then j = knout
                 im1 = CDbl((j - 1) / knout)
                 ip1 = CDbl(j / knout)
