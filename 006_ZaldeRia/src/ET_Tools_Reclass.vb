@@ -265,7 +265,7 @@ Public Class ETS_FlowTrace
             ' so paths with spaces stay single tokens), then the clicked map X and Y, e.g.
             ' FlowTrace "<input>" "<output>" 512300.5 4201100.25. These are map coordinates,
             ' not the screen pixels in arg.
-            sCommand = sFunction + " " + sInput + " " + sOutputQuoted + " " + pMapPoint.X.ToString() + " " + pMapPoint.Y.ToString()
+            sCommand = sFunction + " " + sInput + " " + sOutputQuoted + " " + pMapPoint.X.ToString(System.Globalization.CultureInfo.InvariantCulture) + " " + pMapPoint.Y.ToString(System.Globalization.CultureInfo.InvariantCulture)
             bResult = ETS_Run.ETS_RunFunction(sCommand)
             ' Each exit writes a status entry followed by a dashed separator, so every run
             ' forms one block in the log.
@@ -364,6 +364,7 @@ Public Class ETS_PointOnSurface
 
     Protected Overrides Sub OnMouseDown(ByVal arg As ESRI.ArcGIS.Desktop.AddIns.Tool.MouseEventArgs)
         MyBase.OnMouseDown(arg)
+        Dim bOperationStarted As Boolean = False
         Try
             If ETSDeclarations.sVisibilitySurface = String.Empty Then
                 Return
@@ -452,11 +453,15 @@ Public Class ETS_PointOnSurface
                 ' StartOperation and StopOperation wrap the insert, so the new point is one
                 ' undo step under the given name.
                 m_pEditor.StartOperation()
+                bOperationStarted = True
                 pFeatureCursor = pFeatureClass.Insert(True)
                 pFeatureBuffer = pFeatureClass.CreateFeatureBuffer()
                 pFeatureBuffer.Shape = pPoint
                 pFeatureCursor.InsertFeature(pFeatureBuffer)
+                pFeatureCursor.Flush()
+                ETCommon.ET_ReleaseObject(pFeatureCursor)
                 m_pEditor.StopOperation("Digitize Point Interpolate Z from surface.")
+                bOperationStarted = False
                 pInvalidArea.Invalidate(CShort(esriScreenCache.esriAllScreenCaches))
                 Return
             End If
@@ -469,6 +474,9 @@ Public Class ETS_PointOnSurface
             ETSGraphics.ETS_DrawText(pMapPoint, FormatNumber(dZ, 2), True, "ETSGraphicZLabel", 0, "Arial", 10, True, False, False)
             ETSGraphics.ETS_DrawSymbol(pPoint, "ETSGraphicZ")
         Catch ex As Exception
+            If bOperationStarted Then
+                m_pEditor.AbortOperation()
+            End If
             MsgBox("Error in ETS_PointOnSurface_OnMouseDown Error:" + ex.Message)
         Finally
             ETCommon.ET_ReleaseObject(pMxDoc)
