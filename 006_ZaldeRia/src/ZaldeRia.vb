@@ -201,7 +201,7 @@ Public Class ETS_PointWatershed
             ' The argument order is the model name, the quoted input path, the quoted output
             ' path, then the unquoted map X and Y, e.g. PointWatershed "in" "out" 512345.5
             ' 4123456.7. The map coordinates are sent here, not the pixel position.
-            sCommand = sModel & " " & sInputQuoted & " " & OutCommandQuoted & " " & pActivePoint.X.ToString & " " & pActivePoint.Y.ToString
+            sCommand = sModel & " " & sInputQuoted & " " & OutCommandQuoted & " " & pActivePoint.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & pActivePoint.Y.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
 
             ' When the function fails, only an error is logged and no layer is added.
@@ -426,6 +426,7 @@ Public Class ETS_PolygonOnSurface
         Dim pInvalidArea As IInvalidArea
         Dim pSpatialReference As ISpatialReference
         Dim pProfile As ZalsaZo.Profile
+        Dim bOperationStarted As Boolean = False
         'Get a pointer to the view we want to project on (e.g. a map so that the polygon is in another projection)
 
         Try
@@ -506,13 +507,17 @@ Public Class ETS_PolygonOnSurface
                 ' StartOperation and StopOperation wrap the insert as one edit operation, and
                 ' the text passed to StopOperation is its name.
                 m_pEditor.StartOperation()
+                bOperationStarted = True
                 Dim pInsertCursor As IFeatureCursor
                 pInsertCursor = pFeatureClass.Insert(True)
                 Dim pFeatureBuf As IFeatureBuffer
                 pFeatureBuf = pFeatureClass.CreateFeatureBuffer
                 pFeatureBuf.Shape = pProfilePoly
                 pInsertCursor.InsertFeature(pFeatureBuf)
+                pInsertCursor.Flush()
+                ET_ReleaseObject(pInsertCursor)
                 m_pEditor.StopOperation("Digitize Polyline Interpolate Z from surface.")
+                bOperationStarted = False
                 pInvalidArea.Invalidate(esriScreenCache.esriAllScreenCaches)
             Else
                 pInvalidArea = New InvalidArea
@@ -526,6 +531,7 @@ Public Class ETS_PolygonOnSurface
         Catch ex As Exception
             MsgBox("Error in ETS_PolygonOnSurface Error:" & ex.Message)
             ET_WriteLogEntry(ex.Message & ET_GetVerString(), "ETS_PolygonOnSurface_OnDblClick", False)
+            If bOperationStarted Then m_pEditor.AbortOperation()
         Finally
             ' The sketch is always discarded, even after an early exit or an error, so the
             ' next click starts a new polygon.

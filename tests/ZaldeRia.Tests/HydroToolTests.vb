@@ -60,4 +60,20 @@ Public Class HydroToolTests
         Assert.EndsWith(" is not a valid Flow Direction (D8) raster.", shown.Single())
         Assert.Equal(1, host.Map.LayerCount)
     End Sub
+
+    <Fact>
+    Public Sub UnderACommaDecimalCultureBothToolsStillFindTheClickedCell()
+        Dim saved = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim host = Start()
+            Run(host, "ETS_FlowTrace")
+            Assert.Equal({"..........", "..........", "..11111111", "..........", ".........."}, Marked(host))
+            host = Start()
+            Run(host, "ETS_PointWatershed")
+            Assert.Equal({"..........", "..........", "111.......", "..........", ".........."}, Marked(host))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = saved
+        End Try
+    End Sub
 End Class
