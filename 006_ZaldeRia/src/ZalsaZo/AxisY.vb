@@ -49,6 +49,7 @@ Namespace ZalsaZo
                                 g.DrawLine(majorGrid.GetPen, pane.pxLeft, yVal, pane.pxLeft + pane.paneWidth, yVal)
                             End If
                             g.DrawString(val.ToString(decStr), Me.axizFont, brush, pane.pxLeft - Me.majorTickLength - szlbl.Width, yVal - (szlbl.Height / 2))
+                            brush.Dispose()
                         Else
                             ' draw a minor tick mark
                             If minorTick.visible Then
