@@ -69,7 +69,7 @@ Namespace ZalsaZo
 
             ' New panes get a light blue fill and a visible 1 pixel black border from sDefault.
             _fill = New Fill(sDefault.FillColor)
-            _border = New BaseLine(sDefault.BorderColor, sDefault.BorderPenWidth, True)
+            _border = New BaseLine(sDefault.BorderColor, sDefault.BorderPenWidth, sDefault.IsBorderVisible)
             _margin = New Margin
         End Sub
 
@@ -94,7 +94,7 @@ Namespace ZalsaZo
                 End If
 
             Catch ex As Exception
-
+                ETLogs.ET_WriteLogEntry(ex.Message & ETCommon.ET_GetVerString, "BasePane:Draw", False)
             End Try
         End Sub
 
