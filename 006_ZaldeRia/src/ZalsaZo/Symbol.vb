@@ -352,16 +352,18 @@ Public Class Symbol
                             End If
 
                             If Me._labelBackDisplay = True Then
-                                Dim backBrush As Brush = New SolidBrush(Me._labelBackground)
-                                Dim borderPen As Pen = New Pen(Me._labelBorder)
-                                g.FillRectangle(backBrush, labelX, labelY, stringSize.Width, stringSize.Height)
-                                g.DrawRectangle(borderPen, labelX, labelY, stringSize.Width, stringSize.Height)
+                                Using backBrush As Brush = New SolidBrush(Me._labelBackground), borderPen As Pen = New Pen(Me._labelBorder)
+                                    g.FillRectangle(backBrush, labelX, labelY, stringSize.Width, stringSize.Height)
+                                    g.DrawRectangle(borderPen, labelX, labelY, stringSize.Width, stringSize.Height)
+                                End Using
                             End If
-                            Dim labelBrush As Brush = New SolidBrush(Me._labelColor)
-                            g.DrawString(pLabel, Me.labelFont, labelBrush, labelX, labelY)
+                            Using labelBrush As Brush = New SolidBrush(Me._labelColor)
+                                g.DrawString(pLabel, Me.labelFont, labelBrush, labelX, labelY)
+                            End Using
                         End If
                     End If
                 Next
+                g.SmoothingMode = smMode
             End If
         Catch ex As Exception
             ' Any exception ends drawing silently. Points after the failing one are not drawn.
@@ -437,17 +439,19 @@ Public Class Symbol
                             End If
 
                             If Me._labelBackDisplay = True Then
-                                Dim backBrush As Brush = New SolidBrush(Me._labelBackground)
-                                Dim borderPen As Pen = New Pen(Me._labelBorder)
-                                g.FillRectangle(backBrush, labelX, labelY, stringSize.Width, stringSize.Height)
-                                g.DrawRectangle(borderPen, labelX, labelY, stringSize.Width, stringSize.Height)
+                                Using backBrush As Brush = New SolidBrush(Me._labelBackground), borderPen As Pen = New Pen(Me._labelBorder)
+                                    g.FillRectangle(backBrush, labelX, labelY, stringSize.Width, stringSize.Height)
+                                    g.DrawRectangle(borderPen, labelX, labelY, stringSize.Width, stringSize.Height)
+                                End Using
                             End If
-                            Dim labelBrush As Brush = New SolidBrush(Me._labelColor)
-                            g.DrawString(pLabel, Me.labelFont, labelBrush, labelX, labelY)
+                            Using labelBrush As Brush = New SolidBrush(Me._labelColor)
+                                g.DrawString(pLabel, Me.labelFont, labelBrush, labelX, labelY)
+                            End Using
                         End If
                     Next
                 End Using
             End Using
+            g.SmoothingMode = smMode
         Catch ex As Exception
             Exit Sub
         End Try
@@ -551,19 +555,21 @@ Public Class Symbol
                                     End If
 
                                     If Me._labelBackDisplay = True Then
-                                        Dim backBrush As Brush = New SolidBrush(Me._labelBackground)
-                                        Dim borderPen As Pen = New Pen(Me._labelBorder)
-                                        g.FillRectangle(backBrush, labelX, labelY, stringSize.Width, stringSize.Height)
-                                        g.DrawRectangle(borderPen, labelX, labelY, stringSize.Width, stringSize.Height)
+                                        Using backBrush As Brush = New SolidBrush(Me._labelBackground), borderPen As Pen = New Pen(Me._labelBorder)
+                                            g.FillRectangle(backBrush, labelX, labelY, stringSize.Width, stringSize.Height)
+                                            g.DrawRectangle(borderPen, labelX, labelY, stringSize.Width, stringSize.Height)
+                                        End Using
                                     End If
-                                    Dim labelBrush As Brush = New SolidBrush(Me._labelColor)
-                                    g.DrawString(pLabel, Me.labelFont, labelBrush, labelX, labelY)
+                                    Using labelBrush As Brush = New SolidBrush(Me._labelColor)
+                                        g.DrawString(pLabel, Me.labelFont, labelBrush, labelX, labelY)
+                                    End Using
                                 End If
                             End If
 
                         Next
                     End Using
                 End Using
+                g.SmoothingMode = smMode
             End If
         Catch ex As Exception
             Exit Sub
@@ -633,16 +639,18 @@ Public Class Symbol
                             End If
 
                             If Me._labelBackDisplay = True Then
-                                Dim backBrush As Brush = New SolidBrush(Me._labelBackground)
-                                Dim borderPen As Pen = New Pen(Me._labelBorder)
-                                g.FillRectangle(backBrush, labelX, labelY, stringSize.Width, stringSize.Height)
-                                g.DrawRectangle(borderPen, labelX, labelY, stringSize.Width, stringSize.Height)
+                                Using backBrush As Brush = New SolidBrush(Me._labelBackground), borderPen As Pen = New Pen(Me._labelBorder)
+                                    g.FillRectangle(backBrush, labelX, labelY, stringSize.Width, stringSize.Height)
+                                    g.DrawRectangle(borderPen, labelX, labelY, stringSize.Width, stringSize.Height)
+                                End Using
                             End If
-                            Dim labelBrush As Brush = New SolidBrush(Me._labelColor)
-                            g.DrawString(pLabel, Me.labelFont, labelBrush, labelX, labelY)
+                            Using labelBrush As Brush = New SolidBrush(Me._labelColor)
+                                g.DrawString(pLabel, Me.labelFont, labelBrush, labelX, labelY)
+                            End Using
                         Next
                     End Using
                 End Using
+                g.SmoothingMode = smMode
             End If
         Catch ex As Exception
             Exit Sub
@@ -783,10 +791,10 @@ Public Class Symbol
 
     ''' <summary>
     ''' Returns the point on the path halfway between its first and last X, interpolating Y
-    ''' linearly. It keeps the last vertex whose X is below mX and interpolates toward the first
-    ''' vertex past it, so it relies on X increasing along the path. Example: vertices (0,10),
-    ''' (4,20), (10,40) give mX = 5, pMid = (4,20) and mY = 20 + (20/6)*1 ≈ 23.33. If the first
-    ''' vertex already lies past mX, pMid is still (0,0) and the result comes from that origin.
+    ''' linearly. It keeps the last vertex on the same side of mX as the first vertex and
+    ''' interpolates toward the first vertex past it, so X may increase or decrease along the path.
+    ''' Example: vertices (0,10), (4,20), (10,40) give mX = 5, pMid = (4,20) and
+    ''' mY = 20 + (20/6)*1 ≈ 23.33. The first vertex never lies past mX, so pMid is a real vertex.
     ''' </summary>
     Private Function getMidPoint(ByVal grPath As Drawing2D.GraphicsPath) As Drawing.PointF
         Try
@@ -799,7 +807,7 @@ Public Class Symbol
             Dim mY As Single = 0.0
 
             For Each pathPt As Drawing.PointF In grPath.PathPoints
-                If (mX > pathPt.X) Then
+                If ((pathPt.X - mX) * (pStart.X - mX) > 0) Then
                     pMid = pathPt
                 ElseIf (mX = pathPt.X) Then
                     mY = pathPt.Y
