@@ -108,10 +108,9 @@ Public Class Title
                 _border.Draw(e.Graphics, _rect)
             End If
 
-            Dim titleBrush As Brush
-            titleBrush = New SolidBrush(_titleColor)
-
-            e.Graphics.DrawString(_titleText, _titleFont, titleBrush, 0, 0)
+            Using titleBrush As Brush = New SolidBrush(_titleColor)
+                e.Graphics.DrawString(_titleText, _titleFont, titleBrush, 0, 0)
+            End Using
 
         Catch ex As Exception
         End Try
