@@ -41,7 +41,7 @@ Partial Public Class frmETS_Profile
     Private Sub tZoomInFixed_Click(sender As Object, e As System.EventArgs) Handles tZoomInFixed.Click
         Try
             ' Zooms by a factor of 1.1 about the centre of the chart pane.
-            cControl.recalcScales(cControl.chartPane.midX, cControl.chartPane.midY, 1.1F, 1.1F)
+            cControl.recalcScales(cControl.chartPane.midX - cControl.chartPane.pxLeft, cControl.chartPane.pxBottom - cControl.chartPane.midY, 1.1F, 1.1F)
             Me.Refresh()
 
         Catch ex As Exception
@@ -53,7 +53,7 @@ Partial Public Class frmETS_Profile
         Try
             ' Uses the exact reciprocal of the zoom-in factor, so one zoom in followed by one zoom
             ' out about the same centre gives back the original scale.
-            cControl.recalcScales(cControl.chartPane.midX, cControl.chartPane.midY, 1 / 1.1F, 1 / 1.1F)
+            cControl.recalcScales(cControl.chartPane.midX - cControl.chartPane.pxLeft, cControl.chartPane.pxBottom - cControl.chartPane.midY, 1 / 1.1F, 1 / 1.1F)
             Me.Refresh()
 
         Catch ex As Exception

@@ -238,8 +238,12 @@ Public Class ChartDialogTests
     <Fact>
     Public Sub TheFixedZoomScalesTheChartAndZoomAllRestoresIt()
         Dim scale = chart.cControl.chartPane.scaleX
+        Dim centre = Function() (chart.cControl.chartPane.paneWidth / 2 - chart.cControl.chartPane.offsetX) / chart.cControl.chartPane.scaleX
+        Dim before = centre()
         Press(chart, "tZoomInFixed")
         Assert.Equal(scale * 1.1, chart.cControl.chartPane.scaleX, 3)
+        ' The chart point at the pane's centre stays there.
+        Assert.Equal(before, centre(), 1)
         Press(chart, "tZoomAll")
         Assert.Equal(scale, chart.cControl.chartPane.scaleX, 3)
     End Sub

@@ -275,8 +275,8 @@ Public Class chartControl
             _chartPane.pxRight = _chartPane.pxLeft + _chartPane.paneWidth
             _chartPane.pxBottom = _chartPane.pxTop + _chartPane.paneHeight
 
-            _chartPane.midX = (_chartPane.pxLeft + _chartPane.paneWidth) / 2
-            _chartPane.midY = (_chartPane.pxTop + _chartPane.paneHeight) / 2
+            _chartPane.midX = _chartPane.pxLeft + _chartPane.paneWidth / 2
+            _chartPane.midY = _chartPane.pxTop + _chartPane.paneHeight / 2
 
             'Draw chart area
             pane = New RectangleF(_chartPane.pxLeft, _chartPane.pxTop, _chartPane.paneWidth, _chartPane.paneHeight)
@@ -559,6 +559,7 @@ Public Class chartControl
             topValueSize = oRectangle.MeasureString(tmpBottomValue, _xAxis.axizFont)
             paneBottomValue = Math.Max(_xAxis.majorTickLength, _xAxis.minorTickLength)
             _controlPane.Margin.Bottom = (((CInt(topValueSize.Height) + paneBottomValue) + 10) \ 10 + 1) * 10
+            oRectangle.Dispose()
 
 
             'Compute the chart area pixel size
@@ -1334,6 +1335,7 @@ Public Class chartControl
                 oRectangle.SetClip(New RectangleF(_chartPane.pxLeft + 1, _chartPane.pxTop, _chartPane.paneWidth - 1, _chartPane.paneHeight))
                 Call cs.symbol.DrawLabelPoints(oRectangle, pList, iMatrix, chartPane.chartBase, iLabel)
                 oRectangle.ResetClip()
+                oRectangle.Dispose()
             Else
                 MsgBox("The active profile is not visible")
                 Exit Sub
@@ -1471,6 +1473,7 @@ Public Class chartControl
                     End If
                 End If
             Next
+            oRectangle.Dispose()
             Return result
         Catch ex As Exception
             ETLogs.ET_WriteLogEntry(ex.Message & ETCommon.ET_GetVerString, Me.Name & ":findLabel", False)
@@ -1532,7 +1535,8 @@ Public Class chartControl
 
             ' This must be set before the loop, because earthCurv reads it for every point. A
             ' value of 0 turns the curvature correction into 0.
-            _dUnitsPerMeter = ETSProfiles.ETS_MetersPerCoordUnit(iProfile.Name)
+            Dim dMetersPerUnit As Double = ETSProfiles.ETS_MetersPerCoordUnit(iProfile.Name)
+            _dUnitsPerMeter = If(dMetersPerUnit = 0, 0, 1 / dMetersPerUnit)
             ' Line-of-sight sweep from the first point. slopeObserver holds the steepest terrain
             ' slope seen so far from the observer, which acts as the horizon. A later target is
             ' "Visible" only when its own slope, with targetOffset added, is steeper than that
