@@ -163,7 +163,7 @@ Namespace ZalsaZo
     Public Function GetImage() As Bitmap
       Try
         Dim bitmap As New System.Drawing.Bitmap(_imageWidth, _imageHeight)
-        Dim graphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bitmap)
+        Using graphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bitmap)
         If _type = "Point" Then
           Dim ptSymbol As New Symbol(profileHelper.getSymbolType(_symbol), _color)
           ptSymbol.Border.color = _color2
@@ -195,6 +195,7 @@ Namespace ZalsaZo
           barFill.Draw(graphics, rectBar)
           barOutline.Draw(graphics, rectBar)
         End If
+        End Using
         Return bitmap
       Catch ex As Exception
         Return Nothing
