@@ -84,3 +84,32 @@ Public Class ChartRemainingTests
         Assert.Equal(scale, pane().scaleX, 3)
     End Sub
 End Class
+
+' The symbols' own drawing of line labels and categorised line points, on a bitmap.
+Public Class ChartSymbolTests
+    <Fact>
+    Public Sub ALineLabelAtTheMidpointFollowsALineDrawnWestward()
+        Dim sym As New ZalsaZo.Symbol(ZalsaZo.symbolType.Circle, Drawing.Color.Red) With {.Size = 0, .labelFont = New Drawing.Font("Arial", 8), .labelVisible = 1, .labelPosition = 15,
+            .labelBackDisplay = True, .labelBackground = Drawing.Color.Lime, .labelBorder = Drawing.Color.Lime, .labelColor = Drawing.Color.Lime}
+        Dim path As New Drawing.Drawing2D.GraphicsPath
+        path.AddLines({New Drawing.PointF(100, 100), New Drawing.PointF(60, 90), New Drawing.PointF(0, 10)})
+        Dim lines As New List(Of ZalsaZo.sInter) From {New ZalsaZo.sInter With {.grPath = path, .Description = "x"}}
+        Using bmp As New Drawing.Bitmap(120, 120), g = Drawing.Graphics.FromImage(bmp)
+            sym.DrawLineLabels(g, lines, New Drawing.Drawing2D.Matrix(), 0)
+            Assert.Equal(Drawing.Color.Lime.ToArgb(), bmp.GetPixel(50, 77).ToArgb()) ' at X 50 the line is at 76.7
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ALinePointWithoutACategoryKeepsTheLayerLine()
+        Dim ps As New ZalsaZo.profileSymbology("w", New ZalsaZo.BaseLine(Drawing.Color.Blue, 3, True), New ZalsaZo.Fill(Drawing.Color.Blue)) With {.visible = True}
+        Dim cats As New List(Of ZalsaZo.graphDefinition) From {New ZalsaZo.graphDefinition("A", "Line", "A", "Circle", "Solid", Drawing.Color.Red.ToArgb(), Drawing.Color.Red.ToArgb(), 5)}
+        Dim pts As New List(Of ZalsaZo.sPoint) From {New ZalsaZo.sPoint With {.Station = 20, .pHeight = 10, .bHeight = 90, .pCategory = ""},
+                                                     New ZalsaZo.sPoint With {.Station = 60, .pHeight = 10, .bHeight = 90, .pCategory = "A"}}
+        Using bmp As New Drawing.Bitmap(100, 100), g = Drawing.Graphics.FromImage(bmp)
+            ps.DrawLines(g, pts, cats, New Drawing.Drawing2D.Matrix(), 0)
+            Assert.Equal(Drawing.Color.Red.ToArgb(), bmp.GetPixel(60, 50).ToArgb())
+            Assert.Equal(Drawing.Color.Blue.ToArgb(), bmp.GetPixel(20, 50).ToArgb())
+        End Using
+    End Sub
+End Class

@@ -114,10 +114,11 @@ Public Class profileSymbology
         Try
             If visible Then
                 Dim pHeight As Single
-                ' Set once before the loop, so a point without a matching category takes the width
-                ' of the last matched point, or 10 if none has matched yet.
+                ' Reset to 10 at each point, so a point without a matching category takes the
+                ' default width.
                 Dim barWidth As Single = 10
                 For i As Integer = pointList.Count - 1 To 0 Step -1
+                    barWidth = 10
                     Dim pointRecord As sPoint = pointList.Item(i)
                     'Record current symbol so as to restore it later
                     Dim pColor As Color = _fill.pColor
@@ -160,12 +161,13 @@ Public Class profileSymbology
                         Else 'Probably points coincide
                             drawBar = False
                         End If
+                        grPath.Dispose()
                         If drawBar Then
                             _fill.Draw(g, rect)
                             _line.Draw(g, rect)
                         End If
                         ' The saved style goes back after each bar, so category colours and widths
-                        ' never reach the next point, though barWidth does.
+                        ' never reach the next point, and barWidth is reset there.
                         _fill.pColor = pColor
                         _fill.pType = pType
                         _line.color = lineColor
@@ -183,13 +185,14 @@ Public Class profileSymbology
                          ByRef symCategories As List(Of graphDefinition), ByRef trMatrix As Drawing2D.Matrix, ByRef chartBase As Single)
         Try
             If visible Then
-                ' Saved once and restored only after the loop, so a category's colour, width and
-                ' style stay in force for later points that have no matching category.
+                ' Saved once and restored after each point, so a category's colour, width and
+                ' style apply only to that point.
                 Dim lineColor As Color = _line.color
                 Dim lineWidth As Single = _line.width
                 Dim style As Drawing2D.DashStyle = _line.style
                 For i As Integer = pointList.Count - 1 To 0 Step -1
                     Dim pointRecord As sPoint = pointList.Item(i)
+                    Try
                     If pointRecord.pCategory <> String.Empty Then
                         Dim Field As String = pointRecord.pCategory
                         For Each pointCategory As graphDefinition In symCategories
@@ -200,8 +203,8 @@ Public Class profileSymbology
                             End If
                         Next
                     End If
-                    ' A width of zero or less, whether from a category or carried over from an
-                    ' earlier point, skips the station.
+                    ' A width of zero or less, whether from a category or the layer's own line,
+                    ' skips the station.
                     If _line.width > 0 Then
                         Dim grPath As New Drawing2D.GraphicsPath
                         Dim pHeightTmp, bHeightTmp As Single
@@ -228,7 +231,14 @@ Public Class profileSymbology
                             End If
                         End If
                         If drawPath Then _line.Draw(g, grPathFinal)
+                        grPathFinal.Dispose()
+                        grPath.Dispose()
                     End If
+                    Finally
+                        _line.color = lineColor
+                        _line.width = lineWidth
+                        _line.style = style
+                    End Try
                 Next
                 _line.color = lineColor
                 _line.width = lineWidth
