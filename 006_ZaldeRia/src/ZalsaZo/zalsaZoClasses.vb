@@ -52,6 +52,9 @@ Public Class AxisX
             numLabels = (paneWidth \ sz.Width)
             ' Halving leaves about one label width of space between labels.
             numLabels = numLabels \ 2
+            If numLabels < 1 Then
+                numLabels = 1
+            End If
 
             lenM = (Me.maxValue - minValue) / (numLabels)
             lenS = Math.Floor(Math.Log10(Math.Abs(lenM)))
@@ -83,7 +86,7 @@ Public Class AxisX
             baseIndex = CInt(minValue / majorScale) - 1
             baseValue = majorScale * baseIndex
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -111,7 +114,7 @@ Public Class AxisX
                     Dim sPos As Single = pane.pxLeft + pane.offsetX + pos * pane.scaleX
                     If (i = 0) Then
                         Dim label As String = pos.ToString(strFormat)
-                        Dim brush As New SolidBrush(tColor)
+                        Using brush As New SolidBrush(tColor)
                         Dim strS As SizeF = g.MeasureString(label, axizFont)
 
                         If (majorTick.visible) Then
@@ -122,6 +125,7 @@ Public Class AxisX
                             g.DrawLine(majorGrid.GetPen(), sPos, pane.pxBottom, sPos, pane.pxBottom - pane.paneHeight)
                         End If
                         g.DrawString(label, axizFont, brush, sPos - strS.Width / 2, pane.pxBottom + majorTickLength)
+                        End Using
                     Else
                         If (minorTick.visible) Then
                             g.DrawLine(minorTick.GetPen(), sPos, pane.pxBottom, sPos, pane.pxBottom + minorTickLength)
