@@ -474,9 +474,13 @@ Public Class frmETS_AddLayer
                 End If
             Else
                 ' Moving up: index is above i, so removing first leaves i valid. The model lands
-                ' at position i whether it was dropped above or below the target.
+                ' at position i when dropped above the target and at i + 1 when dropped below it.
                 defList.RemoveAt(index)
-                defList.Insert(i, model)
+                If e.DropTargetLocation = BrightIdeasSoftware.DropTargetLocation.BelowItem Then
+                    defList.Insert((i + 1), model)
+                Else
+                    defList.Insert(i, model)
+                End If
             End If
             defListView.SetObjects(defList)
         End If

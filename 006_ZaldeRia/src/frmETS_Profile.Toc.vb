@@ -269,10 +269,11 @@ Partial Public Class frmETS_Profile
                         cControl.colNames.RemoveAt(source)
                     End If
                 Else
-                    ' When moving upward the drop location is ignored and the row always lands
-                    ' before the target. Removing first is fine here because target < source, so
+                    ' When moving upward the row lands before the target, or just after it when
+                    ' dropped below the row. Removing first is fine here because target < source, so
                     ' the target index does not shift.
                     cControl.colNames.RemoveAt(source)
+                    If e.DropTargetLocation = BrightIdeasSoftware.DropTargetLocation.BelowItem Then target += 1
                     cControl.colNames.Insert(target, dropSink)
                 End If
                 tlvTOC.SetObjects(cControl.colNames)
