@@ -257,6 +257,8 @@ Public Class frmETS_CellInspector
                     dgvCells.Rows(i \ 3).Cells(i Mod 3).Value = "NoData"
                     If _colourOn Then
                         dgvCells.Rows(i \ 3).Cells(i Mod 3).Style.BackColor = Color.LightGray
+                    Else
+                        dgvCells.Rows(i \ 3).Cells(i Mod 3).Style.BackColor = Color.FloralWhite
                     End If
                 End If
             Next
@@ -559,6 +561,10 @@ Public Class frmETS_CellInspector
                 ' strictly between 0 and 360. Example: ground rising 1 per unit toward the East
                 ' (dzdx = 1, dzdy = 0) gives 270 (West) and a slope of atan(1) = 45 degrees.
                 _calcValue2 = 180.0 - ((Math.Atan(dzdy / dzdx)) * Rad2Deg) + 90.0 * (dzdx / Math.Abs(dzdx))
+            ElseIf dzdy > 0 Then
+                _calcValue2 = 180.0
+            ElseIf dzdy < 0 Then
+                _calcValue2 = 360.0
             Else
                 ' -1 lies outside every compass range in refreshOption, so no direction text is
                 ' added.
