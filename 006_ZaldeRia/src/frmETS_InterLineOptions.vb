@@ -187,7 +187,7 @@ Public Class frmETS_InterLineOptions
             ' The user colour is stored even when the colour comes from the layer, so switching
             ' back restores it.
             workProfile.line.color = btnLineColor.BackColor
-            workProfile.line.width = CInt(cmbLineThickness.SelectedItem.ToString)
+            If cmbLineThickness.SelectedItem IsNot Nothing Then workProfile.line.width = CInt(cmbLineThickness.SelectedItem.ToString)
             workProfile.layerSymbol = optLayer.Checked
             workProfile.symbol.labelFont = btnLabelFont.Font
             workProfile.symbol.labelColor = btnLabelFont.ForeColor

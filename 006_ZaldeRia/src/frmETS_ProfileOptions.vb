@@ -293,9 +293,8 @@ Public Class frmETS_ProfileOptions
         Try
             workProfile.line.style = profileHelper.getDashStyle(cmbLineType.Text)
             workProfile.line.color = btnLineColor.BackColor
-            ' If nothing is selected, SelectedItem is Nothing and this throws. The catch then logs
-            ' it, but the fields already written stay changed and the main form is not told.
-            workProfile.line.width = CInt(cmbLineThickness.SelectedItem.ToString)
+            ' If nothing is selected, the stored width is kept.
+            If cmbLineThickness.SelectedItem IsNot Nothing Then workProfile.line.width = CInt(cmbLineThickness.SelectedItem.ToString)
             workProfile.fill.pType = profileHelper.getFillStyle(cmbFillType.Text)
             workProfile.fill.pColor = btnFillColor.BackColor
             workProfile.fill.pColor2 = btnFillColor2.BackColor
