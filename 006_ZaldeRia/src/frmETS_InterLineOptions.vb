@@ -238,7 +238,7 @@ Public Class frmETS_InterLineOptions
 
             Dim pInter As ZalsaZo.pInter = _mainForm.cControl.ColProfiles(workProfile.Name)
             ' Paths are recalculated only when the chosen surface differs from the stored one.
-            If pInter.Surface <> cmbSurface.Text Then
+            If cmbSurface.Text <> "" AndAlso pInter.Surface <> cmbSurface.Text Then
                 pInter.Surface = cmbSurface.Text
                 ' The lookup uses the surface name just assigned, so the assignment has to come
                 ' first.

@@ -88,7 +88,7 @@ Public Class frmETS_InterPointOptions
 
             pProfiles = _mainForm.cControl.ColProfiles(pProfileSym.Name)
             ' If the stored surface is not a listed Surface name, nothing is selected and Text is
-            ' empty, so Apply will treat it as a changed surface.
+            ' empty, so Apply will keep the stored surface.
             cmbSurface.Text = pProfiles.Surface
 
         Catch ex As Exception
@@ -296,7 +296,7 @@ Public Class frmETS_InterPointOptions
 
             ' Intersections are recalculated only when the surface actually changed, since the
             ' symbol settings alone do not need it.
-            If pProfiles.Surface <> cmbSurface.Text Then
+            If cmbSurface.Text <> "" AndAlso pProfiles.Surface <> cmbSurface.Text Then
 
                 'Then re-assign surface and re-calculate intersects
                 pProfiles.Surface = cmbSurface.Text
