@@ -71,8 +71,8 @@ Public Class frmETS_OpenProject
                     Me.btnSave.Enabled = False
                 Else
                     i = 0
-                    ' With an empty collection the list shows no rows and neither the message nor
-                    ' Continue changes.
+                    ' With an empty collection the list shows no rows, a message is shown and
+                    ' Continue is disabled.
                     listViewLayers.SetObjects(layerCollection)
 
                     Me.listViewLayers.Visible = True
@@ -116,6 +116,9 @@ Public Class frmETS_OpenProject
                             Me.labMessage.Text = "All layers in the Project file are not valid in the current Map. Project can not be loaded."
                             Me.btnSave.Enabled = False
                         End If
+                    Else
+                        Me.labMessage.Text = "The Project file contains no layers. Project can not be loaded."
+                        Me.btnSave.Enabled = False
                     End If
                 End If
             Else
