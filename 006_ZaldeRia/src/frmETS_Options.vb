@@ -136,10 +136,11 @@ Public Class frmETS_Options
             Me.labMinElevation.Text = "Min Elevation: " & _mainForm.cControl.minHeight.ToString("F2")
             Me.labMaxElevation.Text = "Max Elevation: " & _mainForm.cControl.maxHeight.ToString("F2")
 
-            ' Whichever branch ran above, the box ends up showing the pane's current chartBase
-            ' rounded to whole units. In user mode this replaces the stored ChartBase value just
-            ' written.
-            Me.txtChartBase.Text = _mainForm.cControl.chartPane.chartBase.ToString("F0")
+            ' In auto mode the box ends up showing the pane's current chartBase rounded to whole
+            ' units. In user mode the stored ChartBase value written above is kept.
+            If Me.rdBaseAuto.Checked = True Then
+                Me.txtChartBase.Text = _mainForm.cControl.chartPane.chartBase.ToString("F0")
+            End If
 
             'sample distance
             Me.txtSampleDistance.Text = My.Settings.SampleDistance.ToString
