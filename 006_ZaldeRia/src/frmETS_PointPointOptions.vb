@@ -468,9 +468,10 @@ Public Class frmETS_PointPointOptions
                     End If
                 Else
                     ' When moving up, remove first. The target index is lower, so the removal does
-                    ' not shift it. The item always lands at the target index. Example: in
-                    ' A,B,C,D, dropping D at 1 gives A,D,B,C.
+                    ' not shift it. The item lands at the target index, or just after it when
+                    ' dropped below the row. Example: in A,B,C,D, dropping D above 1 gives A,D,B,C.
                     defList.RemoveAt(sourceIndex)
+                    If e.DropTargetLocation = BrightIdeasSoftware.DropTargetLocation.BelowItem Then targetIndex += 1
                     defList.Insert(targetIndex, dataSet)
                 End If
 
