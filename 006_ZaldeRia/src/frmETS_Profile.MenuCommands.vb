@@ -379,7 +379,7 @@ Partial Public Class frmETS_Profile
             theFChartInfo.Y = CInt(cControl.controlPane.Rect.Y)
             theFChartInfo.Width = CInt(cControl.controlPane.Rect.Width)
             theFChartInfo.Height = CInt(cControl.controlPane.Rect.Height)
-            Dim theTextureBrush As New Bitmap(theFChartInfo.Width, theFChartInfo.Height)
+            Using theTextureBrush As New Bitmap(theFChartInfo.Width, theFChartInfo.Height)
             cControl.DrawToBitmap(theTextureBrush, theFChartInfo)
 
             ' BMP is only the starting value. The format always comes from the typed extension,
@@ -410,6 +410,7 @@ Partial Public Class frmETS_Profile
                 theTextureBrush.Save(dialogSaveAsImage.FileName, myImageCodecInfo)
                 MsgBox("Image exported to " & dialogSaveAsImage.FileName)
             End If
+            End Using
         Catch ex As Exception
             ETLogs.ET_WriteLogEntry(ex.Message & ETCommon.ET_GetVerString(), Me.Name & ":tsmSaveAsImage_Click", False)
         End Try
