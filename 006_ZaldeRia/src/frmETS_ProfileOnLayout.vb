@@ -268,6 +268,7 @@ Public Class frmETS_ProfileOnLayout
             ' m station range then gives dW ≈ 3.94 in, and a 200 m height range with Z factor 2
             ' gives dH = 400 / 254 ≈ 1.57 in.
             dMapScale = CDbl(txtScale.Text) * dCoef
+            If dMapScale = 0 Then Exit Sub
             dH = (dymax - dymin) * zScale / dMapScale
             dW = (dxmax - dxmin) / dMapScale
 
@@ -416,12 +417,12 @@ Public Class frmETS_ProfileOnLayout
             ' now transform that to layout units
             dFromMeter = pUnitConverter.ConvertUnits(1, CType(layoutUnits, esriUnits), esriUnits.esriMeters)
             ' dFromMeter is metres per layout unit, since ConvertUnits turns 1 layout unit into
-            ' metres (0.0254 for an inch page). dCoef, set below, multiplies it by the map's
+            ' metres (0.0254 for an inch page). dCoef, set below, divides it by the map's
             ' metres per coordinate unit, and drawProfileOnLayout multiplies the typed profile
             ' scale by dCoef.
             dScale = pMapFrame.MapScale
             'now factor in meter conversion into scale
-            dCoef = dToMeter * dFromMeter
+            dCoef = dFromMeter / dToMeter
 
             Return dScale
         Catch ex As Exception
