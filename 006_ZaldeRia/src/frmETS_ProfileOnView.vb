@@ -470,6 +470,7 @@ Public Class frmETS_ProfileOnView
       Dim sMsg As String = ex.Message & ETCommon.ET_GetVerString()
       Dim sProcName As String = Me.Name & ":gzalsaZoGeometries"
       ETLogs.ET_WriteLogEntry(sMsg, sProcName, False)
+      Throw
     End Try
 
   End Sub
@@ -527,6 +528,7 @@ Public Class frmETS_ProfileOnView
     Dim targetmap As IMap
     Dim app As IApplication
     Dim pFld As Integer
+    Dim pCursor As IFeatureCursor = Nothing
 
     ' This sits outside the Try, so a failure here reaches cmdSave_Click's handler with no log
     ' entry.
@@ -540,7 +542,7 @@ Public Class frmETS_ProfileOnView
 
       ' One buffer is reused for every insert. Each InsertFeature writes the buffer's current
       ' shape and value as a new row.
-      Dim pCursor As IFeatureCursor = pProfFClass.Insert(True)
+      pCursor = pProfFClass.Insert(True)
       Dim pFeatBuff As IFeatureBuffer = pProfFClass.CreateFeatureBuffer()
 
       'Get field for description
@@ -600,6 +602,8 @@ Public Class frmETS_ProfileOnView
         Next
       End If
 
+      pCursor.Flush()
+
       'check exists
       ETLayers.ET_AddLayerToMap(pProfFClass, targetmap)
 
@@ -610,6 +614,7 @@ Public Class frmETS_ProfileOnView
       Dim sProcName As String = Me.Name & ":saveProfileGeometries"
       ETLogs.ET_WriteLogEntry(sMsg, sProcName, False)
     Finally
+      ETCommon.ET_ReleaseObject(pCursor)
       mxdoc = Nothing
       targetmap = Nothing
     End Try
