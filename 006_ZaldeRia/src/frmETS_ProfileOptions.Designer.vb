@@ -512,7 +512,7 @@ Partial Class frmETS_ProfileOptions
         'lblPointLine
         '
         Me.lblPointLine.AutoSize = True
-        Me.lblPointLine.Location = New System.Drawing.Point(228, 55)
+        Me.lblPointLine.Location = New System.Drawing.Point(167, 55)
         Me.lblPointLine.Name = "lblPointLine"
         Me.lblPointLine.Size = New System.Drawing.Size(57, 13)
         Me.lblPointLine.TabIndex = 14
@@ -521,7 +521,7 @@ Partial Class frmETS_ProfileOptions
         'lblPointFill
         '
         Me.lblPointFill.AutoSize = True
-        Me.lblPointFill.Location = New System.Drawing.Point(167, 55)
+        Me.lblPointFill.Location = New System.Drawing.Point(228, 55)
         Me.lblPointFill.Name = "lblPointFill"
         Me.lblPointFill.Size = New System.Drawing.Size(49, 13)
         Me.lblPointFill.TabIndex = 13
