@@ -101,6 +101,9 @@ Public Class frmETS_SaveInLayer
         ' This local hides the public pPolyline field within this method.
         Dim pPolyline As IPolyline
         Dim pApp As ESRI.ArcGIS.Framework.IApplication
+        Dim pEditor As IEditor = Nothing
+        Dim pFeatureCursor As IFeatureCursor = Nothing
+        Dim bOperationOpen As Boolean = False
 
         If Len(Trim(cmbSurface.Text)) = 0 Then
             Exit Sub
@@ -118,11 +121,9 @@ Public Class frmETS_SaveInLayer
             Dim pZAwareEdit As IZAware
             Dim pPtIDField As Integer
             Dim pEditLayers As IEditLayers
-            Dim pEditor As IEditor
             Dim pFeatClass As IFeatureClass
             Dim pGeoDataset As IGeoDataset
             Dim pFeatBuffer As IFeatureBuffer
-            Dim pFeatureCursor As IFeatureCursor
             Dim pSpatRef As ISpatialReference
             Dim pInvalidArea As IInvalidArea
             Dim sType As String
@@ -164,6 +165,7 @@ Public Class frmETS_SaveInLayer
             pInvalidArea.Display = pEditor.Display
             ' All inserts below fall in one operation, undone as a single "Save profile" step.
             pEditor.StartOperation()
+            bOperationOpen = True
 
             ' A polyline layer gets one feature built from all rows; any other shape type gets one
             ' point feature per row.
@@ -212,7 +214,9 @@ Public Class frmETS_SaveInLayer
                 pPolyline = pPointCollection
                 pZAwareEdit = pPolyline
                 pZAwareEdit.ZAware = True
-                pInvalidArea.Add(pPolyline)
+                pInvalidArea.Add(pPolyline.Envelope)
+                pPolyline.SpatialReference = pMap.SpatialReference
+                pPolyline.Project(pSpatRef)
                 ' The same buffer serves every insert; only its shape and station are overwritten
                 ' each time.
                 pFeatBuffer.Shape = pPolyline
@@ -220,7 +224,9 @@ Public Class frmETS_SaveInLayer
             End If
 
             'End edit operation
+            pFeatureCursor.Flush()
             pEditor.StopOperation("Save profile")
+            bOperationOpen = False
             ' Redraws the collected area once, after the operation has ended.
             pInvalidArea.Invalidate(CShort(esriScreenCache.esriAllScreenCaches))
 
@@ -231,13 +237,17 @@ Public Class frmETS_SaveInLayer
             End If
 
             'Report where the data was saved
-            MsgBox("Data saved as " & sTempType & " to " & pFlayer.Name)
+            MsgBox("Data saved as " & sType & " to " & pFlayer.Name)
 
         Catch ex As Exception
             Dim errorStr As String = (ex.Message & ETCommon.ET_GetVerString)
             Dim handlingStr As String = Name & ":exportProfile"
             ETLogs.ET_WriteLogEntry(errorStr, handlingStr, False)
+            If bOperationOpen Then
+                pEditor.AbortOperation()
+            End If
         Finally
+            ETCommon.ET_ReleaseObject(pFeatureCursor)
             pIMxDocument = Nothing
             pMap = Nothing
         End Try

@@ -86,7 +86,7 @@ Public Class ChartProjectTests
         Assert.Equal("Start an editing session and set as a target layer in the editor a PointZ or PolylineZ layer", Answering(Sub() Press(chart, "tsmSaveInCurrentLayer")).Single())
         Dim layer = DirectCast(host.AddLayerFile(WriteShapefile(dir, "pts", esriGeometryType.esriGeometryPoint, True, {"ET_Station"}, {New Point With {.X = 500000, .Y = 5000000, .Z = 0}, 0.0})), IFeatureLayer)
         host.StartEditing("pts")
-        Assert.Equal("Data saved as Point to pts", Answering(Sub() Press(chart, "tsmSaveInCurrentLayer"), Choose("dem.tif", "btnSave")).Single())
+        Assert.Equal("Data saved as Points to pts", Answering(Sub() Press(chart, "tsmSaveInCurrentLayer"), Choose("dem.tif", "btnSave")).Single())
         Assert.Equal({0, 100.5, 110.5, 119.5}, Zs(layer))
     End Sub
 
@@ -120,5 +120,17 @@ Public Class ChartProjectTests
             chart.cControl.colNames.RemoveAt(chart.cControl.colNames.Count - 1)
         End Try
         Assert.Equal(saved, File.ReadAllText(project))
+    End Sub
+
+    <Fact>
+    Public Sub TheProfileSavedInAPolylineZLayerOfAnotherZoneIsProjectedIntoIt()
+        Dim path = WriteShapefile(dir, "lz", esriGeometryType.esriGeometryPolyline, True, New String() {})
+        File.WriteAllText(IO.Path.ChangeExtension(path, ".prj"), Utm33.Replace("Zone_33N", "Zone_34N").Replace("""Central_Meridian"",15.0", """Central_Meridian"",21.0"))
+        Dim layer = DirectCast(host.AddLayerFile(path), IFeatureLayer)
+        host.StartEditing("lz")
+        Assert.Equal("Data saved as Polyline to lz", Answering(Sub() Press(chart, "tsmSaveInCurrentLayer"), Choose("dem.tif", "btnSave")).Single())
+        Dim line = DirectCast(layer.FeatureClass.Search(Nothing, False).NextFeature().Shape, IPointCollection)
+        ' 500005 m east in zone 33 lies about 470 km west of zone 34's central meridian
+        Assert.InRange(line.Point(0).X, 0, 100000)
     End Sub
 End Class
