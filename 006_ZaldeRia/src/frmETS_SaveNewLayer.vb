@@ -110,6 +110,7 @@ Public Class frmETS_SaveNewLayer
         pMap = pMxDoc.FocusMap
         pMapSR = pMap.SpatialReference
         pPointColl = Nothing
+        Dim pFeatCur As ESRI.ArcGIS.Geodatabase.IFeatureCursor = Nothing
         Try
             Dim sFeatureType As String
             If Me.optPointZ.Checked Then
@@ -124,7 +125,6 @@ Public Class frmETS_SaveNewLayer
             pOutFC = ETSProfiles.ETS_CreateExportFClass(outFC.fullName, sFeatureType, _dZMin, _dZMax)
             Dim stationFldIdx As Integer
             stationFldIdx = pOutFC.FindField("ET_Station")
-            Dim pFeatCur As ESRI.ArcGIS.Geodatabase.IFeatureCursor
             ' creates a buffer for the shape
             Dim pFeatBuff As ESRI.ArcGIS.Geodatabase.IFeatureBuffer
             pFeatCur = pOutFC.Insert(True)
@@ -180,6 +180,7 @@ Public Class frmETS_SaveNewLayer
                 pFeatCur.InsertFeature(pFeatBuff)
 
             End If
+            pFeatCur.Flush()
 
             Dim sFCType As String
             ' "Points" is used only in the closing message.
@@ -197,8 +198,9 @@ Public Class frmETS_SaveNewLayer
             Dim sMsg As String = ex.Message & ETCommon.ET_GetVerString()
             Dim sSource As String = Me.Name & ":saveProfile"
             ETLogs.ET_WriteLogEntry(sMsg, sSource, False)
-            Exit Sub
+            Throw
         Finally
+            ETCommon.ET_ReleaseObject(pFeatCur)
             pMxDoc = Nothing
             pMap = Nothing
             pMapSR = Nothing
