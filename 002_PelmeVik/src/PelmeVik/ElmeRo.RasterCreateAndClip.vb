@@ -13,9 +13,6 @@ Imports System.Xml.Serialization
 
 Namespace PelmeVik
 Partial Public Class ElmeRo
-    'SGCIBDE-77 : New Functionalities: Create Uniform Rasters, Create Plane Rasters
-    'SGCIBDE-79 : Develop Operation for Clip Raster with Envelope
-
     'This class contains all BASIC methods
 
 #Region " CreateRandomRaster "
@@ -30,10 +27,10 @@ Partial Public Class ElmeRo
                                       bExtentsFromReference As Boolean, Optional ByVal sExtentDataset As String = "", _
                                       Optional ByVal envXmin As Double = 0.0, Optional ByVal envXmax As Double = 0.0, Optional ByVal envYmin As Double = 0.0, Optional ByVal envYmax As Double = 0.0) As Integer
 
-        Dim sFn As String = "CreateRandomRaster" 'SGCIBDE-77
+        Dim sFn As String = "CreateRandomRaster"
         Dim swatch As New Stopwatch
         Dim msg As String
-        Dim toolName As String = "Create Random Raster" 'SGCIBDE-77
+        Dim toolName As String = "Create Random Raster"
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
@@ -157,8 +154,7 @@ Partial Public Class ElmeRo
                     ' that order, using resource 3260 as the separator. The extent dataset goes in
                     ' the last argument.
                     outRaster.Release()
-                    'SGCBIDE-29  :  Updating xml file with parameters 
-                    'SGCBIDE-74
+                    ' Updating xml file with parameters
                     WindowNative.UpdateHistory(sFn, String.Empty, sRasterOut, EmbeddedResources.GetString(11726), minValue.ToString & EmbeddedResources.GetString(3260) & maxValue.ToString & EmbeddedResources.GetString(3260) & outCellSize.ToString & EmbeddedResources.GetString(3260) & bExtentsFromReference.ToString, sExtentDataset)
 
                     'Log command
@@ -167,7 +163,7 @@ Partial Public Class ElmeRo
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
 
-                    'SGCIBDE-70 , by default 0 for successful completion.
+                    ' By default 0 for successful completion.
                     retValue = 0
                 Else
                     ' This branch is reached when every check passed but the factory returned
@@ -177,7 +173,7 @@ Partial Public Class ElmeRo
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
                     retValue = 1
-                    'SGCIBDE-70 ,  Return value when failure
+                    ' Return value when failure
                 End If
             Else
                 ' This branch is reached on a license or disk failure. sFunctionReturnValue
@@ -187,7 +183,7 @@ Partial Public Class ElmeRo
                 msg = EmbeddedResources.GetString(11754)
                 WindowNative.ReportMessage(msg, "", False)
                 retValue = 1
-                'SGCIBDE-70 ,  Return value when failure
+                ' Return value when failure
             End If
         Catch ex As Exception
             ' Any exception, including one raised while opening a dataset, lands here and returns
@@ -217,10 +213,10 @@ Partial Public Class ElmeRo
                                       bExtentsFromReference As Boolean, Optional ByVal sExtentDataset As String = "", _
                                       Optional ByVal envXmin As Double = 0.0, Optional ByVal envXmax As Double = 0.0, Optional ByVal envYmin As Double = 0.0, Optional ByVal envYmax As Double = 0.0) As Integer
 
-        Dim sFn As String = "CreateRasterPlane" 'SGCIBDE-77
+        Dim sFn As String = "CreateRasterPlane"
         Dim swatch As New Stopwatch
         Dim msg As String
-        Dim toolName As String = "Create Raster Plane" 'SGCIBDE-77
+        Dim toolName As String = "Create Raster Plane"
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
@@ -311,7 +307,6 @@ Partial Public Class ElmeRo
             End If
 
             If bContinue Then 'commented after 10.4.6 release to use the new method
-                'SGCIBDE-33
                 msg = EmbeddedResources.GetString(11715)
                 WindowNative.ReportMessage(msg, toolName, True)
                 ' xCoor, yCoor, zValue, dSlope and dAzimuth are passed through unchanged. No range
@@ -323,13 +318,13 @@ Partial Public Class ElmeRo
                     ' dSlope, dAzimuth and bExtentsFromReference in that order, joined with the
                     ' resource 3260 separator.
                     Dim bSetDelete As Boolean = outRaster.Release()
-                    'SGCIBDE-29  :  Updating xml file with parameter metaExtent
+                    ' Updating xml file with parameter metaExtent
                     WindowNative.UpdateHistory(sFn, String.Empty, sRasterOut, EmbeddedResources.GetString(11726), outCellSize.ToString & EmbeddedResources.GetString(3260) & xCoor.ToString & EmbeddedResources.GetString(3260) & yCoor.ToString & EmbeddedResources.GetString(3260) & zValue.ToString & EmbeddedResources.GetString(3260) & dSlope.ToString & EmbeddedResources.GetString(3260) & dAzimuth.ToString & EmbeddedResources.GetString(3260) & bExtentsFromReference.ToString, sExtentDataset)
                     msg = EmbeddedResources.GetString(11735)
                     WindowNative.ReportMessage(msg, toolName, True)
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
-                    'SGCIBDE-70 , by default 0 for successful completion.
+                    ' By default 0 for successful completion.
                     retValue = 0
                 Else
                     msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
@@ -337,7 +332,7 @@ Partial Public Class ElmeRo
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
                     retValue = 1
-                    'SGCIBDE-70 ,  Return value when failure
+                    ' Return value when failure
                 End If
             Else
                 msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
@@ -345,7 +340,7 @@ Partial Public Class ElmeRo
                 msg = EmbeddedResources.GetString(11754)
                 WindowNative.ReportMessage(msg, "", False)
                 retValue = 1
-                'SGCIBDE-70 ,  Return value when failure
+                ' Return value when failure
             End If
         Catch ex As Exception
             msg = EmbeddedResources.GetString(7154) & ex.Message & WindowNative.LineBreak()
@@ -363,16 +358,15 @@ Partial Public Class ElmeRo
 
 #Region " ClipRasterWithEnvelope "
 
-    'SGCIBDE-79 ClipRasterWithEnvelope
     Public Function ClipRasterWithEnvelope(ByVal sRasterIn As String, ByVal sRasterOut As String, ByVal bExtentsFromReference As Boolean, Optional ByVal sExtentDataset As String = "", Optional ByVal envXmin As Double = 0.0, Optional ByVal envXmax As Double = 0.0, Optional ByVal envYmin As Double = 0.0, Optional ByVal envYmax As Double = 0.0) As Integer
 
         ' Writes the part of sRasterIn that lies inside the requested extent to sRasterOut. The
         ' extent comes from a reference dataset, transformed if needed, or from four typed values.
         ' Returns 0 on success, 1 on a handled failure, and 1000098 on an exception.
-        Dim sFn As String = "ClipRasterWithEnvelope" 'SGCIBDE-79
+        Dim sFn As String = "ClipRasterWithEnvelope"
         Dim swatch As New Stopwatch
         Dim msg As String
-        Dim toolName As String = "Clip Raster with Envelope" 'SGCIBDE-79
+        Dim toolName As String = "Clip Raster with Envelope"
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
@@ -533,14 +527,13 @@ Partial Public Class ElmeRo
                 ' and the dataset name goes in the last argument.
                 Dim bSetDelete As Boolean = outRaster.Release()
                 'Pass the arguments in the following order and all should be of type String:
-                'SGCIBDE-29 :  Updating xml file with parameters 
-                'SGCIBDE-74
+                ' Updating xml file with parameters
                 WindowNative.UpdateHistory(sFn, sRasterIn, sRasterOut, EmbeddedResources.GetString(11726), bExtentsFromReference.ToString & EmbeddedResources.GetString(3260) & envXmin.ToString & EmbeddedResources.GetString(3260) & envXmax.ToString & EmbeddedResources.GetString(3260) & envYmin.ToString & EmbeddedResources.GetString(3260) & envYmax.ToString, sExtentDataset)
                 msg = EmbeddedResources.GetString(11735)
                 WindowNative.ReportMessage(msg, toolName, True)
                 msg = EmbeddedResources.GetString(11754)
                 WindowNative.ReportMessage(msg, "", False)
-                'SGCIBDE-70 , by default 0 for successful completion.
+                ' By default 0 for successful completion.
                 retValue = 0
             Else
                 msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
@@ -548,7 +541,7 @@ Partial Public Class ElmeRo
                 msg = EmbeddedResources.GetString(11754)
                 WindowNative.ReportMessage(msg, "", False)
                 retValue = 1
-                'SGCIBDE-70 ,  Return value when failure
+                ' Return value when failure
             End If
         Catch ex As Exception
             msg = EmbeddedResources.GetString(7154) & ex.Message & WindowNative.LineBreak()
@@ -569,16 +562,15 @@ Partial Public Class ElmeRo
 
 #Region " ClipRasterWithPolygons "
 
-    'SGCIBDE-80 ClipRasterWithPolygons
     Public Function ClipRasterWithPolygons(ByVal sRasterIn As String, ByVal sRasterOut As String, ByVal clipLayerName As String) As Integer
 
         ' Checks run in this order, each stopping with 1: input raster, clip layer open, clip
         ' layer LayerName equal to resource 3839, output not already present, licensing, free
         ' space.
-        Dim sFn As String = "ClipRasterWithPolygons" 'SGCBIDE-161
+        Dim sFn As String = "ClipRasterWithPolygons"
         Dim swatch As New Stopwatch
         Dim msg As String
-        Dim toolName As String = "Clip Raster with Polygons" 'SGCIBDE-80
+        Dim toolName As String = "Clip Raster with Polygons"
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
@@ -652,7 +644,6 @@ Partial Public Class ElmeRo
             End If
 
             If bContinue Then 'commented after 10.4.6 release to use the new method
-                'SGCIBDE-36
                 msg = EmbeddedResources.GetString(11715)
                 WindowNative.ReportMessage(msg, toolName, True)
                 Dim outRaster As RasterSource = ConstantRasterFactory.ClipWithPolygons(inRaster, sRasterOut, clipLayerData)
@@ -668,14 +659,13 @@ Partial Public Class ElmeRo
                     ' string is left empty.
                     Dim bSetDelete As Boolean = outRaster.Release()
                     'Pass the arguments in the following order and all should be of type String:
-                    'SGCIBDE-29  :  Updating xml file with parameters 
-                    'SGCIBDE-74
+                    ' Updating xml file with parameters
                     WindowNative.UpdateHistory(sFn, sRasterIn, sRasterOut, EmbeddedResources.GetString(11726), "", clipLayerName)
                     msg = EmbeddedResources.GetString(11735)
                     WindowNative.ReportMessage(msg, toolName, True)
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
-                    'SGCIBDE-70 , by default 0 for successful completion.
+                    ' By default 0 for successful completion.
                     retValue = 0
                 Else
                     msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
@@ -683,7 +673,7 @@ Partial Public Class ElmeRo
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
                     retValue = 1
-                    'SGCIBDE-70 ,  Return value when failure
+                    ' Return value when failure
                 End If
             Else
                 msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
@@ -691,7 +681,7 @@ Partial Public Class ElmeRo
                 msg = EmbeddedResources.GetString(11754)
                 WindowNative.ReportMessage(msg, "", False)
                 retValue = 1
-                'SGCIBDE-70 ,  Return value when failure
+                ' Return value when failure
             End If
         Catch ex As Exception
             msg = EmbeddedResources.GetString(7154) & ex.Message & WindowNative.LineBreak()
@@ -717,10 +707,10 @@ Partial Public Class ElmeRo
 
         ' Follows the same checks, order and return codes as ClipRasterWithPolygons, but uses
         ' eraseLayerData and ConstantRasterFactory.EraseWithPolygons.
-        Dim sFn As String = "EraseRasterWithPolygons" 'SGCIBDE-80
+        Dim sFn As String = "EraseRasterWithPolygons"
         Dim swatch As New Stopwatch
         Dim msg As String
-        Dim toolName As String = "Erase Raster with Polygons" 'SGCIBDE-80
+        Dim toolName As String = "Erase Raster with Polygons"
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
@@ -790,7 +780,6 @@ Partial Public Class ElmeRo
             End If
 
             If bContinue Then 'commented after 10.4.6 release to use the new method
-                'SGCIBDE-36
                 msg = EmbeddedResources.GetString(11715)
                 WindowNative.ReportMessage(msg, toolName, True)
                 Dim outRaster As RasterSource = ConstantRasterFactory.EraseWithPolygons(inRaster, sRasterOut, eraseLayerData)
@@ -806,14 +795,13 @@ Partial Public Class ElmeRo
                     ' string is left empty.
                     Dim bSetDelete As Boolean = outRaster.Release()
                     'Pass the arguments in the following order and all should be of type String:
-                    'SGCIBDE-29 :  Updating xml file with parameters 
-                    'SGCIBDE-74
+                    ' Updating xml file with parameters
                     WindowNative.UpdateHistory(sFn, sRasterIn, sRasterOut, EmbeddedResources.GetString(11726), "", eraseLayerName)
                     msg = EmbeddedResources.GetString(11735)
                     WindowNative.ReportMessage(msg, toolName, True)
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
-                    'SGCIBDE-70 , by default 0 for successful completion.
+                    ' By default 0 for successful completion.
                     retValue = 0
                 Else
                     msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
@@ -821,7 +809,7 @@ Partial Public Class ElmeRo
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
                     retValue = 1
-                    'SGCIBDE-70 ,  Return value when failure
+                    ' Return value when failure
                 End If
             Else
                 msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
@@ -829,7 +817,7 @@ Partial Public Class ElmeRo
                 msg = EmbeddedResources.GetString(11754)
                 WindowNative.ReportMessage(msg, "", False)
                 retValue = 1
-                'SGCIBDE-70 ,  Return value when failure
+                ' Return value when failure
             End If
         Catch ex As Exception
             msg = EmbeddedResources.GetString(7154) & ex.Message & WindowNative.LineBreak()
@@ -849,16 +837,15 @@ Partial Public Class ElmeRo
 
 #Region " SmoothRaster "
 
-    'SGCIBDE-109
     Public Function SmoothRaster(ByVal sRasterIn As String, ByVal sRasterOut As String, ByVal filterSize As Integer) As Integer
 
         ' Unlike the other tools, the early checks here leave with Return 1 straight from inside
         ' Try. Finally still runs, so the stopwatch is stopped and GC.Collect is called on those
         ' paths too.
-        Dim sFn As String = "SmoothRaster" 'SGCIBDE-161
+        Dim sFn As String = "SmoothRaster"
         Dim swatch As New Stopwatch
         Dim msg As String
-        Dim toolName As String = "Smooth Raster" 'SGCIBDE-109
+        Dim toolName As String = "Smooth Raster"
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
@@ -934,8 +921,7 @@ Partial Public Class ElmeRo
                     ' filterSize is the only parameter recorded in the history entry.
                     Dim bSetDelete As Boolean = outRaster.Release()
                     'Pass the arguments in the following order and all should be of type String
-                    'SGCIBDE-29 :  Updating xml file with parameters 
-                    'SGCIBDE-74
+                    ' Updating xml file with parameters
                     WindowNative.UpdateHistory(sFn, sRasterIn, sRasterOut, EmbeddedResources.GetString(11726), filterSize.ToString(), "")
                     msg = EmbeddedResources.GetString(11735)
                     WindowNative.ReportMessage(msg, toolName, True)
@@ -944,7 +930,7 @@ Partial Public Class ElmeRo
                     retValue = 0
                 Else
                     msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
-                    'SGCIBDE-70 , Return value when failure
+                    ' Return value when failure
                     WindowNative.ReportMessage(msg, toolName, True)
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
@@ -981,10 +967,10 @@ Partial Public Class ElmeRo
         ' Follows the same checks, order and return codes as the other tools. The output is built
         ' through ConstantRasterFactory.Invert, and the tool takes no parameters besides the two
         ' paths.
-        Dim sFn As String = "InvertRaster" 'SGCIBDE-161
+        Dim sFn As String = "InvertRaster"
         Dim swatch As New Stopwatch
         Dim msg As String
-        Dim toolName As String = "Invert Raster" 'SGCIBDE-110
+        Dim toolName As String = "Invert Raster"
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
@@ -1053,8 +1039,7 @@ Partial Public Class ElmeRo
                     ' parameter and dataset arguments are empty.
                     Dim bSetDelete As Boolean = outRaster.Release()
                     'Pass the arguments in the following order and all should be of type String
-                    'SGCIBDE-29 :  Updating xml file with parameters 
-                    'SGCIBDE-74
+                    ' Updating xml file with parameters
                     WindowNative.UpdateHistory(sFn, sRasterIn, sRasterOut, EmbeddedResources.GetString(11726), "", "")
                     msg = EmbeddedResources.GetString(11735)
                     WindowNative.ReportMessage(msg, toolName, True)
