@@ -13,9 +13,6 @@ Imports System.Xml.Serialization
 
 Namespace PelmeVik
 Partial Public Class ElmeRo
-    'SGCIBDE-77 : New Functionalities: Create Uniform Rasters, Create Plane Rasters
-    'SGCIBDE-79 : Develop Operation for Clip Raster with Envelope
-
     'This class contains all BASIC methods
 
 #Region " CreateRandomRaster "
@@ -30,10 +27,10 @@ Partial Public Class ElmeRo
                                       bExtentsFromReference As Boolean, Optional ByVal sExtentDataset As String = "", _
                                       Optional ByVal envXmin As Double = 0.0, Optional ByVal envXmax As Double = 0.0, Optional ByVal envYmin As Double = 0.0, Optional ByVal envYmax As Double = 0.0) As Integer
 
-        Dim sFn As String = "CreateRandomRaster" 'SGCIBDE-77
+        Dim sFn As String = "CreateRandomRaster"
         Dim swatch As New Stopwatch
         Dim msg As String
-        Dim toolName As String = "Create Random Raster" 'SGCIBDE-77
+        Dim toolName As String = "Create Random Raster"
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
@@ -61,11 +58,19 @@ Partial Public Class ElmeRo
             If bExtentsFromReference Then
                 If sExtentDataset <> String.Empty Then
                     refData = ExtentSource.Open(sExtentDataset)
+                    If refData Is Nothing Then
+                        msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                        WindowNative.ReportMessage(msg, sFn, False)
+                        retValue = 1
+                        Exit Try
+                    End If
                     refName = refData.Name
                     metaExtent = refData.Extent
                 Else
                     msg = "You have chosen to derive the output raster dataset extents from a reference layer, but have not specified a valid reference layer." & vbCrLf & "Pleaese specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
                     WindowNative.ReportMessage(msg, sFn, False)
+                    retValue = 1
+                    Exit Try
                 End If
             Else
                 ' All four values at their 0.0 default means no extent was entered. Any other set
@@ -75,10 +80,14 @@ Partial Public Class ElmeRo
                 If (envXmin = 0 And envXmax = 0 And envYmin = 0 And envYmax = 0) Then
                     msg = EmbeddedResources.GetString(15884) & WindowNative.LineBreak()
                     WindowNative.ReportMessage(msg, sFn, False)
+                    retValue = 1
+                    Exit Try
                 ElseIf (envXmax <= envXmin Or envYmax <= envYmin) Then
                     'Check if the extent coordinates are valid
                     msg = EmbeddedResources.GetString(15884) & WindowNative.LineBreak()
                     WindowNative.ReportMessage(msg, sFn, False)
+                    retValue = 1
+                    Exit Try
                 Else
                     'Prepare metadata extent object
                     metaExtent = New Envelope(envXmin, envXmax, envYmin, envYmax)
@@ -86,6 +95,12 @@ Partial Public Class ElmeRo
                     ' output metadata. Its extent is not used.
                     If sExtentDataset <> String.Empty Then
                         refData = ExtentSource.Open(sExtentDataset)
+                        If refData Is Nothing Then
+                            msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                            WindowNative.ReportMessage(msg, sFn, False)
+                            retValue = 1
+                            Exit Try
+                        End If
                         refName = refData.Name
                     End If
                 End If
@@ -139,8 +154,7 @@ Partial Public Class ElmeRo
                     ' that order, using resource 3260 as the separator. The extent dataset goes in
                     ' the last argument.
                     outRaster.Release()
-                    'SGCBIDE-29  :  Updating xml file with parameters 
-                    'SGCBIDE-74
+                    ' Updating xml file with parameters
                     WindowNative.UpdateHistory(sFn, String.Empty, sRasterOut, EmbeddedResources.GetString(11726), minValue.ToString & EmbeddedResources.GetString(3260) & maxValue.ToString & EmbeddedResources.GetString(3260) & outCellSize.ToString & EmbeddedResources.GetString(3260) & bExtentsFromReference.ToString, sExtentDataset)
 
                     'Log command
@@ -149,7 +163,7 @@ Partial Public Class ElmeRo
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
 
-                    'SGCIBDE-70 , by default 0 for successful completion.
+                    ' By default 0 for successful completion.
                     retValue = 0
                 Else
                     ' This branch is reached when every check passed but the factory returned
@@ -159,7 +173,7 @@ Partial Public Class ElmeRo
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
                     retValue = 1
-                    'SGCIBDE-70 ,  Return value when failure
+                    ' Return value when failure
                 End If
             Else
                 ' This branch is reached on a license or disk failure. sFunctionReturnValue
@@ -169,7 +183,7 @@ Partial Public Class ElmeRo
                 msg = EmbeddedResources.GetString(11754)
                 WindowNative.ReportMessage(msg, "", False)
                 retValue = 1
-                'SGCIBDE-70 ,  Return value when failure
+                ' Return value when failure
             End If
         Catch ex As Exception
             ' Any exception, including one raised while opening a dataset, lands here and returns
@@ -199,10 +213,10 @@ Partial Public Class ElmeRo
                                       bExtentsFromReference As Boolean, Optional ByVal sExtentDataset As String = "", _
                                       Optional ByVal envXmin As Double = 0.0, Optional ByVal envXmax As Double = 0.0, Optional ByVal envYmin As Double = 0.0, Optional ByVal envYmax As Double = 0.0) As Integer
 
-        Dim sFn As String = "CreateRasterPlane" 'SGCIBDE-77
+        Dim sFn As String = "CreateRasterPlane"
         Dim swatch As New Stopwatch
         Dim msg As String
-        Dim toolName As String = "Create Raster Plane" 'SGCIBDE-77
+        Dim toolName As String = "Create Raster Plane"
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
@@ -224,25 +238,43 @@ Partial Public Class ElmeRo
             If bExtentsFromReference Then
                 If sExtentDataset <> String.Empty Then
                     refData = ExtentSource.Open(sExtentDataset)
+                    If refData Is Nothing Then
+                        msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                        WindowNative.ReportMessage(msg, sFn, False)
+                        retValue = 1
+                        Exit Try
+                    End If
                     refName = refData.Name
                     metaExtent = refData.Extent
                 Else
                     msg = "You have chosen to derive the output raster dataset extents from a reference layer, but have not specified a valid reference layer." & vbCrLf & "Pleaese specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
                     WindowNative.ReportMessage(msg, sFn, False)
+                    retValue = 1
+                    Exit Try
                 End If
             Else
                 If (envXmin = 0 And envXmax = 0 And envYmin = 0 And envYmax = 0) Then
                     msg = EmbeddedResources.GetString(15884) & WindowNative.LineBreak()
                     WindowNative.ReportMessage(msg, sFn, False)
+                    retValue = 1
+                    Exit Try
                 ElseIf (envXmax <= envXmin Or envYmax <= envYmin) Then
                     'Check if the extent coordinates are valid
                     msg = EmbeddedResources.GetString(15884) & WindowNative.LineBreak()
                     WindowNative.ReportMessage(msg, sFn, False)
+                    retValue = 1
+                    Exit Try
                 Else
                     'Prepare metadata extent object
                     metaExtent = New Envelope(envXmin, envXmax, envYmin, envYmax)
                     If sExtentDataset <> String.Empty Then
                         refData = ExtentSource.Open(sExtentDataset)
+                        If refData Is Nothing Then
+                            msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                            WindowNative.ReportMessage(msg, sFn, False)
+                            retValue = 1
+                            Exit Try
+                        End If
                         refName = refData.Name
                     End If
                 End If
@@ -275,7 +307,6 @@ Partial Public Class ElmeRo
             End If
 
             If bContinue Then 'commented after 10.4.6 release to use the new method
-                'SGCIBDE-33
                 msg = EmbeddedResources.GetString(11715)
                 WindowNative.ReportMessage(msg, toolName, True)
                 ' xCoor, yCoor, zValue, dSlope and dAzimuth are passed through unchanged. No range
@@ -287,13 +318,13 @@ Partial Public Class ElmeRo
                     ' dSlope, dAzimuth and bExtentsFromReference in that order, joined with the
                     ' resource 3260 separator.
                     Dim bSetDelete As Boolean = outRaster.Release()
-                    'SGCIBDE-29  :  Updating xml file with parameter metaExtent
+                    ' Updating xml file with parameter metaExtent
                     WindowNative.UpdateHistory(sFn, String.Empty, sRasterOut, EmbeddedResources.GetString(11726), outCellSize.ToString & EmbeddedResources.GetString(3260) & xCoor.ToString & EmbeddedResources.GetString(3260) & yCoor.ToString & EmbeddedResources.GetString(3260) & zValue.ToString & EmbeddedResources.GetString(3260) & dSlope.ToString & EmbeddedResources.GetString(3260) & dAzimuth.ToString & EmbeddedResources.GetString(3260) & bExtentsFromReference.ToString, sExtentDataset)
                     msg = EmbeddedResources.GetString(11735)
                     WindowNative.ReportMessage(msg, toolName, True)
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
-                    'SGCIBDE-70 , by default 0 for successful completion.
+                    ' By default 0 for successful completion.
                     retValue = 0
                 Else
                     msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
@@ -301,7 +332,7 @@ Partial Public Class ElmeRo
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
                     retValue = 1
-                    'SGCIBDE-70 ,  Return value when failure
+                    ' Return value when failure
                 End If
             Else
                 msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
@@ -309,7 +340,7 @@ Partial Public Class ElmeRo
                 msg = EmbeddedResources.GetString(11754)
                 WindowNative.ReportMessage(msg, "", False)
                 retValue = 1
-                'SGCIBDE-70 ,  Return value when failure
+                ' Return value when failure
             End If
         Catch ex As Exception
             msg = EmbeddedResources.GetString(7154) & ex.Message & WindowNative.LineBreak()
@@ -327,24 +358,24 @@ Partial Public Class ElmeRo
 
 #Region " ClipRasterWithEnvelope "
 
-    'SGCIBDE-79 ClipRasterWithEnvelope
     Public Function ClipRasterWithEnvelope(ByVal sRasterIn As String, ByVal sRasterOut As String, ByVal bExtentsFromReference As Boolean, Optional ByVal sExtentDataset As String = "", Optional ByVal envXmin As Double = 0.0, Optional ByVal envXmax As Double = 0.0, Optional ByVal envYmin As Double = 0.0, Optional ByVal envYmax As Double = 0.0) As Integer
 
         ' Writes the part of sRasterIn that lies inside the requested extent to sRasterOut. The
         ' extent comes from a reference dataset, transformed if needed, or from four typed values.
         ' Returns 0 on success, 1 on a handled failure, and 1000098 on an exception.
-        Dim sFn As String = "ClipRasterWithEnvelope" 'SGCIBDE-79
+        Dim sFn As String = "ClipRasterWithEnvelope"
         Dim swatch As New Stopwatch
         Dim msg As String
-        Dim toolName As String = "Clip Raster with Envelope" 'SGCIBDE-79
+        Dim toolName As String = "Clip Raster with Envelope"
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
+        Dim inRaster As RasterSource = Nothing
         Try
 
             swatch.Reset()
             swatch.Start()
-            Dim inRaster As RasterSource = New RasterSource(sRasterIn)
+            inRaster = New RasterSource(sRasterIn)
             If inRaster Is Nothing Then
                 msg = EmbeddedResources.GetString(16183) & WindowNative.LineBreak()
                 WindowNative.ReportMessage(msg, sFn, False)
@@ -406,7 +437,7 @@ Partial Public Class ElmeRo
                         If transform Is Nothing Then
                             msg = "Extent reference and input raster dataset coordinate systems are not the same." & vbCrLf & "Cannot create the coordinate transformation." & vbCrLf & "Please check the Extent Coordinate System and the Input Raster Dataset Coordinate System then run the tool again." & WindowNative.LineBreak()
                             WindowNative.ReportMessage(msg, sFn, False)
-                            retValue = 0
+                            retValue = 1
                             Exit Try
                         Else
                             ' The reference extent is moved into the input raster's coordinate
@@ -416,6 +447,11 @@ Partial Public Class ElmeRo
                     Else
                         exRect = refExtent
                     End If
+                Else
+                    msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                    WindowNative.ReportMessage(msg, sFn, False)
+                    retValue = 1
+                    Exit Try
                 End If
             Else
                 'check environment settings in arcmap for extent
@@ -477,6 +513,7 @@ Partial Public Class ElmeRo
             ' The input is released as soon as the factory returns, before the output is tested.
             ' It is therefore let go on both the success and the failure path.
             Dim bSetDelete0 As Boolean = inRaster.Release()
+            inRaster = Nothing
             If outRaster IsNot Nothing Then
                 ' Compression runs whenever UseFallback is set, including when an earlier run set
                 ' it. Its Boolean result is not looked at, so a failed compress still ends as
@@ -490,14 +527,13 @@ Partial Public Class ElmeRo
                 ' and the dataset name goes in the last argument.
                 Dim bSetDelete As Boolean = outRaster.Release()
                 'Pass the arguments in the following order and all should be of type String:
-                'SGCIBDE-29 :  Updating xml file with parameters 
-                'SGCIBDE-74
+                ' Updating xml file with parameters
                 WindowNative.UpdateHistory(sFn, sRasterIn, sRasterOut, EmbeddedResources.GetString(11726), bExtentsFromReference.ToString & EmbeddedResources.GetString(3260) & envXmin.ToString & EmbeddedResources.GetString(3260) & envXmax.ToString & EmbeddedResources.GetString(3260) & envYmin.ToString & EmbeddedResources.GetString(3260) & envYmax.ToString, sExtentDataset)
                 msg = EmbeddedResources.GetString(11735)
                 WindowNative.ReportMessage(msg, toolName, True)
                 msg = EmbeddedResources.GetString(11754)
                 WindowNative.ReportMessage(msg, "", False)
-                'SGCIBDE-70 , by default 0 for successful completion.
+                ' By default 0 for successful completion.
                 retValue = 0
             Else
                 msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
@@ -505,7 +541,7 @@ Partial Public Class ElmeRo
                 msg = EmbeddedResources.GetString(11754)
                 WindowNative.ReportMessage(msg, "", False)
                 retValue = 1
-                'SGCIBDE-70 ,  Return value when failure
+                ' Return value when failure
             End If
         Catch ex As Exception
             msg = EmbeddedResources.GetString(7154) & ex.Message & WindowNative.LineBreak()
@@ -513,6 +549,9 @@ Partial Public Class ElmeRo
             retValue = 1000098
 
         Finally
+            If inRaster IsNot Nothing Then
+                inRaster.Release()
+            End If
             swatch.Stop()
             GC.Collect()
         End Try
@@ -523,24 +562,24 @@ Partial Public Class ElmeRo
 
 #Region " ClipRasterWithPolygons "
 
-    'SGCIBDE-80 ClipRasterWithPolygons
     Public Function ClipRasterWithPolygons(ByVal sRasterIn As String, ByVal sRasterOut As String, ByVal clipLayerName As String) As Integer
 
         ' Checks run in this order, each stopping with 1: input raster, clip layer open, clip
         ' layer LayerName equal to resource 3839, output not already present, licensing, free
         ' space.
-        Dim sFn As String = "ClipRasterWithPolygons" 'SGCBIDE-161
+        Dim sFn As String = "ClipRasterWithPolygons"
         Dim swatch As New Stopwatch
         Dim msg As String
-        Dim toolName As String = "Clip Raster with Polygons" 'SGCIBDE-80
+        Dim toolName As String = "Clip Raster with Polygons"
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
+        Dim inRaster As RasterSource = Nothing
         Try
 
             swatch.Reset()
             swatch.Start()
-            Dim inRaster As RasterSource = New RasterSource(sRasterIn)
+            inRaster = New RasterSource(sRasterIn)
             If inRaster Is Nothing Then
                 msg = EmbeddedResources.GetString(16183) & WindowNative.LineBreak()
                 WindowNative.ReportMessage(msg, sFn, False)
@@ -605,13 +644,13 @@ Partial Public Class ElmeRo
             End If
 
             If bContinue Then 'commented after 10.4.6 release to use the new method
-                'SGCIBDE-36
                 msg = EmbeddedResources.GetString(11715)
                 WindowNative.ReportMessage(msg, toolName, True)
                 Dim outRaster As RasterSource = ConstantRasterFactory.ClipWithPolygons(inRaster, sRasterOut, clipLayerData)
                 ' The input is released straight after the factory call, whether or not an output
                 ' came back.
                 Dim bSetDelete0 As Boolean = inRaster.Release()
+                inRaster = Nothing
                 If outRaster IsNot Nothing Then
                     If ProcessingLimits.UseFallback Then
                         Dim bHack As Boolean = RasterPostProcessor.Compress(outRaster)
@@ -620,14 +659,13 @@ Partial Public Class ElmeRo
                     ' string is left empty.
                     Dim bSetDelete As Boolean = outRaster.Release()
                     'Pass the arguments in the following order and all should be of type String:
-                    'SGCIBDE-29  :  Updating xml file with parameters 
-                    'SGCIBDE-74
+                    ' Updating xml file with parameters
                     WindowNative.UpdateHistory(sFn, sRasterIn, sRasterOut, EmbeddedResources.GetString(11726), "", clipLayerName)
                     msg = EmbeddedResources.GetString(11735)
                     WindowNative.ReportMessage(msg, toolName, True)
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
-                    'SGCIBDE-70 , by default 0 for successful completion.
+                    ' By default 0 for successful completion.
                     retValue = 0
                 Else
                     msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
@@ -635,7 +673,7 @@ Partial Public Class ElmeRo
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
                     retValue = 1
-                    'SGCIBDE-70 ,  Return value when failure
+                    ' Return value when failure
                 End If
             Else
                 msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
@@ -643,7 +681,7 @@ Partial Public Class ElmeRo
                 msg = EmbeddedResources.GetString(11754)
                 WindowNative.ReportMessage(msg, "", False)
                 retValue = 1
-                'SGCIBDE-70 ,  Return value when failure
+                ' Return value when failure
             End If
         Catch ex As Exception
             msg = EmbeddedResources.GetString(7154) & ex.Message & WindowNative.LineBreak()
@@ -651,6 +689,9 @@ Partial Public Class ElmeRo
             retValue = 1000098
 
         Finally
+            If inRaster IsNot Nothing Then
+                inRaster.Release()
+            End If
             swatch.Stop()
             GC.Collect()
         End Try
@@ -666,18 +707,19 @@ Partial Public Class ElmeRo
 
         ' Follows the same checks, order and return codes as ClipRasterWithPolygons, but uses
         ' eraseLayerData and ConstantRasterFactory.EraseWithPolygons.
-        Dim sFn As String = "EraseRasterWithPolygons" 'SGCIBDE-80
+        Dim sFn As String = "EraseRasterWithPolygons"
         Dim swatch As New Stopwatch
         Dim msg As String
-        Dim toolName As String = "Erase Raster with Polygons" 'SGCIBDE-80
+        Dim toolName As String = "Erase Raster with Polygons"
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
+        Dim inRaster As RasterSource = Nothing
         Try
 
             swatch.Reset()
             swatch.Start()
-            Dim inRaster As RasterSource = New RasterSource(sRasterIn)
+            inRaster = New RasterSource(sRasterIn)
             If inRaster Is Nothing Then
                 msg = EmbeddedResources.GetString(16183) & WindowNative.LineBreak()
                 WindowNative.ReportMessage(msg, sFn, False)
@@ -738,13 +780,13 @@ Partial Public Class ElmeRo
             End If
 
             If bContinue Then 'commented after 10.4.6 release to use the new method
-                'SGCIBDE-36
                 msg = EmbeddedResources.GetString(11715)
                 WindowNative.ReportMessage(msg, toolName, True)
                 Dim outRaster As RasterSource = ConstantRasterFactory.EraseWithPolygons(inRaster, sRasterOut, eraseLayerData)
                 ' The input is released straight after the factory call, whether or not an output
                 ' came back.
                 Dim bSetDelete0 As Boolean = inRaster.Release()
+                inRaster = Nothing
                 If outRaster IsNot Nothing Then
                     If ProcessingLimits.UseFallback Then
                         Dim bHack As Boolean = RasterPostProcessor.Compress(outRaster)
@@ -753,14 +795,13 @@ Partial Public Class ElmeRo
                     ' string is left empty.
                     Dim bSetDelete As Boolean = outRaster.Release()
                     'Pass the arguments in the following order and all should be of type String:
-                    'SGCIBDE-29 :  Updating xml file with parameters 
-                    'SGCIBDE-74
+                    ' Updating xml file with parameters
                     WindowNative.UpdateHistory(sFn, sRasterIn, sRasterOut, EmbeddedResources.GetString(11726), "", eraseLayerName)
                     msg = EmbeddedResources.GetString(11735)
                     WindowNative.ReportMessage(msg, toolName, True)
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
-                    'SGCIBDE-70 , by default 0 for successful completion.
+                    ' By default 0 for successful completion.
                     retValue = 0
                 Else
                     msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
@@ -768,7 +809,7 @@ Partial Public Class ElmeRo
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
                     retValue = 1
-                    'SGCIBDE-70 ,  Return value when failure
+                    ' Return value when failure
                 End If
             Else
                 msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
@@ -776,7 +817,7 @@ Partial Public Class ElmeRo
                 msg = EmbeddedResources.GetString(11754)
                 WindowNative.ReportMessage(msg, "", False)
                 retValue = 1
-                'SGCIBDE-70 ,  Return value when failure
+                ' Return value when failure
             End If
         Catch ex As Exception
             msg = EmbeddedResources.GetString(7154) & ex.Message & WindowNative.LineBreak()
@@ -784,6 +825,9 @@ Partial Public Class ElmeRo
             retValue = 1000098
 
         Finally
+            If inRaster IsNot Nothing Then
+                inRaster.Release()
+            End If
             swatch.Stop()
             GC.Collect()
         End Try
@@ -793,25 +837,25 @@ Partial Public Class ElmeRo
 
 #Region " SmoothRaster "
 
-    'SGCIBDE-109
     Public Function SmoothRaster(ByVal sRasterIn As String, ByVal sRasterOut As String, ByVal filterSize As Integer) As Integer
 
         ' Unlike the other tools, the early checks here leave with Return 1 straight from inside
         ' Try. Finally still runs, so the stopwatch is stopped and GC.Collect is called on those
         ' paths too.
-        Dim sFn As String = "SmoothRaster" 'SGCIBDE-161
+        Dim sFn As String = "SmoothRaster"
         Dim swatch As New Stopwatch
         Dim msg As String
-        Dim toolName As String = "Smooth Raster" 'SGCIBDE-109
+        Dim toolName As String = "Smooth Raster"
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
+        Dim inRaster As RasterSource = Nothing
         Try
 
             swatch.Reset()
             swatch.Start()
 
-            Dim inRaster As RasterSource = New RasterSource(sRasterIn)
+            inRaster = New RasterSource(sRasterIn)
             If inRaster Is Nothing Then
                 msg = EmbeddedResources.GetString(16183) & WindowNative.LineBreak()
                 WindowNative.ReportMessage(msg, sFn, False)
@@ -867,6 +911,7 @@ Partial Public Class ElmeRo
                 ' filterSize reaches the factory only as 3 or 5.
                 Dim outRaster As RasterSource = ConstantRasterFactory.Smooth(inRaster, sRasterOut, filterSize)
                 Dim bSetDelete0 As Boolean = inRaster.Release()
+                inRaster = Nothing
                 If outRaster IsNot Nothing Then
                     If ProcessingLimits.UseFallback Then
                         ' The Boolean result of Compress is discarded here, so a failed compress
@@ -876,8 +921,7 @@ Partial Public Class ElmeRo
                     ' filterSize is the only parameter recorded in the history entry.
                     Dim bSetDelete As Boolean = outRaster.Release()
                     'Pass the arguments in the following order and all should be of type String
-                    'SGCIBDE-29 :  Updating xml file with parameters 
-                    'SGCIBDE-74
+                    ' Updating xml file with parameters
                     WindowNative.UpdateHistory(sFn, sRasterIn, sRasterOut, EmbeddedResources.GetString(11726), filterSize.ToString(), "")
                     msg = EmbeddedResources.GetString(11735)
                     WindowNative.ReportMessage(msg, toolName, True)
@@ -886,7 +930,7 @@ Partial Public Class ElmeRo
                     retValue = 0
                 Else
                     msg = EmbeddedResources.GetString(11845) & sFunctionReturnValue
-                    'SGCIBDE-70 , Return value when failure
+                    ' Return value when failure
                     WindowNative.ReportMessage(msg, toolName, True)
                     msg = EmbeddedResources.GetString(11754)
                     WindowNative.ReportMessage(msg, "", False)
@@ -905,6 +949,9 @@ Partial Public Class ElmeRo
             WindowNative.ReportMessage(msg, toolName, False)
             retValue = 1000098
         Finally
+            If inRaster IsNot Nothing Then
+                inRaster.Release()
+            End If
             swatch.Stop()
             GC.Collect()
         End Try
@@ -920,19 +967,20 @@ Partial Public Class ElmeRo
         ' Follows the same checks, order and return codes as the other tools. The output is built
         ' through ConstantRasterFactory.Invert, and the tool takes no parameters besides the two
         ' paths.
-        Dim sFn As String = "InvertRaster" 'SGCIBDE-161
+        Dim sFn As String = "InvertRaster"
         Dim swatch As New Stopwatch
         Dim msg As String
-        Dim toolName As String = "Invert Raster" 'SGCIBDE-110
+        Dim toolName As String = "Invert Raster"
         Dim sFunctionReturnValue As String = String.Empty
         Dim bContinue As Boolean
         Dim retValue As Integer
+        Dim inRaster As RasterSource = Nothing
         Try
 
             swatch.Reset()
             swatch.Start()
 
-            Dim inRaster As RasterSource = New RasterSource(sRasterIn)
+            inRaster = New RasterSource(sRasterIn)
             If inRaster Is Nothing Then
                 msg = EmbeddedResources.GetString(16183) & WindowNative.LineBreak()
                 WindowNative.ReportMessage(msg, sFn, False)
@@ -982,6 +1030,7 @@ Partial Public Class ElmeRo
                 ' The input is released straight after the factory call, whether or not an output
                 ' came back.
                 Dim bSetDelete0 As Boolean = inRaster.Release()
+                inRaster = Nothing
                 If outRaster IsNot Nothing Then
                     If ProcessingLimits.UseFallback Then
                         Dim bHack As Boolean = RasterPostProcessor.Compress(outRaster)
@@ -990,8 +1039,7 @@ Partial Public Class ElmeRo
                     ' parameter and dataset arguments are empty.
                     Dim bSetDelete As Boolean = outRaster.Release()
                     'Pass the arguments in the following order and all should be of type String
-                    'SGCIBDE-29 :  Updating xml file with parameters 
-                    'SGCIBDE-74
+                    ' Updating xml file with parameters
                     WindowNative.UpdateHistory(sFn, sRasterIn, sRasterOut, EmbeddedResources.GetString(11726), "", "")
                     msg = EmbeddedResources.GetString(11735)
                     WindowNative.ReportMessage(msg, toolName, True)
@@ -1018,6 +1066,9 @@ Partial Public Class ElmeRo
             retValue = 1000098
 
         Finally
+            If inRaster IsNot Nothing Then
+                inRaster.Release()
+            End If
             swatch.Stop()
             GC.Collect()
         End Try
