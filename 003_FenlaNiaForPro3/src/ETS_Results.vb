@@ -25,11 +25,11 @@ Friend Class ETS_Results
 
       Using frmETSHist As New GarteMex.EtHistoryViewForm(sHistoryFile) With {.Text = "ET Surface Results"}
 
-      ' A layer is added only when the form closes with OK.
-      If frmETSHist.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-        Call ESFunc.ET_AddLayerToCurrentMap(frmETSHist.ReturnPath)
+        ' A layer is added only when the form closes with OK.
+        If frmETSHist.ShowDialog = System.Windows.Forms.DialogResult.OK Then
+          Call ESFunc.ET_AddLayerToCurrentMap(frmETSHist.ReturnPath)
 
-      End If
+        End If
       End Using
 
     Catch ex As Exception

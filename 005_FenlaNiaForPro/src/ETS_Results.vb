@@ -22,13 +22,13 @@ Friend Class ETS_Results
             End If
 
             Using ETHistView As New GarteMex.EtHistoryViewForm(sXMLHistFile)
-            ETHistView.Text = "ET GeoWizards Results"
+                ETHistView.Text = "ET GeoWizards Results"
 
-            ' Only OK adds the chosen output; cancelling leaves the map unchanged.
-            If ETHistView.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-                ESFunc.ET_AddLayerToCurrentMap(ETHistView.ReturnPath)
+                ' Only OK adds the chosen output; cancelling leaves the map unchanged.
+                If ETHistView.ShowDialog = System.Windows.Forms.DialogResult.OK Then
+                    ESFunc.ET_AddLayerToCurrentMap(ETHistView.ReturnPath)
 
-            End If
+                End If
             End Using
 
         Catch ex As Exception

@@ -143,24 +143,24 @@ Module ETLogs
 
             If fileLogFile.Exists Then
                 Using sr As StreamReader = fileLogFile.OpenText()
-                ' Peek returns -1 at end of stream, which ends the loop.
-                While sr.Peek >= 0
-                    ' Each line is preceded by a newline, so the returned text always starts with
-                    ' an empty line.
-                    sLine &= vbNewLine & sr.ReadLine()
-                    ' The limit is checked after each line is appended, so up to 502 lines are
-                    ' kept (counter values 0 to 501) before the warning is added and reading
-                    ' stops.
-                    If intCounter > 500 Then
-                        strLog = sLine & vbNewLine & "Log file overloaded!" & vbNewLine & "Clean the log file now please!"
-                        sr.Close()
-                        ET_ReadLog = True
-                        Exit Function
-                    Else
-                        intCounter += 1
-                    End If
-                End While
-                sr.Close()
+                    ' Peek returns -1 at end of stream, which ends the loop.
+                    While sr.Peek >= 0
+                        ' Each line is preceded by a newline, so the returned text always starts with
+                        ' an empty line.
+                        sLine &= vbNewLine & sr.ReadLine()
+                        ' The limit is checked after each line is appended, so up to 502 lines are
+                        ' kept (counter values 0 to 501) before the warning is added and reading
+                        ' stops.
+                        If intCounter > 500 Then
+                            strLog = sLine & vbNewLine & "Log file overloaded!" & vbNewLine & "Clean the log file now please!"
+                            sr.Close()
+                            ET_ReadLog = True
+                            Exit Function
+                        Else
+                            intCounter += 1
+                        End If
+                    End While
+                    sr.Close()
                 End Using
                 strLog = sLine
                 ET_ReadLog = True

@@ -95,22 +95,22 @@ Public Class ETS_PolylineOnSurface
         Try
             If arg.KeyCode = Keys.S Then
                 Using frmSampleDistance As New frmETS_SampleDistance
-                frmSampleDistance.labProfile.Visible = False
-                frmSampleDistance.labLength.Text = "0"
-                frmSampleDistance.labLength.Visible = False
+                    frmSampleDistance.labProfile.Visible = False
+                    frmSampleDistance.labLength.Text = "0"
+                    frmSampleDistance.labLength.Visible = False
 
-                frmSampleDistance.txtValue.Text = My.Settings.SampleDistance.ToString
-                If frmSampleDistance.ShowDialog() = DialogResult.OK Then
+                    frmSampleDistance.txtValue.Text = My.Settings.SampleDistance.ToString
+                    If frmSampleDistance.ShowDialog() = DialogResult.OK Then
 
-                    ' CDbl throws on non-numeric text. The catch below then reports it, and the
-                    ' stored distance stays unchanged.
-                    newDistance = CDbl(frmSampleDistance.txtValue.Text)
+                        ' CDbl throws on non-numeric text. The catch below then reports it, and the
+                        ' stored distance stays unchanged.
+                        newDistance = CDbl(frmSampleDistance.txtValue.Text)
 
-                    ' Write the setting only when the value actually changed.
-                    If newDistance <> My.Settings.SampleDistance Then
-                        My.Settings.SampleDistance = newDistance
+                        ' Write the setting only when the value actually changed.
+                        If newDistance <> My.Settings.SampleDistance Then
+                            My.Settings.SampleDistance = newDistance
+                        End If
                     End If
-                End If
                 End Using
 
             End If

@@ -380,36 +380,36 @@ Partial Public Class frmETS_Profile
             theFChartInfo.Width = CInt(cControl.controlPane.Rect.Width)
             theFChartInfo.Height = CInt(cControl.controlPane.Rect.Height)
             Using theTextureBrush As New Bitmap(theFChartInfo.Width, theFChartInfo.Height)
-            cControl.DrawToBitmap(theTextureBrush, theFChartInfo)
+                cControl.DrawToBitmap(theTextureBrush, theFChartInfo)
 
-            ' BMP is only the starting value. The format always comes from the typed extension,
-            ' not the filter chosen.
-            Dim myImageCodecInfo As Imaging.ImageFormat = Imaging.ImageFormat.Bmp
-            dialogSaveAsImage.Filter = "Bitmap (*.bmp)|*.bmp|Gif (*.gif)|*.gif|Jpeg (*.jpg)|*.jpg|Png (*.png)|*.png|Tiff (*.tif)|*.tif|All image formats ((*.bmp;*.gif;*.jpg;*.png;*.tif)|*.bmp;*.gif;*.jpg;*.png;*.tif"
-            If dialogSaveAsImage.ShowDialog = DialogResult.OK Then
-                Dim pInfo As New FileInfo(dialogSaveAsImage.FileName)
-                Dim strExtension As String = pInfo.Extension
-                Select Case strExtension.ToLower
-                    Case ".bmp"
-                        myImageCodecInfo = Imaging.ImageFormat.Bmp
-                    Case ".gif"
-                        myImageCodecInfo = Imaging.ImageFormat.Gif
-                    Case ".jpg"
-                        myImageCodecInfo = Imaging.ImageFormat.Jpeg
-                    Case ".png"
-                        myImageCodecInfo = Imaging.ImageFormat.Png
-                    Case ".tif"
-                        myImageCodecInfo = Imaging.ImageFormat.Tiff
-                    ' Only .bmp, .gif, .jpg, .png and .tif are accepted, in any letter case. Other
-                    ' extensions such as ".jpeg" or ".tiff", or a name with no extension, save
-                    ' nothing.
-                    Case Else
-                        MsgBox("The file extension " & strExtension & " is invalid.  Image was not saved.")
-                        Exit Sub
-                End Select
-                theTextureBrush.Save(dialogSaveAsImage.FileName, myImageCodecInfo)
-                MsgBox("Image exported to " & dialogSaveAsImage.FileName)
-            End If
+                ' BMP is only the starting value. The format always comes from the typed extension,
+                ' not the filter chosen.
+                Dim myImageCodecInfo As Imaging.ImageFormat = Imaging.ImageFormat.Bmp
+                dialogSaveAsImage.Filter = "Bitmap (*.bmp)|*.bmp|Gif (*.gif)|*.gif|Jpeg (*.jpg)|*.jpg|Png (*.png)|*.png|Tiff (*.tif)|*.tif|All image formats ((*.bmp;*.gif;*.jpg;*.png;*.tif)|*.bmp;*.gif;*.jpg;*.png;*.tif"
+                If dialogSaveAsImage.ShowDialog = DialogResult.OK Then
+                    Dim pInfo As New FileInfo(dialogSaveAsImage.FileName)
+                    Dim strExtension As String = pInfo.Extension
+                    Select Case strExtension.ToLower
+                        Case ".bmp"
+                            myImageCodecInfo = Imaging.ImageFormat.Bmp
+                        Case ".gif"
+                            myImageCodecInfo = Imaging.ImageFormat.Gif
+                        Case ".jpg"
+                            myImageCodecInfo = Imaging.ImageFormat.Jpeg
+                        Case ".png"
+                            myImageCodecInfo = Imaging.ImageFormat.Png
+                        Case ".tif"
+                            myImageCodecInfo = Imaging.ImageFormat.Tiff
+                        ' Only .bmp, .gif, .jpg, .png and .tif are accepted, in any letter case. Other
+                        ' extensions such as ".jpeg" or ".tiff", or a name with no extension, save
+                        ' nothing.
+                        Case Else
+                            MsgBox("The file extension " & strExtension & " is invalid.  Image was not saved.")
+                            Exit Sub
+                    End Select
+                    theTextureBrush.Save(dialogSaveAsImage.FileName, myImageCodecInfo)
+                    MsgBox("Image exported to " & dialogSaveAsImage.FileName)
+                End If
             End Using
         Catch ex As Exception
             ETLogs.ET_WriteLogEntry(ex.Message & ETCommon.ET_GetVerString(), Me.Name & ":tsmSaveAsImage_Click", False)

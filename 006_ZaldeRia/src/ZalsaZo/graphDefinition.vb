@@ -164,37 +164,37 @@ Namespace ZalsaZo
       Try
         Dim bitmap As New System.Drawing.Bitmap(_imageWidth, _imageHeight)
         Using graphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bitmap)
-        If _type = "Point" Then
-          Dim ptSymbol As New Symbol(profileHelper.getSymbolType(_symbol), _color)
-          ptSymbol.Border.color = _color2
-          ptSymbol.Fill.pColor = _color
-          ptSymbol.Fill.pType = fillType.Solid
-          ptSymbol.Size = _size
-          ' Integer division centres the symbol at (15, 10).
-          ptSymbol.Draw(graphics, New Drawing.Point(_imageWidth \ 2, _imageHeight \ 2))
-        ElseIf _type = "Line" Then
-          Dim pLineSymbol = New BaseLine(_color, _size, True)
-          pLineSymbol.style = profileHelper.getDashStyle(_lineType)
-          Dim ptStart As Drawing.PointF = New Drawing.PointF(0, _imageHeight \ 2)
-          Dim ptEnd As Drawing.PointF = New Drawing.PointF(_imageWidth, _imageHeight \ 2)
-          Dim pts(1) As Drawing.PointF
-          pts(0) = ptStart
-          pts(1) = ptEnd
-          ' A zero size draws nothing and leaves the line legend empty.
-          If _size > 0 Then
-            pLineSymbol.Draw(graphics, pts)
-          End If
-        ElseIf _type = "Bar" Then
-          Dim barFill As New Fill(_color)
-          barFill.pType = fillType.Solid
-          Dim barOutline As New BaseLine(_color2, 1, True)
-          barOutline.style = DashStyle.Solid
-          ' Centred vertically: size 5 gives top (20 - 5) \ 2 = 7. The width is one less so the
-          ' right outline edge stays inside the bitmap.
-          Dim rectBar As System.Drawing.RectangleF = New System.Drawing.RectangleF(0, (_imageHeight - _size) \ 2, _imageWidth - 1, _size)
-          barFill.Draw(graphics, rectBar)
-          barOutline.Draw(graphics, rectBar)
-        End If
+            If _type = "Point" Then
+              Dim ptSymbol As New Symbol(profileHelper.getSymbolType(_symbol), _color)
+              ptSymbol.Border.color = _color2
+              ptSymbol.Fill.pColor = _color
+              ptSymbol.Fill.pType = fillType.Solid
+              ptSymbol.Size = _size
+              ' Integer division centres the symbol at (15, 10).
+              ptSymbol.Draw(graphics, New Drawing.Point(_imageWidth \ 2, _imageHeight \ 2))
+            ElseIf _type = "Line" Then
+              Dim pLineSymbol = New BaseLine(_color, _size, True)
+              pLineSymbol.style = profileHelper.getDashStyle(_lineType)
+              Dim ptStart As Drawing.PointF = New Drawing.PointF(0, _imageHeight \ 2)
+              Dim ptEnd As Drawing.PointF = New Drawing.PointF(_imageWidth, _imageHeight \ 2)
+              Dim pts(1) As Drawing.PointF
+              pts(0) = ptStart
+              pts(1) = ptEnd
+              ' A zero size draws nothing and leaves the line legend empty.
+              If _size > 0 Then
+                pLineSymbol.Draw(graphics, pts)
+              End If
+            ElseIf _type = "Bar" Then
+              Dim barFill As New Fill(_color)
+              barFill.pType = fillType.Solid
+              Dim barOutline As New BaseLine(_color2, 1, True)
+              barOutline.style = DashStyle.Solid
+              ' Centred vertically: size 5 gives top (20 - 5) \ 2 = 7. The width is one less so the
+              ' right outline edge stays inside the bitmap.
+              Dim rectBar As System.Drawing.RectangleF = New System.Drawing.RectangleF(0, (_imageHeight - _size) \ 2, _imageWidth - 1, _size)
+              barFill.Draw(graphics, rectBar)
+              barOutline.Draw(graphics, rectBar)
+            End If
         End Using
         Return bitmap
       Catch ex As Exception

@@ -115,16 +115,16 @@ Public Class AxisX
                     If (i = 0) Then
                         Dim label As String = pos.ToString(strFormat)
                         Using brush As New SolidBrush(tColor)
-                        Dim strS As SizeF = g.MeasureString(label, axizFont)
+                            Dim strS As SizeF = g.MeasureString(label, axizFont)
 
-                        If (majorTick.visible) Then
-                            g.DrawLine(majorTick.GetPen(), sPos, pane.pxBottom, sPos, pane.pxBottom + majorTickLength)
-                        End If
+                            If (majorTick.visible) Then
+                                g.DrawLine(majorTick.GetPen(), sPos, pane.pxBottom, sPos, pane.pxBottom + majorTickLength)
+                            End If
 
-                        If (majorGrid.visible AndAlso (pos > minValue And pos < maxValue)) Then
-                            g.DrawLine(majorGrid.GetPen(), sPos, pane.pxBottom, sPos, pane.pxBottom - pane.paneHeight)
-                        End If
-                        g.DrawString(label, axizFont, brush, sPos - strS.Width / 2, pane.pxBottom + majorTickLength)
+                            If (majorGrid.visible AndAlso (pos > minValue And pos < maxValue)) Then
+                                g.DrawLine(majorGrid.GetPen(), sPos, pane.pxBottom, sPos, pane.pxBottom - pane.paneHeight)
+                            End If
+                            g.DrawString(label, axizFont, brush, sPos - strS.Width / 2, pane.pxBottom + majorTickLength)
                         End Using
                     Else
                         If (minorTick.visible) Then
