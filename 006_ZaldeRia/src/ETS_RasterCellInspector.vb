@@ -143,8 +143,8 @@ Public Class ETS_RasterCellInspector
             If sVisibilitySurface = String.Empty Then
                 Exit Sub
             End If
-            ' The form, m_pRaster and m_pExtent are set only through createForm. The extent test
-            ' below depends on it having run.
+            ' The form, m_pRaster and m_pExtent come from createForm, which runs again when the
+            ' surface changed or the form was closed. With no extent the press is ignored.
             If formCellInspector Is Nothing OrElse formCellInspector.IsDisposed OrElse m_sFormSurface <> sVisibilitySurface Then
                 If formCellInspector IsNot Nothing AndAlso Not formCellInspector.IsDisposed Then
                     formCellInspector.Dispose()
@@ -216,8 +216,8 @@ Public Class ETS_RasterCellInspector
     End Sub
 
     ''' <summary>
-    ''' Caches the raster parameters and statistics from the selected surface at the time the form
-    ''' is first made.
+    ''' Caches the raster parameters and statistics from the selected surface each time the form
+    ''' is made.
     ''' </summary>
     Private Sub createForm()
         Try

@@ -210,7 +210,7 @@ Public Class frmETS_CellInspector
 
     ''' <summary>
     ''' Repaints the stored window after a precision or colour change, using the same rules as
-    ''' updateCells.
+    ''' updateCells, except that a NoData cell gets its plain background back when colouring is off.
     ''' </summary>
     Private Sub displayCells()
         Dim minValue As Double = Double.MaxValue

@@ -186,8 +186,8 @@ Partial Public Class ElmeRo
                 ' Return value when failure
             End If
         Catch ex As Exception
-            ' Any exception, including one raised while opening a dataset, lands here and returns
-            ' 1000098. This code is distinct from the 1 used for handled failures.
+            ' Any exception lands here and returns 1000098; a reference dataset that opens as
+            ' Nothing is reported above with 1, the code used for handled failures.
             msg = EmbeddedResources.GetString(7154) & ex.Message & WindowNative.LineBreak()
             WindowNative.ReportMessage(msg, toolName, False)
             retValue = 1000098
@@ -456,8 +456,8 @@ Partial Public Class ElmeRo
             Else
                 'check environment settings in arcmap for extent
                 If (envXmin = 0 And envXmax = 0 And envYmin = 0 And envYmax = 0) Then
-                    ' All four values at their 0.0 default means no extent was entered. Unlike the
-                    ' create tools, the clip stops here with 1.
+                    ' All four values at their 0.0 default means no extent was entered, so the run
+                    ' stops here with 1.
                     msg = EmbeddedResources.GetString(15884) & WindowNative.LineBreak()
                     WindowNative.ReportMessage(msg, sFn, False)
                     retValue = 1
