@@ -43,39 +43,29 @@ Module ETS_Utils
                         ' Replacing one character with one keeps the name at 10 characters.
                         sOutFieldName = Replace(sOutFieldName, ".", "_")
                     End If
-                    ' A clash after truncation falls back to the first 8 characters plus a
-                    ' counter. For example, ELEVATION_MAX becomes ELEVATION_, and ELEVATION_MIN
-                    ' then becomes ELEVATIO1.
-                    If dicoFields.ContainsKey(sOutFieldName) Then
-                        lCounter = 1
-                        While dicoFields.ContainsKey(sOutFieldName)
-                            sOutFieldName = Left(sInFieldName, 8) & lCounter
-                            If InStr(sOutFieldName, ".") Then
-                                sOutFieldName = Replace(sOutFieldName, ".", "_")
-                            End If
-                            lCounter += 1
-                            ' The last counter tried is 98, so the suffix has at most two digits
-                            ' and the name stays within 10 characters.
-                            If lCounter > 98 Then
-                                Exit While
-                            End If
-                        End While
-                    End If
                 Else
                     sOutFieldName = sInFieldName
                     If InStr(sOutFieldName, ".") Then
                         sOutFieldName = Replace(sOutFieldName, ".", "_")
                     End If
-                    If dicoFields.ContainsKey(sOutFieldName) Then
-                        lCounter = 1
-                        While dicoFields.ContainsKey(sOutFieldName)
-                            sOutFieldName = Replace(Left(sInFieldName, 8), ".", "_") & lCounter
-                            lCounter += 1
-                            If lCounter > 98 Then
-                                Exit While
-                            End If
-                        End While
-                    End If
+                End If
+                ' A clash, after truncation or not, falls back to the first 8 characters plus a
+                ' counter. For example, ELEVATION_MAX becomes ELEVATION_, and ELEVATION_MIN
+                ' then becomes ELEVATIO1.
+                If dicoFields.ContainsKey(sOutFieldName) Then
+                    lCounter = 1
+                    While dicoFields.ContainsKey(sOutFieldName)
+                        sOutFieldName = Left(sInFieldName, 8) & lCounter
+                        If InStr(sOutFieldName, ".") Then
+                            sOutFieldName = Replace(sOutFieldName, ".", "_")
+                        End If
+                        lCounter += 1
+                        ' The last counter tried is 98, so the suffix has at most two digits
+                        ' and the name stays within 10 characters.
+                        If lCounter > 98 Then
+                            Exit While
+                        End If
+                    End While
                 End If
                 ' The guard keeps Add from throwing when the name is already recorded.
                 If (Not dicoFields.ContainsKey(sOutFieldName)) Then dicoFields.Add(sOutFieldName, "1")
