@@ -59,7 +59,7 @@ Partial Public Class ElmeRo
                 If sExtentDataset <> String.Empty Then
                     refData = ExtentSource.Open(sExtentDataset)
                     If refData Is Nothing Then
-                        msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                        msg = gcsErrorUnableToFindRefExtent & WindowNative.LineBreak()
                         WindowNative.ReportMessage(msg, sFn, False)
                         retValue = 1
                         Exit Try
@@ -96,7 +96,7 @@ Partial Public Class ElmeRo
                     If sExtentDataset <> String.Empty Then
                         refData = ExtentSource.Open(sExtentDataset)
                         If refData Is Nothing Then
-                            msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                            msg = gcsErrorUnableToFindRefExtent & WindowNative.LineBreak()
                             WindowNative.ReportMessage(msg, sFn, False)
                             retValue = 1
                             Exit Try
@@ -239,7 +239,7 @@ Partial Public Class ElmeRo
                 If sExtentDataset <> String.Empty Then
                     refData = ExtentSource.Open(sExtentDataset)
                     If refData Is Nothing Then
-                        msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                        msg = gcsErrorUnableToFindRefExtent & WindowNative.LineBreak()
                         WindowNative.ReportMessage(msg, sFn, False)
                         retValue = 1
                         Exit Try
@@ -270,7 +270,7 @@ Partial Public Class ElmeRo
                     If sExtentDataset <> String.Empty Then
                         refData = ExtentSource.Open(sExtentDataset)
                         If refData Is Nothing Then
-                            msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                            msg = gcsErrorUnableToFindRefExtent & WindowNative.LineBreak()
                             WindowNative.ReportMessage(msg, sFn, False)
                             retValue = 1
                             Exit Try
@@ -448,7 +448,7 @@ Partial Public Class ElmeRo
                         exRect = refExtent
                     End If
                 Else
-                    msg = "The extent reference dataset could not be opened." & vbCrLf & "Please specify a valid reference layer and run the operation again." & WindowNative.LineBreak()
+                    msg = gcsErrorUnableToFindRefExtent & WindowNative.LineBreak()
                     WindowNative.ReportMessage(msg, sFn, False)
                     retValue = 1
                     Exit Try
