@@ -214,7 +214,7 @@ Public Class ETS_ProfileFeature
         Finally
             ET_ReleaseObject(pMxDoc)
             ET_ReleaseObject(pMap)
-            If pFeatureCursor IsNot Nothing Then ET_ReleaseObject(pFeatureCursor)
+            ET_ReleaseObject(pFeatureCursor)
 
         End Try
 
