@@ -679,7 +679,7 @@ Partial Public Class ElmeRo
                 contentMD += sDestIDField & vbTab
                 contentMD += dCutoff.ToString()
 
-                Dim costpathResult As VectorSource = ExtendedGridNeighbors.GetCostPath(input, inputDest, inputTauDemR, sOutLayer)
+                Dim costpathResult As VectorSource = ExtendedGridNeighbors.GetCostPath(input, inputDest, inputTauDemR, sOutLayer, dCutoff)
 
                 If costpathResult IsNot Nothing Then
 
