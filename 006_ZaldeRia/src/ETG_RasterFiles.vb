@@ -583,9 +583,9 @@ Module ETG_RasterFiles
         Finally
 
             ' to avoid locks    
-            If Not pTmpRDS Is Nothing Then
-                ' The source raster is deleted whenever it was opened, even when SaveAs failed or
-                ' sOutFormat matched none of the branches above.
+            ' The source raster is deleted only once it was saved to the final location, so a
+            ' failed SaveAs or an unknown sOutFormat keeps the computed result.
+            If Not pTmpRDS Is Nothing And Not pNewRDS Is Nothing Then
                 ETG_DeleteTempRaster(pTmpRDS)
             End If
             bres = ETCommon.ET_CleanProgressor(pProgDialog, pStProgress, pTrackC2)
@@ -695,11 +695,11 @@ Module ETG_RasterFiles
 
                 sFullName = sPath & "\" & sName
                 ' Always use the .img as default extension
-                If InStr(1, sFullName, ".img") > 0 Then
+                If InStr(1, sFullName, ".img", CompareMethod.Text) > 0 Then
                     ' Example: "C:\t\dem.img" becomes "C:\t\dem", then dem.img, dem.rrd and
                     ' dem.ige are checked, and any one of them counts as an existing raster. The
-                    ' search for ".img" is case-sensitive.
-                    sStart = Left(sFullName, InStr(1, sFullName, ".img") - 1)
+                    ' search for ".img" ignores case, so "dem.IMG" is found too.
+                    sStart = Left(sFullName, InStr(1, sFullName, ".img", CompareMethod.Text) - 1)
                 Else
                     sStart = sFullName
                 End If
@@ -720,9 +720,9 @@ Module ETG_RasterFiles
 
                 sFullName = sPath & "\" & sName
                 ' Always use the .tif as default extension
-                If InStr(1, sFullName, ".tif") > 0 Then
+                If InStr(1, sFullName, ".tif", CompareMethod.Text) > 0 Then
                     ' Same as the IMAGINE case, with .tif, .rrd and .aux as the files that count.
-                    sStart = Left(sFullName, InStr(1, sFullName, ".tif") - 1)
+                    sStart = Left(sFullName, InStr(1, sFullName, ".tif", CompareMethod.Text) - 1)
                 Else
                     sStart = sFullName
                 End If
@@ -921,7 +921,7 @@ Module ETG_RasterFiles
                     pData = pLyr
                     pWS = pData.Workspace
                     If pWS.Type = esriWorkspaceType.esriLocalDatabaseWorkspace Then
-                        sTocPath = pWS.PathName & pData.BrowseName
+                        sTocPath = pWS.PathName & "\" & pData.BrowseName
                     ElseIf pWS.Type = esriWorkspaceType.esriFileSystemWorkspace Then
                         sTocPath = pWS.PathName & "\" & pData.BrowseName
                     Else
