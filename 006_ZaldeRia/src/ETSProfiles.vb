@@ -707,13 +707,13 @@ Module ETSProfiles
                 Exit Function
             End If
 
-            Dim dLen As Double = pPolyline.Length
             Dim pLinePoint As IPoint
             Dim pGeoDS As IGeoDataset = pL
             Dim pSRef As ISpatialReference = pGeoDS.SpatialReference
             ' The caller's polyline is projected in place into the point layer's coordinate
-            ' system.
+            ' system. Its length is taken after that, in the same units as the point stations.
             pPolyline.Project(pSRef)
+            Dim dLen As Double = pPolyline.Length
             Dim pTopoOp As ITopologicalOperator = pPolyline
             Dim pBuffPoly As IPolygon = pTopoOp.Buffer(dBuffer)
             Dim pFLay As IFeatureLayer = pL
@@ -2297,6 +2297,16 @@ NextPoint:
                 End If
                 pFeature = pFeatCurse.NextFeature
             End While
+            ' A vertex inside no triangle is output at its own station with the -1E+09 no-data
+            ' height, as ETS_GzalsaZo_ETTIN_Sample does.
+            For i = 0 To pPC2.PointCount - 1
+                If aProfileArr(i).typ = 0 Then
+                    pPl.QueryPointAndDistance(ESRI.ArcGIS.Geometry.esriSegmentExtension.esriNoExtension, pPC2.Point(i), False, pPtZed, dStation, dDist, bRight)
+                    aProfileArr(i).station = dStation
+                    aProfileArr(i).height = dNoData
+                    aProfileArr(i).typ = 1
+                End If
+            Next i
 
             'step 2 is to find the triangles crossed by pPl
 

@@ -362,9 +362,8 @@ Module ETSProject
 
                     Dim lyrBuffer As XmlNode
                     lyrBuffer = projDoc.CreateNode(XmlNodeType.Element, cBuffer, "")
-                    ' Buffer is written with the current culture and read back with CSng under the
-                    ' same culture.
-                    lyrBuffer.InnerText = lyrPPoint.Buffer.ToString()
+                    ' Buffer is written with a point as the decimal sign, whatever the culture.
+                    lyrBuffer.InnerText = lyrPPoint.Buffer.ToString(System.Globalization.CultureInfo.InvariantCulture)
                     layerNode.AppendChild(lyrBuffer)
 
                     Dim eleType As XmlNode
@@ -585,7 +584,7 @@ Module ETSProject
                 'Size
                 Dim pSymbolSize As XmlNode
                 pSymbolSize = projDoc.CreateNode(XmlNodeType.Element, cSymbolSize, "")
-                pSymbolSize.InnerText = lyrSymbology.symbol.Size.ToString()
+                pSymbolSize.InnerText = lyrSymbology.symbol.Size.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 symbolNode.AppendChild(pSymbolSize)
 
                 'Symbol
@@ -620,9 +619,9 @@ Module ETSProject
                 pSymbolFontFamily = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontFamily, "")
                 pSymbolFontFamily.InnerText = fName
                 pSymbolFontSize = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontSize, "")
-                ' Single.ToString uses the current culture. Example: 8.25 becomes "8,25" on a
-                ' comma-decimal system, and CSng on load must run under the same culture.
-                pSymbolFontSize.InnerText = fSize.ToString()
+                ' The size is written with a point as the decimal sign, e.g. 8.25, so a project
+                ' opens the same under any culture.
+                pSymbolFontSize.InnerText = fSize.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 pSymbolFontStyle = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontStyle, "")
                 ' FontStyle is a flags enum, so a combined style is written as one string such as
                 ' "Bold, Italic". getFontStyle must accept that form.
@@ -973,10 +972,9 @@ Module ETSProject
                     Dim buffV As Single
 
                     xmlField = xNode.SelectSingleNode(cBuffer)
-                    ' Numbers were written with the current culture by ToString, and CSng reads
-                    ' with the current culture too. A file saved with "2,5" on a comma-decimal
-                    ' system is read differently under a point-decimal culture.
-                    buffV = CSng(xmlField.InnerText)
+                    ' Numbers are read with a point as the decimal sign. A comma, as in "2,5" from a
+                    ' file saved on a comma-decimal system, is taken as that sign too.
+                    buffV = Single.Parse(xmlField.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
 
                     Dim eleType As String
                     xmlField = xNode.SelectSingleNode(cElevationType)
@@ -1285,7 +1283,7 @@ Module ETSProject
                     Dim buffV As Single
 
                     xmlField = xNode.SelectSingleNode(cBuffer)
-                    buffV = CSng(xmlField.InnerText)
+                    buffV = Single.Parse(xmlField.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
 
                     Dim eleType As String
                     xmlField = xNode.SelectSingleNode(cElevationType)
@@ -1657,7 +1655,7 @@ Module ETSProject
             titleFontFamily = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontFamily, "")
             titleFontFamily.InnerText = fName
             titleFontSize = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontSize, "")
-            titleFontSize.InnerText = fSize.ToString()
+            titleFontSize.InnerText = fSize.ToString(System.Globalization.CultureInfo.InvariantCulture)
             titleFontStyle = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontStyle, "")
             titleFontStyle.InnerText = fStyle.ToString()
             titleFontUnit = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontUnit, "")
@@ -1746,7 +1744,7 @@ Module ETSProject
             xAxisFontFamily = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontFamily, "")
             xAxisFontFamily.InnerText = fName
             xAxisFontSize = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontSize, "")
-            xAxisFontSize.InnerText = fSize.ToString()
+            xAxisFontSize.InnerText = fSize.ToString(System.Globalization.CultureInfo.InvariantCulture)
             xAxisFontStyle = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontStyle, "")
             xAxisFontStyle.InnerText = fStyle.ToString()
             xAxisFontUnit = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontUnit, "")
@@ -1877,7 +1875,7 @@ Module ETSProject
             yAxisFontFamily = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontFamily, "")
             yAxisFontFamily.InnerText = fName
             yAxisFontSize = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontSize, "")
-            yAxisFontSize.InnerText = fSize.ToString()
+            yAxisFontSize.InnerText = fSize.ToString(System.Globalization.CultureInfo.InvariantCulture)
             yAxisFontStyle = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontStyle, "")
             yAxisFontStyle.InnerText = fStyle.ToString()
             yAxisFontUnit = projDoc.CreateNode(XmlNodeType.Element, cSymbolFontUnit, "")
@@ -1992,13 +1990,13 @@ Module ETSProject
             losNode = projDoc.CreateNode(XmlNodeType.Element, cLineOfSight, "")
 
             observerOffset = projDoc.CreateNode(XmlNodeType.Element, cVisObserverOffset, "")
-            ' Offsets and the refraction, radio and rotation values are written with the current
-            ' culture. ETS_UpdateLos reads them back with CDbl under the same rule.
-            observerOffset.InnerText = My.Settings.VisObserverOffset.ToString()
+            ' Offsets and the refraction, radio and rotation values are written with a point as
+            ' the decimal sign. ETS_UpdateLos reads them back under the same rule.
+            observerOffset.InnerText = My.Settings.VisObserverOffset.ToString(System.Globalization.CultureInfo.InvariantCulture)
             losNode.AppendChild(observerOffset)
 
             targetOffset = projDoc.CreateNode(XmlNodeType.Element, cVisTargetOffset, "")
-            targetOffset.InnerText = My.Settings.VisTargetOffset.ToString()
+            targetOffset.InnerText = My.Settings.VisTargetOffset.ToString(System.Globalization.CultureInfo.InvariantCulture)
             losNode.AppendChild(targetOffset)
 
             Colvisible = projDoc.CreateNode(XmlNodeType.Element, cVisColorVisible, "")
@@ -2030,11 +2028,11 @@ Module ETSProject
             losNode.AppendChild(Radio)
 
             RefractionValue = projDoc.CreateNode(XmlNodeType.Element, cVisRefractionValue, "")
-            RefractionValue.InnerText = My.Settings.VisRefractionValue.ToString()
+            RefractionValue.InnerText = My.Settings.VisRefractionValue.ToString(System.Globalization.CultureInfo.InvariantCulture)
             losNode.AppendChild(RefractionValue)
 
             RadioValue = projDoc.CreateNode(XmlNodeType.Element, cVisRadioValue, "")
-            RadioValue.InnerText = My.Settings.VisRadioValue.ToString()
+            RadioValue.InnerText = My.Settings.VisRadioValue.ToString(System.Globalization.CultureInfo.InvariantCulture)
             losNode.AppendChild(RadioValue)
 
             draw3D = projDoc.CreateNode(XmlNodeType.Element, cVisDrawBreaklines, "")
@@ -2042,7 +2040,7 @@ Module ETSProject
             losNode.AppendChild(draw3D)
 
             RotationAngle = projDoc.CreateNode(XmlNodeType.Element, cVisRotationAngle, "")
-            RotationAngle.InnerText = My.Settings.VisRotationAngle.ToString()
+            RotationAngle.InnerText = My.Settings.VisRotationAngle.ToString(System.Globalization.CultureInfo.InvariantCulture)
             losNode.AppendChild(RotationAngle)
 
             DeletePrev = projDoc.CreateNode(XmlNodeType.Element, cVisDeletePrev, "")
@@ -2189,7 +2187,7 @@ Module ETSProject
             Dim sSymbolSize As Single
 
             pSymbolSize = pSymbol.SelectSingleNode(cSymbolSize)
-            sSymbolSize = CSng(pSymbolSize.InnerText)
+            sSymbolSize = Single.Parse(pSymbolSize.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
 
             'symbol 
             Dim sSymbolType As ZalsaZo.symbolType
@@ -2224,7 +2222,7 @@ Module ETSProject
             Dim fUnit As GraphicsUnit
 
             fName = pSymbolFontFamily.InnerText
-            fSize = CSng(pSymbolFontSize.InnerText)
+            fSize = Single.Parse(pSymbolFontSize.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
             fStyle = ZalsaZo.profileHelper.getFontStyle(pSymbolFontStyle.InnerText)
             fUnit = ZalsaZo.profileHelper.getGraphicsUnit(pSymbolFontUnit.InnerText)
 
@@ -2579,7 +2577,7 @@ Module ETSProject
             Dim fUnit As GraphicsUnit
 
             fName = titleFontFamily.InnerText
-            fSize = CSng(titleFontSize.InnerText)
+            fSize = Single.Parse(titleFontSize.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
             fStyle = ZalsaZo.profileHelper.getFontStyle(titleFontStyle.InnerText)
             fUnit = ZalsaZo.profileHelper.getGraphicsUnit(titleFontUnit.InnerText)
             ' The style and unit text goes through the same profileHelper conversions used for
@@ -2647,7 +2645,7 @@ Module ETSProject
             Dim fUnit As GraphicsUnit
 
             fName = xAxisFontFamily.InnerText
-            fSize = CSng(xAxisFontSize.InnerText)
+            fSize = Single.Parse(xAxisFontSize.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
             fStyle = ZalsaZo.profileHelper.getFontStyle(xAxisFontStyle.InnerText)
             fUnit = ZalsaZo.profileHelper.getGraphicsUnit(xAxisFontUnit.InnerText)
             My.Settings.AxisXFont = New Font(fName, fSize, fStyle, fUnit)
@@ -2745,7 +2743,7 @@ Module ETSProject
             Dim fUnit As GraphicsUnit
 
             fName = yAxisFontFamily.InnerText
-            fSize = CSng(yAxisFontSize.InnerText)
+            fSize = Single.Parse(yAxisFontSize.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
             fStyle = ZalsaZo.profileHelper.getFontStyle(yAxisFontStyle.InnerText)
             fUnit = ZalsaZo.profileHelper.getGraphicsUnit(yAxisFontUnit.InnerText)
             My.Settings.AxisYFont = New Font(fName, fSize, fStyle, fUnit)
@@ -2835,13 +2833,13 @@ Module ETSProject
             Dim EarthCurv, Refraction, Radio, RefractionValue, RadioValue As XmlNode
             Dim draw3D, RotationAngle, DeletePrev As XmlNode
 
-            ' Doubles are read with CDbl under the current culture, matching the ToString used
-            ' when saving.
+            ' Doubles are read with a point as the decimal sign, as they are saved; a comma from
+            ' a file saved on a comma-decimal system is taken as that sign too.
             observerOffset = losNode.SelectSingleNode(cVisObserverOffset)
-            My.Settings.VisObserverOffset = CDbl(observerOffset.InnerText)
+            My.Settings.VisObserverOffset = Double.Parse(observerOffset.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
 
             targetOffset = losNode.SelectSingleNode(cVisTargetOffset)
-            My.Settings.VisTargetOffset = CDbl(targetOffset.InnerText)
+            My.Settings.VisTargetOffset = Double.Parse(targetOffset.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
 
             Colvisible = losNode.SelectSingleNode(cVisColorVisible)
             My.Settings.VisColorVisible = Color.FromArgb(CInt(Colvisible.InnerText))
@@ -2865,16 +2863,16 @@ Module ETSProject
             My.Settings.VisRadio = CBool(Radio.InnerText)
 
             RefractionValue = losNode.SelectSingleNode(cVisRefractionValue)
-            My.Settings.VisRefractionValue = CDbl(RefractionValue.InnerText)
+            My.Settings.VisRefractionValue = Double.Parse(RefractionValue.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
 
             RadioValue = losNode.SelectSingleNode(cVisRadioValue)
-            My.Settings.VisRadioValue = CDbl(RadioValue.InnerText)
+            My.Settings.VisRadioValue = Double.Parse(RadioValue.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
 
             draw3D = losNode.SelectSingleNode(cVisDrawBreaklines)
             My.Settings.VisDrawBreaklines = CBool(draw3D.InnerText)
 
             RotationAngle = losNode.SelectSingleNode(cVisRotationAngle)
-            My.Settings.VisRotationAngle = CDbl(RotationAngle.InnerText)
+            My.Settings.VisRotationAngle = Double.Parse(RotationAngle.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
 
             DeletePrev = losNode.SelectSingleNode(cVisDeletePrev)
             My.Settings.VisDeletePrev = CBool(DeletePrev.InnerText)

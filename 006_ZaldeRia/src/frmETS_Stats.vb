@@ -112,8 +112,8 @@ Public Class frmETS_Stats
                         zMin = prevPnt.Height
                     Else
                         ' With a no-data first point these opposite extremes let the first valid
-                        ' height replace both. If no segment has heights on both ends they stay
-                        ' and are shown as -999999.00 and 999999.00.
+                        ' height replace both. If no point has a height they stay and are shown
+                        ' as -999999.00 and 999999.00.
                         zMax = -999999
                         zMin = 999999
                     End If
@@ -163,17 +163,19 @@ Public Class frmETS_Stats
                             length2DFlt += dist2D   'Add to the flat distance
                         End If
 
-                        'Capture elevation change for Max, Min check
+                    Else
+                        'One of the nodes has no height data
+                        length2DNoData += dist2D
+                    End If
+
+                    'Capture elevation change for Max, Min check, also for a point that follows a no-data point
+                    If crntPnt.Height <> dNoData Then
                         If crntPnt.Height > zMax Then
                             zMax = crntPnt.Height
                         End If
                         If crntPnt.Height < zMin Then
                             zMin = crntPnt.Height
                         End If
-
-                    Else
-                        'One of the nodes has no height data
-                        length2DNoData += dist2D
                     End If
 
                     prevPnt = crntPnt   'keep context for the next point

@@ -138,11 +138,14 @@ Public Class ChartDialogTests
         host.Document.ActiveView = host.Map ' the user goes back to the data view
     End Sub
 
-    ' Adds the made wells as a point layer with the Add Layer wizard (5 m buffer); returns what the chart holds of them.
-    Private Function AddWells() As List(Of ZalsaZo.sPoint)
-        host.AddLayerFile(WriteShapefile(dir, "wells", ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPoint, False, {"Name"},
-                                         {New ESRI.ArcGIS.Geometry.Point With {.X = 500055, .Y = 5000052}, "w1"}, {New ESRI.ArcGIS.Geometry.Point With {.X = 500155, .Y = 5000048}, "w2"},
-                                         {New ESRI.ArcGIS.Geometry.Point With {.X = 500100, .Y = 5000090}, "far"}))
+    ' Adds the made wells as a point layer with the Add Layer wizard (5 m buffer, or 5 km where the layer is in kilometres);
+    ' returns what the chart holds of them. The well "past" lies beyond the line's east end.
+    Private Function AddWells(Optional km As Double = 1) As List(Of ZalsaZo.sPoint)
+        Dim well = Function(x As Double, y As Double, name As String) New Object() {New ESRI.ArcGIS.Geometry.Point With {.X = x * km, .Y = y * km}, name}
+        Dim path = WriteShapefile(dir, "wells", ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPoint, False, {"Name"},
+                                  well(500055, 5000052, "w1"), well(500155, 5000048, "w2"), well(500100, 5000090, "far"), well(500250, 5000050, "past"))
+        If km <> 1 Then File.WriteAllText(IO.Path.ChangeExtension(path, ".prj"), Utm33.Replace("500000.0", "500.0").Replace("""Meter"",1.0", """Kilometer"",1000.0"))
+        host.AddLayerFile(path)
         Answering(Sub() Press(chart, "tsmAddLayer"), Sub(f)
                                                           DirectCast(Part(f, "cmbLay"), ComboBox).SelectedItem = "wells"
                                                           DirectCast(Part(f, "cmbSurface"), ComboBox).SelectedItem = "dem.tif"
@@ -159,6 +162,11 @@ Public Class ChartDialogTests
         Assert.Equal({"w1", "w2"}, wells.Select(Function(w) w.Description))
         Assert.Equal({50, 150}, wells.Select(Function(w) Math.Round(w.Station)))
         Assert.Equal({105.5, 115.5}, wells.Select(Function(w) CDbl(w.pHeight)))
+    End Sub
+
+    <Fact>
+    Public Sub APointLayerInKilometresKeepsThePointsAlongTheLineOnly()
+        Assert.Equal({"far", "w1", "w2"}, AddWells(0.001).Select(Function(w) w.Description).OrderBy(Function(d) d))
     End Sub
 
     <Fact>

@@ -68,6 +68,35 @@ Public Class ChartProjectTests
         Assert.Contains("2D Length,190.05", text)
         Assert.Contains("Z Max,119.50", text)
         Assert.Contains("Z Min,100.50", text)
+        Dim cells(9, 19) As Double ' the slope with no data in its first three columns: the profile starts without a height
+        For r = 0 To 9
+            For c = 0 To 19
+                cells(r, c) = If(c < 3, -9999, 100.5 + c)
+            Next
+        Next
+        host.AddLayerFile(WriteGrid(dir, "gap", cells, 10, 500000, 5000000))
+        Answering(Sub() Press(chart, "tsmAddSurface"), Choose("gap.tif", "btnAdd"))
+        csv = IO.Path.Combine(dir, "gap.csv")
+        Answering(Sub() Press(chart, "tsmExportStatistics"), Choose("gap.tif", "btnExport"), FileName(csv))
+        Assert.Contains("Z Min,110.50", File.ReadAllText(csv)) ' the height after the no-data point
+    End Sub
+
+    <Fact>
+    Public Sub AProjectSavedUnderACommaDecimalCultureOpensWithTheSameSizes()
+        Dim project = IO.Path.Combine(dir, "p.xml"), culture = Threading.Thread.CurrentThread.CurrentCulture
+        Dim settings = GetType(frmETS_Profile).Assembly.GetType("ZaldeRia.My.MySettings").GetProperty("Default").GetValue(Nothing)
+        Dim axisFontSize = Function() CType(CallByName(settings, "AxisXFont", CallType.Get), Drawing.Font).Size
+        Dim size = axisFontSize()
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Answering(Sub() Press(chart, "tsmSaveProjectAs"), FileName(project))
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Answering(Sub() Press(chart, "tsmOpenProject"), Sub(f) Array.ForEach({"cmdResultShape", "btnSave"}, Sub(b) Press(f, b)), FileName(project))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.Equal(8.25F, size)
+        Assert.Equal(size, axisFontSize())
     End Sub
 
     <Fact>

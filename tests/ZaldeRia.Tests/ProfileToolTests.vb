@@ -72,6 +72,9 @@ Public Class ProfileToolTests
             Assert.Equal({0, 81, 115, 196}, tin.Select(Function(s) CInt(s.Station)))
             Assert.Equal({100.2, 110, 119.8}, ettin.Select(Function(s) Math.Round(s.Height, 1)))
             Assert.InRange(ettin(1).Station, 97.9, 98.1)
+            CloseChart(chart)
+            chart = DrawProfile(host, 499997, 5000050, 500198, 5000050) ' from west of both surfaces
+            Assert.Equal((0F, -1.0E+9F), Samples(chart, "ettin")(0)) ' the first vertex, in no triangle, has no height
         Finally
             CloseChart(chart)
         End Try
