@@ -972,9 +972,7 @@ Module ETSProject
                     Dim buffV As Single
 
                     xmlField = xNode.SelectSingleNode(cBuffer)
-                    ' Numbers are read with a point as the decimal sign. A comma, as in "2,5" from a
-                    ' file saved on a comma-decimal system, is taken as that sign too.
-                    buffV = Single.Parse(xmlField.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+                    buffV = CSng(ETS_ReadDecimal(xmlField.InnerText))
 
                     Dim eleType As String
                     xmlField = xNode.SelectSingleNode(cElevationType)
@@ -1283,7 +1281,7 @@ Module ETSProject
                     Dim buffV As Single
 
                     xmlField = xNode.SelectSingleNode(cBuffer)
-                    buffV = Single.Parse(xmlField.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+                    buffV = CSng(ETS_ReadDecimal(xmlField.InnerText))
 
                     Dim eleType As String
                     xmlField = xNode.SelectSingleNode(cElevationType)
@@ -2187,7 +2185,7 @@ Module ETSProject
             Dim sSymbolSize As Single
 
             pSymbolSize = pSymbol.SelectSingleNode(cSymbolSize)
-            sSymbolSize = Single.Parse(pSymbolSize.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+            sSymbolSize = CSng(ETS_ReadDecimal(pSymbolSize.InnerText))
 
             'symbol 
             Dim sSymbolType As ZalsaZo.symbolType
@@ -2222,7 +2220,7 @@ Module ETSProject
             Dim fUnit As GraphicsUnit
 
             fName = pSymbolFontFamily.InnerText
-            fSize = Single.Parse(pSymbolFontSize.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+            fSize = CSng(ETS_ReadDecimal(pSymbolFontSize.InnerText))
             fStyle = ZalsaZo.profileHelper.getFontStyle(pSymbolFontStyle.InnerText)
             fUnit = ZalsaZo.profileHelper.getGraphicsUnit(pSymbolFontUnit.InnerText)
 
@@ -2577,7 +2575,7 @@ Module ETSProject
             Dim fUnit As GraphicsUnit
 
             fName = titleFontFamily.InnerText
-            fSize = Single.Parse(titleFontSize.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+            fSize = CSng(ETS_ReadDecimal(titleFontSize.InnerText))
             fStyle = ZalsaZo.profileHelper.getFontStyle(titleFontStyle.InnerText)
             fUnit = ZalsaZo.profileHelper.getGraphicsUnit(titleFontUnit.InnerText)
             ' The style and unit text goes through the same profileHelper conversions used for
@@ -2645,7 +2643,7 @@ Module ETSProject
             Dim fUnit As GraphicsUnit
 
             fName = xAxisFontFamily.InnerText
-            fSize = Single.Parse(xAxisFontSize.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+            fSize = CSng(ETS_ReadDecimal(xAxisFontSize.InnerText))
             fStyle = ZalsaZo.profileHelper.getFontStyle(xAxisFontStyle.InnerText)
             fUnit = ZalsaZo.profileHelper.getGraphicsUnit(xAxisFontUnit.InnerText)
             My.Settings.AxisXFont = New Font(fName, fSize, fStyle, fUnit)
@@ -2743,7 +2741,7 @@ Module ETSProject
             Dim fUnit As GraphicsUnit
 
             fName = yAxisFontFamily.InnerText
-            fSize = Single.Parse(yAxisFontSize.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+            fSize = CSng(ETS_ReadDecimal(yAxisFontSize.InnerText))
             fStyle = ZalsaZo.profileHelper.getFontStyle(yAxisFontStyle.InnerText)
             fUnit = ZalsaZo.profileHelper.getGraphicsUnit(yAxisFontUnit.InnerText)
             My.Settings.AxisYFont = New Font(fName, fSize, fStyle, fUnit)
@@ -2825,6 +2823,15 @@ Module ETSProject
     ''' file without this node fails on the first lookup and is reported through the message box and
     ''' the log.
     ''' </summary>
+    ''' <summary>
+    ''' Reads a number of the project file with a point as the decimal sign, as it is saved. A
+    ''' comma, as in "2,5" from a file saved on a comma-decimal system, is taken as that sign too.
+    ''' Text that is no number throws, as CSng and CDbl did.
+    ''' </summary>
+    Private Function ETS_ReadDecimal(ByVal sText As String) As Double
+        Return Double.Parse(sText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+    End Function
+
     Private Sub ETS_UpdateLos(ByVal losNode As XmlNode)
 
         Try
@@ -2833,13 +2840,11 @@ Module ETSProject
             Dim EarthCurv, Refraction, Radio, RefractionValue, RadioValue As XmlNode
             Dim draw3D, RotationAngle, DeletePrev As XmlNode
 
-            ' Doubles are read with a point as the decimal sign, as they are saved; a comma from
-            ' a file saved on a comma-decimal system is taken as that sign too.
             observerOffset = losNode.SelectSingleNode(cVisObserverOffset)
-            My.Settings.VisObserverOffset = Double.Parse(observerOffset.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+            My.Settings.VisObserverOffset = ETS_ReadDecimal(observerOffset.InnerText)
 
             targetOffset = losNode.SelectSingleNode(cVisTargetOffset)
-            My.Settings.VisTargetOffset = Double.Parse(targetOffset.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+            My.Settings.VisTargetOffset = ETS_ReadDecimal(targetOffset.InnerText)
 
             Colvisible = losNode.SelectSingleNode(cVisColorVisible)
             My.Settings.VisColorVisible = Color.FromArgb(CInt(Colvisible.InnerText))
@@ -2863,16 +2868,16 @@ Module ETSProject
             My.Settings.VisRadio = CBool(Radio.InnerText)
 
             RefractionValue = losNode.SelectSingleNode(cVisRefractionValue)
-            My.Settings.VisRefractionValue = Double.Parse(RefractionValue.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+            My.Settings.VisRefractionValue = ETS_ReadDecimal(RefractionValue.InnerText)
 
             RadioValue = losNode.SelectSingleNode(cVisRadioValue)
-            My.Settings.VisRadioValue = Double.Parse(RadioValue.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+            My.Settings.VisRadioValue = ETS_ReadDecimal(RadioValue.InnerText)
 
             draw3D = losNode.SelectSingleNode(cVisDrawBreaklines)
             My.Settings.VisDrawBreaklines = CBool(draw3D.InnerText)
 
             RotationAngle = losNode.SelectSingleNode(cVisRotationAngle)
-            My.Settings.VisRotationAngle = Double.Parse(RotationAngle.InnerText.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+            My.Settings.VisRotationAngle = ETS_ReadDecimal(RotationAngle.InnerText)
 
             DeletePrev = losNode.SelectSingleNode(cVisDeletePrev)
             My.Settings.VisDeletePrev = CBool(DeletePrev.InnerText)

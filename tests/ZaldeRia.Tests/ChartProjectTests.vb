@@ -68,13 +68,7 @@ Public Class ChartProjectTests
         Assert.Contains("2D Length,190.05", text)
         Assert.Contains("Z Max,119.50", text)
         Assert.Contains("Z Min,100.50", text)
-        Dim cells(9, 19) As Double ' the slope with no data in its first three columns: the profile starts without a height
-        For r = 0 To 9
-            For c = 0 To 19
-                cells(r, c) = If(c < 3, -9999, 100.5 + c)
-            Next
-        Next
-        host.AddLayerFile(WriteGrid(dir, "gap", cells, 10, 500000, 5000000))
+        host.AddLayerFile(WriteSlope(dir, "gap", 3)) ' no data in its first three columns: the profile starts without a height
         Answering(Sub() Press(chart, "tsmAddSurface"), Choose("gap.tif", "btnAdd"))
         csv = IO.Path.Combine(dir, "gap.csv")
         Answering(Sub() Press(chart, "tsmExportStatistics"), Choose("gap.tif", "btnExport"), FileName(csv))

@@ -36,12 +36,13 @@ Public Module Inputs
     End Function
 
     ''' <summary>A 20 x 10 grid of 10 m cells at (500000, 5000000): each cell has the height at its centre of the plane 100 + the
-    ''' distance east from the west edge / 10 (100.5 to 119.5).</summary>
-    Public Function WriteSlope(dir As String, Optional name As String = "dem") As String
+    ''' distance east from the west edge / 10 (100.5 to 119.5);
+    ''' its first noDataColumns columns hold no data.</summary>
+    Public Function WriteSlope(dir As String, Optional name As String = "dem", Optional noDataColumns As Integer = 0) As String
         Dim cells(9, 19) As Double
         For r = 0 To 9
             For c = 0 To 19
-                cells(r, c) = 100 + c + 0.5
+                cells(r, c) = If(c < noDataColumns, -9999, 100 + c + 0.5)
             Next
         Next
         Return WriteGrid(dir, name, cells, 10, 500000, 5000000)
